@@ -1,0 +1,51 @@
+Partial Class Frm_BCo
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ComboBox2 As System.Windows.Forms.ComboBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents ComboBox1 As System.Windows.Forms.ComboBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Public WithEvents ListView1 As System.Windows.Forms.ListView
+    Friend WithEvents ComboBox3 As System.Windows.Forms.ComboBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Button3 As System.Windows.Forms.Button
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Public WithEvents ListView2 As System.Windows.Forms.ListView
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Public WithEvents ListView3 As System.Windows.Forms.ListView
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Public WithEvents ListView4 As System.Windows.Forms.ListView
+    Friend WithEvents CmdFine As System.Windows.Forms.Button
+    Public WithEvents ListView5 As System.Windows.Forms.ListView
+    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents Button2 As System.Windows.Forms.Button
+    Friend WithEvents Button4 As System.Windows.Forms.Button
+    Friend WithEvents Button5 As System.Windows.Forms.Button
+    Friend WithEvents Button6 As System.Windows.Forms.Button
+    Friend WithEvents CmdNuovo As System.Windows.Forms.Button
+    Friend WithEvents CmdCancella As System.Windows.Forms.Button
+    Friend WithEvents CmdModifica As System.Windows.Forms.Button
+    Friend WithEvents CmdDuplica As System.Windows.Forms.Button
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents ComboBoxPercIVA As System.Windows.Forms.ComboBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents TextBoxSpostaMesi As System.Windows.Forms.TextBox
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents ComboBoxManFin As System.Windows.Forms.ComboBox
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents TextBoxDescrizione As System.Windows.Forms.TextBox
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents TextBoxCliFor As System.Windows.Forms.TextBox
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents Button12 As System.Windows.Forms.Button
+    Friend WithEvents TextBoxImporto As System.Windows.Forms.TextBox
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents TextBoxDataFine As System.Windows.Forms.TextBox
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents TextBoxDataInizio As System.Windows.Forms.TextBox
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents RadioButtonPerData As System.Windows.Forms.RadioButton
+    Friend WithEvents CmdRinuncia As System.Windows.Forms.Button
+End Class

@@ -1,0 +1,49 @@
+Partial Class Frm_BCo
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents Button18 As System.Windows.Forms.Button
+    Friend WithEvents Button20 As System.Windows.Forms.Button
+    Friend WithEvents TextBox2 As System.Windows.Forms.TextBox
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents ImportazioniToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ImportaBudgetDaExcelToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents GestioneDirettaDelleTabelleToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents VerificaNumerazioniContiContabiliToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
+    Friend WithEvents GeneraBilancioPerPROFISToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RadioButton1 As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButton2 As System.Windows.Forms.RadioButton
+    Friend WithEvents ToolStripMenuItem4 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents GestioneScritturePerConsolidatoToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents BCToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ImportazioneScrittureContabiliToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents VerificaAssociazionericlassificazioneContiToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CambiaDataAdUnaArchiviazioneToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ImportazioneMovimentiImpropriPerCalcoloInteressiToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ImportazioneMovimentiBancaPerCashFlowToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ImportazioneToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem5 As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator4 As ToolStripSeparator
+    Friend WithEvents ToolStripMenuItem6 As ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem7 As ToolStripMenuItem
+    Friend WithEvents BCoToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents BCToolStripMenuItem1 As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator5 As ToolStripSeparator
+    Friend WithEvents AnalisiRiclassificaContabilitàIndustrialeToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents BCoStoricoToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem9 As ToolStripMenuItem
+    Friend WithEvents AnalisiRiclassificaReportPLToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem10 As ToolStripMenuItem
+    Friend WithEvents ImportazioneToolStripMenuItem1 As ToolStripMenuItem
+    Friend WithEvents PartiteAperteClientiToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents MovimentToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator6 As ToolStripSeparator
+    Friend WithEvents Mnu_PianoDeiConti As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator7 As ToolStripSeparator
+    Friend WithEvents PlanQuinquennaleToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator8 As ToolStripSeparator
+End Class

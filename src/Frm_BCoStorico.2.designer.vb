@@ -1,0 +1,52 @@
+Partial Class Frm_BCoStorico
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ComboBox2 As System.Windows.Forms.ComboBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents ComboBox1 As System.Windows.Forms.ComboBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Public WithEvents ListView1 As System.Windows.Forms.ListView
+    Friend WithEvents ComboBox3 As System.Windows.Forms.ComboBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Button3 As System.Windows.Forms.Button
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Public WithEvents ListView2 As System.Windows.Forms.ListView
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Public WithEvents ListView3 As System.Windows.Forms.ListView
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Public WithEvents ListView4 As System.Windows.Forms.ListView
+    Friend WithEvents CmdFine As System.Windows.Forms.Button
+    Public WithEvents ListView5 As System.Windows.Forms.ListView
+    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents Button2 As System.Windows.Forms.Button
+    Friend WithEvents Button4 As Button
+    Friend WithEvents Button5 As Button
+    Friend WithEvents Button6 As Button
+    Friend WithEvents CmdNuovo As Button
+    Friend WithEvents CmdCancella As Button
+    Friend WithEvents CmdModifica As Button
+    Friend WithEvents CmdDuplica As Button
+    Friend WithEvents GroupBox1 As GroupBox
+    Friend WithEvents ComboBoxPercIVA As ComboBox
+    Friend WithEvents Label12 As Label
+    Friend WithEvents TextBoxSpostaMesi As TextBox
+    Friend WithEvents Label11 As Label
+    Friend WithEvents ComboBoxManFin As ComboBox
+    Friend WithEvents Label10 As Label
+    Friend WithEvents TextBoxDescrizione As TextBox
+    Friend WithEvents Label9 As Label
+    Friend WithEvents TextBoxCliFor As TextBox
+    Friend WithEvents Label19 As Label
+    Friend WithEvents Button12 As Button
+    Friend WithEvents TextBoxImporto As TextBox
+    Friend WithEvents Label15 As Label
+    Friend WithEvents TextBoxDataFine As TextBox
+    Friend WithEvents Label14 As Label
+    Friend WithEvents TextBoxDataInizio As TextBox
+    Friend WithEvents Label13 As Label
+    Friend WithEvents RadioButtonPerData As RadioButton
+    Friend WithEvents CmdRinuncia As Button
+    Friend WithEvents CmdSalva As Button
+End Class

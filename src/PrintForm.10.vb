@@ -1,0 +1,106 @@
+Imports System.Drawing.Printing
+Imports System.Data.OleDb
+
+Partial Public Class PrintForm
+    Inherits System.Windows.Forms.Form
+
+    ' Most print commands take a position as the top-left corner
+    '   of an item (text, line, brush, geometric shape).
+    ' When printing a page, we will usually print just within the 
+    '   margin boundaries.
+
+    Private Sub creaStatoAvanzamentoLavori(ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+
+        Dim cn As String = "Intestazione"
+
+        Dim marginBounds As MarginInfo
+
+        Dim rightMargin As Single = 0.0
+        Dim topMargin As Single = 0.0
+        Dim bottomMargin As Single = 0.0
+        Dim usablePageHeight As Single = 0.0
+
+        Dim colonne As Integer = ColonneCF
+        ' The widest layout, 27 columns, is drawn with 12 columns.
+        If colonne = 27 Then
+            colonne = 12
+        End If
+
+        Dim hDC As IntPtr = e.Graphics.GetHdc
+
+        Dim m As Double = 0.0
+        Try
+            ' ReleaseHdc sits in Finally so the handle is returned even if this constructor
+            ' throws; Graphics drawing calls fail while the handle is held.
+            marginBounds = New MarginInfo(hDC.ToInt32)
+        Finally
+            e.Graphics.ReleaseHdc(hDC)
+        End Try
+
+        Dim bkgBrush As Brush = Brushes.LightGray
+        Dim brdPen As New Pen(Brushes.LightGray, 1) ' Line stile
+        brdPen.DashStyle = System.Drawing.Drawing2D.DashStyle.Dot
+        Dim brdPen2 As New Pen(Brushes.Gray, 1) ' Line stile
+        Dim brdPen3 As New Pen(Brushes.Yellow, 1) ' Line stile
+        Dim sb As New SolidBrush(Color.Yellow)
+        Dim sg As New SolidBrush(Color.FromArgb(240, 240, 240))
+
+        ' Page units become hundredths of an inch, the same unit as e.MarginBounds, so the margin
+        ' values below can be used as drawing coordinates directly.
+        e.Graphics.PageUnit = System.Drawing.GraphicsUnit.Inch
+        e.Graphics.PageScale = 0.01F
+
+        ' Shifts every later drawing left and up by marginBounds.Left and marginBounds.Top.
+        e.Graphics.TranslateTransform(-1 * marginBounds.Left, -1 * marginBounds.Top)
+
+        ' Normal margins        
+        leftMargin = e.MarginBounds.Left - marginBounds.Left
+        rightMargin = e.MarginBounds.Right
+        topMargin = e.MarginBounds.Top - marginBounds.Top
+        bottomMargin = e.MarginBounds.Bottom
+
+        usablePageHeight = bottomMargin - topMargin
+        pageWidth = rightMargin - leftMargin
+
+        ' Calculate the heights of the font.
+        Dim header_height As Single = _headerFont.GetHeight(e.Graphics)
+        Dim body_height As Single = _bodyFont.GetHeight(e.Graphics)
+
+        ' Calculate the area for the column headers and data.
+        Dim header_rect As New RectangleF(leftMargin, topMargin, pageWidth, header_height)
+        Dim data_rect As New RectangleF(leftMargin, header_rect.Bottom, pageWidth, usablePageHeight - header_rect.Height - body_height)
+
+        Dim data_rect2 As New RectangleF(leftMargin, data_rect.Bottom, pageWidth, body_height * 2)
+
+        Dim mytext As String = ""
+        Dim PrintNewPage As Boolean = True
+        Dim mytextFY As String
+
+        Dim fontArg As System.Drawing.Font
+
+        Dim rowPerPage As Integer = 2
+
+        Dim boxHeigth As Single
+
+
+        boxHeigth = body_height
+        Dim rowForPage As Integer
+        ' CInt rounds to the nearest integer, so a data height of 865 and row height of 15 give 58
+        ' - 1 = 57 rows.
+        rowForPage = CInt(data_rect.Height / boxHeigth) - 1
+
+        Dim daty As Double = 0
+        Dim riga As Integer = 1
+        Dim mytextTmp As String = ""
+        Dim Lf As String = ""
+        Dim UsaDatiGantt As Boolean
+        Dim num_riga As Integer = 0
+        Dim top As Double = 0
+
+        ' World units follow the page settings above, so size 10 here means 0.1 inch.
+        fontArg = New Font("Arial", 10, GraphicsUnit.World)
+
+    End Sub
+
+
+End Class
