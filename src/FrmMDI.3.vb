@@ -322,6 +322,7 @@ Partial Public Class FrmMDI
                 FTP.Download("www.update-server.example/download/update/Recursive_VF_1.078.ttf", "Recursive_VF_1.078.ttf", False)
             Catch ex As Exception
                 MsgBox("Errore nel download del font")
+                Exit Sub
             End Try
             MsgBox("Verrà ora attivata una finetra per l'installazione di un font necessario al programma. In quella finestra premere "" Installa"" e successivamente chiudere il programma di installazione del font")
             Process.Start("Recursive_VF_1.078.ttf")

@@ -170,8 +170,8 @@ Partial Public Class FrmMDI
         ' 'O''Neil'.
         QryElenco = "Select Azienda, InternalOrdNo as NOrdine, PurchaseOrdId, CompanyName as Fornitore, DatabaseName from Scr_MA_PurchaseOrd_App_AD where Utente = '" & Replace(NomeUtente, "'", "''") & "'"
         TipoElenco = 1000
-        riempio_elenco_Tbl(Frm_Elenco, "", Frm_Elenco.ListView1, "Elenco ordini da approvare", 0, 0, True, Nothing, 0, False, Nothing)
-        Frm_Elenco.ShowDialog()
+        riempio_elenco_Tbl(Frmelenco, "", Frmelenco.ListView1, "Elenco ordini da approvare", 0, 0, True, Nothing, 0, False, Nothing)
+        Frmelenco.ShowDialog()
 
 
     End Sub
@@ -202,8 +202,8 @@ Partial Public Class FrmMDI
 
         QryElenco = "Select Azienda, InternalOrdNo as NOrdine, PurchaseOrdId, CompanyName as Fornitore, DatabaseName from Scr_MA_PurchaseOrd_App_AD where Utente = '" & Replace(NomeUtente, "'", "''") & "'"
         TipoElenco = 1000
-        riempio_elenco_Tbl(Frm_Elenco, "", Frm_Elenco.ListView1, "Elenco ordini da approvare", 0, 0, True, Nothing, 0, False, Nothing)
-        Frm_Elenco.ShowDialog()
+        riempio_elenco_Tbl(Frmelenco, "", Frmelenco.ListView1, "Elenco ordini da approvare", 0, 0, True, Nothing, 0, False, Nothing)
+        Frmelenco.ShowDialog()
     End Sub
 
 

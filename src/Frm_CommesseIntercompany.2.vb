@@ -1,4 +1,3 @@
-Imports System.Windows
 Imports ADODB
 Imports System.Data.OleDb
 Imports System.Data.SqlClient

@@ -108,8 +108,8 @@ Public Class Frm_ListaVoci
                    "from " & nomeDatabase & ".dbo.MA_ChartOfAccounts" & vbCrLf &
                    "where (Description like '%" & Apici(TextBox1.Text) & "%' or Account like '%" & Apici(TextBox1.Text) & "%') and Disabled = 0 and (Account like 'CA%' or Account like 'CB%') and Len(Account) = 12 order By Description"
 
-        riempio_elenco_Tbl(Frm_Elenco, "", Frm_Elenco.ListView1, "Elenco conti contabili", 0, 0, False, Nothing, 0, False, Nothing)
-        Frm_Elenco.ShowDialog()
+        riempio_elenco_Tbl(Frmelenco, "", Frmelenco.ListView1, "Elenco conti contabili", 0, 0, False, Nothing, 0, False, Nothing)
+        Frmelenco.ShowDialog()
 
         If VoceElenco(0) <> "" Then
             TextBox1.Text = VoceElenco(0)

@@ -49,7 +49,7 @@ Partial Module Mod_Stampa
         Dim gfx As XGraphics = XGraphics.FromPdfPage(page)
 
 
-        Dim XpenR As New XPen(XColor.FromArgb(Color.Black))
+        Dim XpenR As New XPen(XColor.FromArgb(Color.Black.ToArgb()))
         Dim dt1 As DataTable
         ' The company code must exist in AA_Aziende, and its Logo must hold image bytes, because
         ' row 0 is read without a check.
@@ -262,7 +262,7 @@ Partial Module Mod_Stampa
         page.Size = PageSize.A4
         Dim gfx As XGraphics = XGraphics.FromPdfPage(page)
 
-        Dim XpenR As New XPen(XColor.FromArgb(Color.Black))
+        Dim XpenR As New XPen(XColor.FromArgb(Color.Black.ToArgb()))
 
         ' ---------------------- Stampa riga intestazione
         Y = 20
@@ -390,7 +390,7 @@ Partial Module Mod_Stampa
             Try
                 NomeFile = "C:\windows\temp\Temp_" & Format(Conta, "000") & ".pdf"
                 document.Save(NomeFile)
-                Process.Start(NomeFile)
+                Process.Start("xdg-open", """" & NomeFile & """")
                 Exit Do
             Catch ex As Exception
                 Conta += 1

@@ -55,9 +55,9 @@ Partial Module Mod_Stampa
         pagina.Orientation = PageOrientation.Portrait
         pagina.Size = PageSize.A4
         Dim gfx As XGraphics = XGraphics.FromPdfPage(pagina)
-        Dim PenNero As New XPen(Color.Black)
-        Dim PenGrigio As New XPen(Color.Blue, 0.2)
-        Dim PenBlu As New XPen(Color.Blue)
+        Dim PenNero As New XPen(XColors.Black)
+        Dim PenGrigio As New XPen(XColors.Blue, 0.2)
+        Dim PenBlu As New XPen(XColors.Blue)
 
 
         Riga = 25

@@ -1,7 +1,6 @@
 Imports ADODB
 Imports PdfSharp
 Imports PdfSharp.Drawing
-Imports System.Windows.Forms.DataVisualization.Charting
 Imports System.Net.Mail
 Imports PdfSharp.Pdf
 
@@ -59,9 +58,9 @@ Partial Module Mod_Stampa
         Pag.Orientation = PageOrientation.Landscape
         Pag.Size = PageSize.A4
         Dim QGrDett As XGraphics = XGraphics.FromPdfPage(Pag)
-        Dim PenBordoCella As New XPen(XColor.FromArgb(Color.Black))
-        Dim PenStampaCella As New XPen(XColor.FromArgb(Color.Blue), 0.2)
-        Dim PenStampaCella1 As New XPen(XColor.FromArgb(Color.Blue))
+        Dim PenBordoCella As New XPen(XColor.FromArgb(Color.Black.ToArgb()))
+        Dim PenStampaCella As New XPen(XColor.FromArgb(Color.Blue.ToArgb()), 0.2)
+        Dim PenStampaCella1 As New XPen(XColor.FromArgb(Color.Blue.ToArgb()))
 
         Dim Startpos As Double = 25
         NumPag = 0

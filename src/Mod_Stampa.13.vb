@@ -59,9 +59,9 @@ Partial Module Mod_Stampa
         page.Size = PdfSharp.PageSize.A3
 
         Dim gfx As XGraphics = XGraphics.FromPdfPage(page)
-        Dim pen As New XPen(System.Drawing.Color.Black)
-        Dim Pennino As New XPen(System.Drawing.Color.Blue, 0.2)
-        Dim PenninoBlu As New XPen(System.Drawing.Color.Blue)
+        Dim pen As New XPen(XColors.Black)
+        Dim Pennino As New XPen(XColors.Blue, 0.2)
+        Dim PenninoBlu As New XPen(XColors.Blue)
 
         Dim salaY1 As Double = 20
         Dim PosFineLinee As Double
@@ -241,7 +241,7 @@ Partial Module Mod_Stampa
             End If
 
             gfx.DrawString(Rs!Pdc, fontVoce, XBrushes.Black, PosX(0), salaY1)
-            If Not IsDBNull(Rs!Description) Then gfx.DrawString(Rs!Description, fontVoce, XBrushes.Black, PosX(1), salaY1)
+            If Not IsDBNull(Rs!Description.Value) Then gfx.DrawString(Rs!Description, fontVoce, XBrushes.Black, PosX(1), salaY1)
 
             For I As Integer = 1 To 4
                 ' Fields 9 to 12 are the budgets and fields 5 to 8 the actuals, for quarters 1 to

@@ -46,13 +46,13 @@ Partial Module Mod_Stampa
         Dim gfx As XGraphics = PdfSharp.Drawing.XGraphics.FromPdfPage(PdfPage)
 
 
-        Dim penna = New XPen(XColor.FromArgb(Color.Black))
-        Dim pennaBordi = New XPen(XColor.FromArgb(Color.Blue))
+        Dim penna = New XPen(XColor.FromArgb(Color.Black.ToArgb()))
+        Dim pennaBordi = New XPen(XColor.FromArgb(Color.Blue.ToArgb()))
         Dim BrushBlueLight = New System.Drawing.SolidBrush(Color.FromArgb(240, 240, 245))
         Dim TotaleProgressivo(40) As Double
 
 
-        Dim pennaTratLine = New XPen(XColor.FromArgb(Color.Black), 0.2)
+        Dim pennaTratLine = New XPen(XColor.FromArgb(Color.Black.ToArgb()), 0.2)
 
         Dim CodRif As Integer = 10
 

@@ -36,8 +36,8 @@ Partial Module Mod_Stampa
         Dim gfx As XGraphics = XGraphics.FromPdfPage(Page)
         Dim xRect As PdfSharp.Drawing.XPen
         Dim xRectBlue As PdfSharp.Drawing.XPen
-        xRect = New XPen(Color.Black)
-        xRectBlue = New XPen(Color.Blue)
+        xRect = New XPen(XColors.Black)
+        xRectBlue = New XPen(XColors.Blue)
         Dim BrushesG As SolidBrush
         BrushesG = New SolidBrush(Color.FromArgb(240, 240, 245))
         Dim TotaleTipoRett(40) As Double

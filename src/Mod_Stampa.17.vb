@@ -145,9 +145,9 @@ Partial Module Mod_Stampa
 
 
         Dim graph As XGraphics = XGraphics.FromPdfPage(pdfPage)
-        Dim myPen = New XPen(Color.Black)
-        Dim myPen2 = New XPen(Color.Blue, 0.2)
-        Dim myPen3 = New XPen(Color.Blue)
+        Dim myPen = New XPen(XColors.Black)
+        Dim myPen2 = New XPen(XColors.Blue, 0.2)
+        Dim myPen3 = New XPen(XColors.Blue)
         Dim yPosition As Double = 20
         Pagina = 0
         Nuovapagina = True

@@ -69,9 +69,9 @@ Partial Module Mod_Stampa
 
         Dim gfx As XGraphics
         gfx = XGraphics.FromPdfPage(pdfPage)
-        Dim Penna As New XPen(Color.Black)
-        Dim penna_riquadro As New XPen(Color.Blue, 0.2)
-        Dim Penna_testata As New XPen(Color.Blue)
+        Dim Penna As New XPen(XColors.Black)
+        Dim penna_riquadro As New XPen(XColors.Blue, 0.2)
+        Dim Penna_testata As New XPen(XColors.Blue)
 
         ' Setto i margini
         TopMargin = 20

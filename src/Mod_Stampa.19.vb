@@ -110,9 +110,9 @@ Partial Module Mod_Stampa
 
         Dim gfxBis As XGraphics = XGraphics.FromPdfPage(page)
 
-        Dim LineaNera As New XPen(Color.Black)
-        Dim LineaNeraSottile As New XPen(Color.Blue, 0.2)
-        Dim LineaBlu As New XPen(Color.Blue)
+        Dim LineaNera As New XPen(XColors.Black)
+        Dim LineaNeraSottile As New XPen(XColors.Blue, 0.2)
+        Dim LineaBlu As New XPen(XColors.Blue)
 
         RigaAna = 20
 

@@ -69,7 +69,7 @@ Partial Module Mod_Stampa
 
         Page = NomePdf.AddPage
         gfx = XGraphics.FromPdfPage(Page)
-        xPen = New XPen(Color.Black)
+        xPen = New XPen(XColors.Black)
 
 
         Page.Orientation = PageOrientation.Landscape
@@ -82,9 +82,9 @@ Partial Module Mod_Stampa
 
         Grigio = New SolidBrush(Color.FromArgb(240, 240, 245))
 
-        GrigioPen = New PdfSharp.Drawing.XPen(Color.Black, 0.5)
+        GrigioPen = New PdfSharp.Drawing.XPen(XColors.Black, 0.5)
 
-        GigioChiaroPen = New PdfSharp.Drawing.XPen(Color.LightGray, 0.5)
+        GigioChiaroPen = New PdfSharp.Drawing.XPen(XColors.LightGray, 0.5)
 
         Cursor.Current = Cursors.WaitCursor
         ' DoEvents lets the wait cursor appear before the query and the drawing hold the UI

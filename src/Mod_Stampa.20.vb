@@ -67,9 +67,9 @@ Partial Module Mod_Stampa
         PDFPage.Orientation = PageOrientation.Landscape
         PDFPage.Size = PageSize.A4
         Dim MyGraphics As XGraphics = XGraphics.FromPdfPage(PDFPage)
-        Dim MyBrushBlack As XPen = New XPen(Color.Black, 0.2)
-        Dim MyBrushLightBlack As XPen = New XPen(Color.Blue, 0.2)
-        Dim MybrushBlu As XPen = New XPen(Color.Blue)
+        Dim MyBrushBlack As XPen = New XPen(XColors.Black, 0.2)
+        Dim MyBrushLightBlack As XPen = New XPen(XColors.Blue, 0.2)
+        Dim MybrushBlu As XPen = New XPen(XColors.Blue)
 
         Dim penna As New Pen(Brushes.Gray, 0.5)
         penna.DashStyle = Drawing2D.DashStyle.Dot

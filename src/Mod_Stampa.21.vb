@@ -84,9 +84,9 @@ Module Mod_Stampa
         pdfPage.Orientation = PdfSharp.PageOrientation.Landscape
         pdfPage.Size = PdfSharp.PageSize.A4
         gfx = XGraphics.FromPdfPage(pdfPage)
-        pen = New XPen(System.Drawing.Color.Black, 0.2)
-        pen1 = New XPen(System.Drawing.Color.Blue, 0.2)
-        pen2 = New XPen(System.Drawing.Color.Blue)
+        pen = New XPen(XColors.Black, 0.2)
+        pen1 = New XPen(XColors.Blue, 0.2)
+        pen2 = New XPen(XColors.Blue)
         PenLinea = New Pen(Brushes.Gray, 0.5)
         PenLinea.DashStyle = Drawing2D.DashStyle.Dot
 

@@ -91,9 +91,9 @@ Partial Module Mod_Stampa
         ' First, create the XGraphics object, which allows to draw on the page
         Dim gfx As XGraphics = XGraphics.FromPdfPage(page)
 
-        Dim PenBlack As XPen = New XPen(Color.Black, 0.2)
-        Dim PenBlue As XPen = New XPen(Color.Blue, 0.2)
-        Dim PenBluScuro As XPen = New XPen(Color.Blue)
+        Dim PenBlack As XPen = New XPen(XColors.Black, 0.2)
+        Dim PenBlue As XPen = New XPen(XColors.Blue, 0.2)
+        Dim PenBluScuro As XPen = New XPen(XColors.Blue)
         Dim OptPen As System.Drawing.Pen = New System.Drawing.Pen(Brushes.Gray, 0.5F)
 
         OptPen.DashStyle =

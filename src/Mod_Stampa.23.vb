@@ -44,8 +44,8 @@ Partial Module Mod_Stampa
         Dim MyPDFGraphics As XGraphics = XGraphics.FromPdfPage(MyPDFPage)
 
         'imposto i colori
-        Dim Pen1 As XPen = New XPen(Color.Black)
-        Dim Pen2 As XPen = New XPen(Color.Blue)
+        Dim Pen1 As XPen = New XPen(XColors.Black)
+        Dim Pen2 As XPen = New XPen(XColors.Blue)
         Dim BrushGrigio As New System.Drawing.SolidBrush(System.Drawing.Color.FromArgb(240, 240, 245))
         Dim Totale(40) As Double
 
@@ -53,7 +53,7 @@ Partial Module Mod_Stampa
         Dim Pag As Integer = 1
         Dim r As Integer = 0
 
-        Dim MyPen As New XPen(Color.Black, 0.2)
+        Dim MyPen As New XPen(XColors.Black, 0.2)
 
 
         ModVariabili.Titolo1 = ""

@@ -38,8 +38,8 @@ Partial Module Mod_Stampa
         PAGINA.Size = PageSize.A4
         Dim gfx As XGraphics = XGraphics.FromPdfPage(PAGINA)
 
-        Dim Pen As New XPen(Color.Black)
-        Dim PenColore As New XPen(Color.Blue)
+        Dim Pen As New XPen(XColors.Black)
+        Dim PenColore As New XPen(XColors.Blue)
         Dim brush As New SolidBrush(Color.FromArgb(240, 240, 245))
         Dim TotGruppo(40) As Double
         Dim InizioY As Integer = 10
@@ -47,7 +47,7 @@ Partial Module Mod_Stampa
         LineaBiancaGrigia = 0
 
         Dim PenNere As XPen
-        PenNere = New XPen(Color.Black, 0.2)
+        PenNere = New XPen(XColors.Black, 0.2)
 
         ModVariabili.Titolo1 = ""
         ModVariabili.Titolo2 = ""

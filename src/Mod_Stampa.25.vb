@@ -56,7 +56,7 @@ Partial Module Mod_Stampa
 
     Dim gfxPage As XGraphics = XGraphics.FromPdfPage(myPage)
     ' This 0.2-point pen draws every summing rule on the sheet.
-    Dim Brush1 As New XPen(System.Drawing.Color.Black, 0.2)
+    Dim Brush1 As New XPen(XColors.Black, 0.2)
 
     Riga = 20
     Quanti = 0
@@ -71,9 +71,9 @@ Partial Module Mod_Stampa
       ' Both logos are drawn at 30% of their on-screen size. PictureBox1 is placed against the
       ' right margin, 30 points from the edge. Only PictureBox2's height moves Riga down, so a
       ' taller PictureBox1 would overlap the text below.
-      gfxPage.DrawImage(XImage.FromGdiPlusImage(.PictureBox1.Image), gfxPage.PageSize.Width - 30 - .PictureBox1.Width * 0.3, Riga, .PictureBox1.Width * 0.3, .PictureBox1.Height * 0.3)
+      gfxPage.DrawImage(.PictureBox1.Image, gfxPage.PageSize.Width - 30 - .PictureBox1.Width * 0.3, Riga, .PictureBox1.Width * 0.3, .PictureBox1.Height * 0.3)
 
-      gfxPage.DrawImage(XImage.FromGdiPlusImage(.PictureBox2.Image), 30, Riga, .PictureBox2.Width * 0.3, .PictureBox2.Height * 0.3)
+      gfxPage.DrawImage(.PictureBox2.Image, 30, Riga, .PictureBox2.Width * 0.3, .PictureBox2.Height * 0.3)
 
       Riga += .PictureBox2.Height * 0.3
 

@@ -75,7 +75,7 @@ Partial Module Mod_Stampa
         RSElenco.Close()
 
         PrintForm.PictureBox6.Image = System.Drawing.Image.FromFile("C:\windows\temp\Lettera_" & Format(A, "000") & ".jpg")
-        Gfx.DrawImage(CType(PrintForm.PictureBox6.Image, PdfSharp.Drawing.XImage), 0, 0, Pagina.Width, Pagina.Height)
+        Gfx.DrawImage(PrintForm.PictureBox6.Image, 0, 0, Pagina.Width, Pagina.Height)
         rst.Open(QryElenco, Db, 3, 1)
         Dim IntestazioneCentrale As String = "Direzione Amministrativa"
         ' Separators follow the current culture: 1234.5 gives "1,234.50" or "1.234,50".
@@ -149,7 +149,7 @@ Partial Module Mod_Stampa
                 Dim W As Integer = PrintForm.PictureBox13.Width * 0.3
                 Dim H As Integer = PrintForm.PictureBox13.Height * 0.3
                 ' Drawn 51.8 above CoordinataY so the signature sits above the signatory's name.
-                Gfx.DrawImage(CType(PrintForm.PictureBox13.Image, PdfSharp.Drawing.XImage), 370, CoordinataY - 51.8, W * 0.74, H * 0.74)
+                Gfx.DrawImage(PrintForm.PictureBox13.Image, 370, CoordinataY - 51.8, W * 0.74, H * 0.74)
             Catch ex As Exception
                 A = A + 1
                 Continue Do

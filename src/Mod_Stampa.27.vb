@@ -65,9 +65,9 @@ Partial Module Mod_Stampa
 
         Dim gfx As XGraphics = XGraphics.FromPdfPage(MyPage)
 
-        Dim penNero As New XPen(Color.Black)
-        Dim penBluSottile As New XPen(Color.Blue, 0.2)
-        Dim penBlu As New XPen(Color.Blue)
+        Dim penNero As New XPen(XColors.Black)
+        Dim penBluSottile As New XPen(XColors.Blue, 0.2)
+        Dim penBlu As New XPen(XColors.Blue)
 
         ' TextBox1 must hold a date that Year() can read; otherwise a cast error stops the report
         ' before anything is drawn. The comparison column is always 31 December of the previous
@@ -339,7 +339,7 @@ Partial Module Mod_Stampa
             ScriviStringa(gfx, MyPage, Conto, Fnt9, XBrushes.DarkBlue, Colonna(1), riga, Colonna(2) - Colonna(1), "S", False, False, 0, 1, False)
 
             ' NULL means no matching rows: the column prints 0 and the totals stay unchanged.
-            If Not IsDBNull(Rs!ImportoAC) Then
+            If Not IsDBNull(Rs!ImportoAC.Value) Then
                 If Rs!ImportoAC >= 0 Then
                     ScriviStringa(gfx, MyPage, Format(Rs!ImportoAC, "#,##0"), Fnt9, XBrushes.DarkBlue, Colonna(2), riga, Colonna(3) - Colonna(2) - 2, "D", False, False, 0, 1, False)
                 Else
@@ -362,7 +362,7 @@ Partial Module Mod_Stampa
                 ImportoAC = 0
             End If
 
-            If Not IsDBNull(Rs!Importo) Then
+            If Not IsDBNull(Rs!Importo.Value) Then
                 If Rs!Importo >= 0 Then
                     ScriviStringa(gfx, MyPage, Format(Rs!Importo, "#,##0"), Fnt9, XBrushes.DarkBlue, Colonna(3), riga, Colonna(4) - Colonna(3) - 2, "D", False, False, 0, 1, False)
                 Else

@@ -37,8 +37,8 @@ Partial Module Mod_Stampa
         pdfPage.Orientation = PageOrientation.Landscape
         pdfPage.Size = PageSize.A3
         Dim xgr As XGraphics = xgr.FromPdfPage(pdfPage)
-        Dim Penna1 As New XPen(System.Drawing.Color.Black)
-        Dim Penna2 As New XPen(System.Drawing.Color.Blue)
+        Dim Penna1 As New XPen(XColors.Black)
+        Dim Penna2 As New XPen(XColors.Blue)
         Dim Grigiolo As New System.Drawing.SolidBrush(System.Drawing.Color.FromArgb(&HF0, &HF0, &HF5))
         ' Only indexes 0 to 2 are used: first snapshot, second snapshot and their delta. Totali
         ' covers the current category, and TotOrd covers all categories closed so far for the

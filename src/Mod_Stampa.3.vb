@@ -23,7 +23,7 @@ Partial Module Mod_Stampa
 
         page = PDF_Document.AddPage()
         gfx = PdfSharp.Drawing.XGraphics.FromPdfPage(page)
-        Thin_Pen = New PdfSharp.Drawing.XPen(PdfSharp.Drawing.XColor.FromArgb(Color.Black))
+        Thin_Pen = New PdfSharp.Drawing.XPen(PdfSharp.Drawing.XColor.FromArgb(Color.Black.ToArgb()))
 
 
         page.Orientation = PdfSharp.PageOrientation.Landscape
@@ -33,8 +33,8 @@ Partial Module Mod_Stampa
         Dim i As Integer = 0
         Dim Fondo As New SolidBrush(Color.FromArgb(240, 240, 245))
 
-        Dim Pen As New PdfSharp.Drawing.XPen(PdfSharp.Drawing.XColor.FromArgb(Color.Black), 0.5)
-        Dim PenLight As New PdfSharp.Drawing.XPen(PdfSharp.Drawing.XColor.FromArgb(Color.LightGray), 0.5)
+        Dim Pen As New PdfSharp.Drawing.XPen(PdfSharp.Drawing.XColor.FromArgb(Color.Black.ToArgb()), 0.5)
+        Dim PenLight As New PdfSharp.Drawing.XPen(PdfSharp.Drawing.XColor.FromArgb(Color.LightGray.ToArgb()), 0.5)
 
         ' DoEvents lets the wait cursor appear before the long query work starts.
         Cursor.Current = Cursors.WaitCursor
@@ -250,7 +250,7 @@ Partial Module Mod_Stampa
                                 ' another document, the row is labelled SAL with that document's
                                 ' number and date. Otherwise it shows the invoice's own number and
                                 ' date as FT.
-                                If Not IsDBNull(Rp2!SaleDocId) Then
+                                If Not IsDBNull(Rp2!SaleDocId.Value) Then
                                     SQL = "Select A.DocNo, A.DocumentDate from DorbeVan_Net.dbo.MA_Saledoc as A " &
                       "Left Join (Select Top 1 SaledocId, ReferenceDocumentId from DorbeVan_Net.dbo.MA_SaledocDetail where SaleDocId = " & Val(Rp2!SaleDocId) & " and OffSet <> '') as B on A.SaleDocId = B.ReferenceDocumentId " &
                       "where B.SaleDocId =  " & Val(Rp2!SaleDocId)
@@ -266,7 +266,7 @@ Partial Module Mod_Stampa
                                     ScriviStringa(gfx, page, "FT. " & Rp2!DocNo & " " & Rp2!DocumentDate, Font2, PdfSharp.Drawing.XBrushes.Black, Pos(7), Riga, Pos(8) - Pos(7), "S")
                                 End If
 
-                                If Not IsDBNull(Rp2!ExternalCode) Then ScriviStringa(gfx, page, Rp2!ExternalCode, Font2, PdfSharp.Drawing.XBrushes.Black, Pos(8), Riga, Pos(9) - Pos(8), "S")
+                                If Not IsDBNull(Rp2!ExternalCode.Value) Then ScriviStringa(gfx, page, Rp2!ExternalCode, Font2, PdfSharp.Drawing.XBrushes.Black, Pos(8), Riga, Pos(9) - Pos(8), "S")
                                 ScriviStringa(gfx, page, Format(Rp2!Lordo, "#,##0"), Font2, PdfSharp.Drawing.XBrushes.Black, Pos(9), Riga, Pos(10) - Pos(9), "D")
                                 ScriviStringa(gfx, page, Format(Rp2!TAG_E_Acconti, "#,##0"), Font2, PdfSharp.Drawing.XBrushes.Black, Pos(10), Riga, Pos(11) - Pos(10), "D")
 

@@ -16,7 +16,7 @@ Partial Module Mod_Stampa
         Dim page As PdfPage = doc.AddPage()
         ' Get an XGraphics object for drawing
         Dim gfx As XGraphics = XGraphics.FromPdfPage(page)
-        Dim pen As XPen = New XPen(Color.Black)
+        Dim pen As XPen = New XPen(XColors.Black)
 
         page.Orientation = PageOrientation.Landscape
         page.Size = PageSize.A3
@@ -96,7 +96,7 @@ Partial Module Mod_Stampa
             doc.Save(FileNameOut)
         Catch ex As Exception
         End Try
-        Process.Start(FileNameOut)
+        Process.Start("xdg-open", """" & FileNameOut & """")
     End Sub
 
     ' "Situazione ordini servizi per JALTAVEL"
@@ -110,7 +110,7 @@ Partial Module Mod_Stampa
         Dim page As PdfPage = doc.AddPage()
         ' Get an XGraphics object for drawing
         Dim gfx As XGraphics = XGraphics.FromPdfPage(page)
-        Dim pen As XPen = New XPen(Color.Black)
+        Dim pen As XPen = New XPen(XColors.Black)
 
         page.Orientation = PageOrientation.Landscape
 
@@ -123,8 +123,8 @@ Partial Module Mod_Stampa
 
         Dim XOrd As Double = 20
 
-        Dim BoxPen As XPen = New XPen(Color.Black, 0.5)
-        Dim RigaPen As XPen = New XPen(Color.LightGray, 0.5)
+        Dim BoxPen As XPen = New XPen(XColors.Black, 0.5)
+        Dim RigaPen As XPen = New XPen(XColors.LightGray, 0.5)
 
         Cursor.Current = Cursors.WaitCursor
         Application.DoEvents()
@@ -298,7 +298,7 @@ Partial Module Mod_Stampa
             ' viewer, then Temp_001.pdf; it repeats until both succeed.
             FileNameOut = "C:\windows\temp\" & "Temp_" & Format(tentativo, "000") & ".pdf"
             doc.Save(FileNameOut)
-            Process.Start(FileNameOut)
+            Process.Start("xdg-open", """" & FileNameOut & """")
         Catch ex As Exception
             tentativo += 1
             GoTo Riprova

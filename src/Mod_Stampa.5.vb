@@ -15,7 +15,7 @@ Partial Module Mod_Stampa
         doc.Info.Title = "Stampa situazione ordini servizi JALTAVEL"
         Dim page As PdfPage = doc.AddPage()
         Dim gfx As XGraphics = XGraphics.FromPdfPage(page)
-        Dim PdfPen = New XPen(Color.Black)
+        Dim PdfPen = New XPen(XColors.Black)
         page.Orientation = PageOrientation.Landscape
         page.Size = PageSize.A4
         Dim DallaRiga As Boolean = True
@@ -24,8 +24,8 @@ Partial Module Mod_Stampa
         Dim Scritto As Boolean
         Dim NumeroRiga As Integer = 0
         Dim Colore As SolidBrush = New SolidBrush(Color.FromArgb(240, 240, 245))
-        Dim PenRettangoli As New XPen(Color.Black, 0.5)
-        Dim PenGriglia As New XPen(Color.LightGray, 0.5)
+        Dim PenRettangoli As New XPen(XColors.Black, 0.5)
+        Dim PenGriglia As New XPen(XColors.LightGray, 0.5)
         Dim Somma(10) As Double
         Dim ImportoCr As Double
         Dim ImportoDb As Single
@@ -54,7 +54,7 @@ Partial Module Mod_Stampa
         Dim R As Integer
         Dim R1 As Integer
         Dim Numero As Integer
-        Dim PenLine As New XPen(Color.Black, 1)
+        Dim PenLine As New XPen(XColors.Black, 1)
         Dim PdfFont As New XFont("Calibri", 10, XFontStyle.Regular)
         Dim rowTestata As String
         Dim Y As Double = 20
@@ -170,7 +170,7 @@ Partial Module Mod_Stampa
             Try
                 Dim NomeDoc As String = "C:\windows\temp\Temp_" & Format((I), "000") & ".pdf"
                 doc.Save(NomeDoc)
-                Process.Start(NomeDoc)
+                Process.Start("xdg-open", """" & NomeDoc & """")
             Catch ex As Exception
                 I += 1
                 Continue Do

@@ -18,7 +18,7 @@ Partial Module Mod_Stampa
 
         Dim pdfPage As PdfSharp.Pdf.PdfPage = dd.AddPage
         Dim g As PdfSharp.Drawing.XGraphics = PdfSharp.Drawing.XGraphics.FromPdfPage(pdfPage)
-        Dim xpen As New PdfSharp.Drawing.XPen(PdfSharp.Drawing.XColor.FromArgb(System.Drawing.Color.Black))
+        Dim xpen As New PdfSharp.Drawing.XPen(PdfSharp.Drawing.XColor.FromArgb(System.Drawing.Color.Black.ToArgb()))
 
         pdfPage.Orientation = PageOrientation.Landscape
         pdfPage.Size = PageSize.A4
@@ -28,8 +28,8 @@ Partial Module Mod_Stampa
         Dim NumeroRecord As Integer = 0
 
         Dim b As New SolidBrush(Color.FromArgb(240, 240, 245))
-        Dim PN As New PdfSharp.Drawing.XPen(PdfSharp.Drawing.XColor.FromArgb(Color.Black), 0.5)
-        Dim PNL As New PdfSharp.Drawing.XPen(PdfSharp.Drawing.XColor.FromArgb(Color.LightGray), 0.5)
+        Dim PN As New PdfSharp.Drawing.XPen(PdfSharp.Drawing.XColor.FromArgb(Color.Black.ToArgb()), 0.5)
+        Dim PNL As New PdfSharp.Drawing.XPen(PdfSharp.Drawing.XColor.FromArgb(Color.LightGray.ToArgb()), 0.5)
 
         Dim TotAnalisi(10) As Double
 
@@ -459,7 +459,7 @@ Partial Module Mod_Stampa
             Try
                 Dim pdfPath As String = "C:\windows\temp\Temp_" & Format(Chiave, "000") & ".pdf"
                 dd.Save(pdfPath)
-                Process.Start(pdfPath)
+                Process.Start("xdg-open", """" & pdfPath & """")
                 Exit Do
             Catch ex As Exception
                 Chiave += 1

@@ -60,8 +60,8 @@ Partial Module Mod_Stampa
 
         Dim gfx As XGraphics = XGraphics.FromPdfPage(page)
 
-        Dim penNero As XPen = New XPen(Color.Black)
-        Dim penBlue As XPen = New XPen(Color.Blue)
+        Dim penNero As XPen = New XPen(XColors.Black)
+        Dim penBlue As XPen = New XPen(XColors.Blue)
 
         Dim BrushVerdeChiaro As New System.Drawing.SolidBrush(Color.FromArgb(240, 240, 245))
 

@@ -33,7 +33,7 @@ GeneraDocumento:
         pagina.Orientation = PdfSharp.PageOrientation.Portrait
         pagina.Size = PdfSharp.PageSize.A4
         Dim gfx As PdfSharp.Drawing.XGraphics = PdfSharp.Drawing.XGraphics.FromPdfPage(pagina)
-        Dim pen As New PdfSharp.Drawing.XPen(Color.Black)
+        Dim pen As New PdfSharp.Drawing.XPen(PdfSharp.Drawing.XColors.Black)
 
         rigaY = 20
         Contapagine = 0
@@ -178,7 +178,7 @@ GeneraDocumento:
         ' Empty text draws nothing, not even the frame.
         If Testo = "" Then Exit Sub
 
-        Dim pen As New PdfSharp.Drawing.XPen(Color.Black, SpessorePenna)
+        Dim pen As New PdfSharp.Drawing.XPen(PdfSharp.Drawing.XColors.Black, SpessorePenna)
         If Tratteggio = True Then
             pen.DashStyle = PdfSharp.Drawing.XDashStyle.Dot
         End If
@@ -232,7 +232,7 @@ GeneraDocumento:
         Dim y1 As Integer
         Dim sizee As PdfSharp.Drawing.XSize
 
-        Dim pen As New PdfSharp.Drawing.XPen(Color.Black)
+        Dim pen As New PdfSharp.Drawing.XPen(PdfSharp.Drawing.XColors.Black)
 
         ' Each LF separates a line, and empty lines are skipped without moving Y. A line narrower
         ' than L is drawn as it is, and a wider one is wrapped at spaces.

@@ -18,7 +18,7 @@ Partial Module Mod_Stampa
             Try
                 Dim xTemp As String = "C:\windows\temp\Temp_" & Format(xIndice, "000") & ".pdf"
                 document.Save(xTemp)
-                Process.Start(xTemp)
+                Process.Start("xdg-open", """" & xTemp & """")
                 UltimoPDF = xTemp
                 Exit Do
             Catch ex As Exception
@@ -47,7 +47,7 @@ Partial Module Mod_Stampa
                 Dim xTemp As String = "C:\windows\temp\Temp_" & Format(xIndice, "000") & ".pdf"
                 document.Save(xTemp)
                 If Visualizza = True Then
-                    Process.Start(xTemp)
+                    Process.Start("xdg-open", """" & xTemp & """")
                 End If
                 CreaFilePDF = xTemp
                 UltimoPDF = xTemp
@@ -72,7 +72,7 @@ Partial Module Mod_Stampa
 
         Dim MyPage As PdfSharp.Pdf.PdfPage = MyDoc.AddPage
         Dim XGFX As PdfSharp.Drawing.XGraphics = PdfSharp.Drawing.XGraphics.FromPdfPage(MyPage)
-        Dim XPen As PdfSharp.Drawing.XPen = New PdfSharp.Drawing.XPen(PdfSharp.Drawing.XColor.FromArgb(Color.Black))
+        Dim XPen As PdfSharp.Drawing.XPen = New PdfSharp.Drawing.XPen(PdfSharp.Drawing.XColor.FromArgb(Color.Black.ToArgb()))
 
         MyPage.Orientation = PdfSharp.PageOrientation.Portrait
         MyPage.Size = PdfSharp.PageSize.A4
@@ -344,7 +344,7 @@ Partial Module Mod_Stampa
 
         Dim MyPage As PdfSharp.Pdf.PdfPage = MyDoc.AddPage
         Dim XGFX As PdfSharp.Drawing.XGraphics = PdfSharp.Drawing.XGraphics.FromPdfPage(MyPage)
-        Dim XPen As PdfSharp.Drawing.XPen = New PdfSharp.Drawing.XPen(PdfSharp.Drawing.XColor.FromArgb(Color.Black))
+        Dim XPen As PdfSharp.Drawing.XPen = New PdfSharp.Drawing.XPen(PdfSharp.Drawing.XColor.FromArgb(Color.Black.ToArgb()))
 
         MyPage.Orientation = PdfSharp.PageOrientation.Portrait
         MyPage.Size = PdfSharp.PageSize.A4

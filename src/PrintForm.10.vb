@@ -100,6 +100,35 @@ Partial Public Class PrintForm
         ' World units follow the page settings above, so size 10 here means 0.1 inch.
         fontArg = New Font("Arial", 10, GraphicsUnit.World)
 
+        ' The grid of FrmCashFlow as it stands (the same source and column count as StampaFORECASH):
+        ' row 0 holds the column headings and is repeated on every page, then rowForPage rows a
+        ' page, label in the first 160 units and colonne columns right-aligned, bracketed
+        ' (negative) values in red.
+        _currentPage += 1
+        Dim tabella = FrmCashFlow.Grd1
+        Dim larghezza As Single = If(colonne < 14, 70, 75)
+        Dim primaRiga As Integer = (_currentPage - 1) * rowForPage + 1
+        Dim ultimaRiga As Integer = Math.Min(primaRiga + rowForPage - 1, tabella.RowCount - 1)
+        Dim cella As String
+        e.Graphics.DrawString("STATO AVANZAMENTO LAVORI", New Font("Arial", 18, FontStyle.Bold, GraphicsUnit.World), _defaultBrush, 50, 40)
+        e.Graphics.DrawString("Milano, " & Format(Now, "dd/MM/yyyy HH:mm:ss") & "   -   Pagina " & _currentPage, fontArg, Brushes.DarkBlue, 850, 50)
+        daty = 90
+        e.Graphics.FillRectangle(sg, 45, CSng(daty), 165 + colonne * larghezza, boxHeigth)
+        For riga = 0 To ultimaRiga
+            If riga = 0 Or riga >= primaRiga Then
+                e.Graphics.DrawString(tabella.Cell(riga, 0).Text, fontArg, _defaultBrush, 50, CSng(daty))
+                For col = 1 To colonne
+                    cella = tabella.Cell(riga, col).Text
+                    e.Graphics.DrawString(cella, fontArg, If(cella.Contains("("), _defaultBrushRed, _defaultBrush), 210 + col * larghezza - e.Graphics.MeasureString(cella, fontArg).Width, CSng(daty))
+                Next
+                DrawLine(e.Graphics, If(riga Mod 2 = 0, brdPen, brdPen2), 45, daty + boxHeigth, 210 + colonne * larghezza, daty + boxHeigth)
+                daty += boxHeigth
+            End If
+        Next
+        UltimaPagina = _currentPage
+        Label1.Text = "Pagina 1 di " & UltimaPagina
+        e.HasMorePages = ultimaRiga < tabella.RowCount - 1
+
     End Sub
 
 

@@ -121,7 +121,7 @@ Partial Public Class PrintForm
         ' The flag is cleared at the end of the block, so continuation pages start straight at the
         ' line list.
         If PrimaRigaOrdine = True Then
-            If IsDBNull(RS!Notes) = False Then RifFornitore = RS!Notes
+            If IsDBNull(RS!Notes.Value) = False Then RifFornitore = RS!Notes
             e.Graphics.DrawRectangle(Pens.Black, 50, O + 8, 760, 40)
             _Font = New Font("Arial", 14, FontStyle.Bold, GraphicsUnit.World)
             e.Graphics.DrawString("Commessa                " & RS!Job & "     " & RS!JobDescription, _Font, Brushes.Black, 60, O + 20)
@@ -303,7 +303,7 @@ Partial Public Class PrintForm
             _Font = New Font("Arial", 10, FontStyle.Bold, GraphicsUnit.World)
             StampaIntestazione(e, 50, 120, _Font, Brushes.DarkBlue, "C", "CondPagamento", O, True)
 
-            If IsDBNull(RS!PaymentDescription) = False Then
+            If IsDBNull(RS!PaymentDescription.Value) = False Then
                 e.Graphics.DrawString(RS!PaymentDescription, _Font, Brushes.Black, 190, O)
             Else
                 e.Graphics.DrawString("Non definito", _Font, Brushes.Black, 190, O)

@@ -1,4 +1,3 @@
-Imports System.String
 Imports System.Drawing
 Imports System.Drawing.Printing
 Imports System.IO

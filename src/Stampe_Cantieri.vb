@@ -120,7 +120,7 @@ Module Stampe_Cantieri
         End If
 
         'Stampe cornici
-        Dim Penna As New XPen(System.Drawing.Color.Gray, 0.5)
+        Dim Penna As New XPen(XColors.Gray, 0.5)
         Penna.DashStyle = XDashStyle.Dot
         If StampaCornice = True Then
             Dim Area As New System.Drawing.Rectangle
@@ -192,7 +192,7 @@ Module Stampe_Cantieri
         Document.Info.Title = "Riepilogo avanzamento lavori"
         Dim page1 As PdfPage = Document.AddPage
         Dim gfx As XGraphics = XGraphics.FromPdfPage(page1)
-        Dim Penna As XPen = New XPen(Color.Black)
+        Dim Penna As XPen = New XPen(XColors.Black)
         page1.Orientation = PageOrientation.Landscape
         page1.Size = PageSize.A3
         Dim Nuovo As Boolean = True
@@ -598,7 +598,7 @@ Ripeti:
             Dim nome As String = "C:\windows\temp\Temp_" & Format(m, "000") & ".pdf"
 
             Document.Save(nome)
-            Process.Start(nome)
+            Process.Start("xdg-open", """" & nome & """")
         Catch ex As Exception
             m += 1
             GoTo Ripeti
@@ -631,9 +631,9 @@ Ripeti:
         Dim XBrush As XBrush
         XBrush = XBrushes.LightGray
 
-        Dim PenaL As New XPen(System.Drawing.Color.LightGray, 1.0)
-        Dim PenaM As New XPen(System.Drawing.Color.Gray, 1.0)
-        Dim Penn As New XPen(System.Drawing.Color.Black, 0.25)
+        Dim PenaL As New XPen(XColors.LightGray, 1.0)
+        Dim PenaM As New XPen(XColors.Gray, 1.0)
+        Dim Penn As New XPen(XColors.Black, 0.25)
 
         Dim page1 As PdfPage = Document.AddPage
         page1.Orientation = PageOrientation.Landscape
@@ -647,8 +647,8 @@ Ripeti:
         Dim foreColor As Brush = Brushes.Black
         Dim SalComm As String = ""
         Dim P As String = ""
-        Dim Penn1 As New XPen(System.Drawing.Color.Gray, 0.5)
-        Dim Penn2 As New XPen(System.Drawing.Color.Black, 0.5)
+        Dim Penn1 As New XPen(XColors.Gray, 0.5)
+        Dim Penn2 As New XPen(XColors.Black, 0.5)
 
         Dim PosTrat As Integer = Frm_Operativo.ComboBox1.Text.IndexOf(" - ")
         Dim CommCMEgruppo As String = ""
@@ -1201,7 +1201,7 @@ Ripeti:
             Dim nome As String = "C:\windows\temp\Temp_" & Format(m, "000") & ".pdf"
 
             Document.Save(nome)
-            Process.Start(nome)
+            Process.Start("xdg-open", """" & nome & """")
         Catch ex As Exception
             m += 1
             GoTo Ripeti
@@ -1231,9 +1231,9 @@ Ripeti:
         Dim XBrush As XBrush
         XBrush = XBrushes.LightGray
 
-        Dim PenaL As New XPen(System.Drawing.Color.LightGray, 1.0)
-        Dim PenaM As New XPen(System.Drawing.Color.Gray, 1.0)
-        Dim Penn As New XPen(System.Drawing.Color.Black, 0.25)
+        Dim PenaL As New XPen(XColors.LightGray, 1.0)
+        Dim PenaM As New XPen(XColors.Gray, 1.0)
+        Dim Penn As New XPen(XColors.Black, 0.25)
 
         Dim page1 As PdfPage = Document.AddPage
         page1.Orientation = PageOrientation.Portrait
@@ -1247,8 +1247,8 @@ Ripeti:
         Dim foreColor As Brush = Brushes.Black
         Dim SalComm As String = ""
         Dim P As String = ""
-        Dim Penn1 As New XPen(System.Drawing.Color.Gray, 0.5)
-        Dim Penn2 As New XPen(System.Drawing.Color.Black, 0.5)
+        Dim Penn1 As New XPen(XColors.Gray, 0.5)
+        Dim Penn2 As New XPen(XColors.Black, 0.5)
 
         Dim PosTrat As Integer = Frm_Operativo.ComboBox1.Text.IndexOf(" - ")
         Dim TipoCommessa As String = ""
@@ -1646,7 +1646,7 @@ Ripeti1:
             Dim nome As String = "C:\windows\temp\Temp_" & Format(m, "000") & ".pdf"
 
             Document.Save(nome)
-            Process.Start(nome)
+            Process.Start("xdg-open", """" & nome & """")
         Catch ex As Exception
             m += 1
             GoTo Ripeti1

@@ -1,0 +1,7 @@
+Public Class Frm_EstraiArchiviazione
+
+    Private Sub CmdFine_Click(sender As Object, e As EventArgs) Handles CmdFine.Click
+        Me.Close()
+    End Sub
+
+End Class

@@ -1,0 +1,3 @@
+Public Class Frm_Progetti_SZ_New
+
+End Class
