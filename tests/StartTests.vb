@@ -44,8 +44,8 @@ Public Class StartTests
                        Assert.Equal("TUTENTE", NomeUtente)
                        Assert.Equal(1, TipoUtente)
                        Assert.True(Mdi.Enabled)
-                       Assert.Same(Mdi, Frm_Menu.MdiParent)
-                       Assert.True(Frm_Menu.Visible)
+                       Assert.Same(Mdi, Finestre.Frm_Menu.MdiParent)
+                       Assert.True(Finestre.Frm_Menu.Visible)
                        Assert.False(Mdi.MenuItem13.Available)
                        Assert.False(Mdi.MenuItem19.Available)
                        Assert.Equal(Versione, Mdi.StatusBar1.Panels.Item(1).Text)
@@ -61,8 +61,8 @@ Public Class StartTests
                    Utenti()
                    Dim Mdi = Avvia("SZ", "pw2")
                    Try
-                       Assert.Same(Mdi, Frm_Menu_SZ.MdiParent)
-                       Assert.True(Frm_Menu_SZ.Visible)
+                       Assert.Same(Mdi, Finestre.Frm_Menu_SZ.MdiParent)
+                       Assert.True(Finestre.Frm_Menu_SZ.Visible)
                    Finally
                        Mdi.Close()
                    End Try
@@ -78,7 +78,7 @@ Public Class StartTests
                        Assert.Equal(2, TipoUtente)
                        Assert.False(Mdi.ToolBar1.Buttons.Item(1).Visible)
                        Assert.False(Mdi.MenuItem50.Available)
-                       Assert.True(Frm_Menu.Visible)
+                       Assert.True(Finestre.Frm_Menu.Visible)
                    Finally
                        Mdi.Close()
                    End Try

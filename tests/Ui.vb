@@ -41,6 +41,13 @@ Module Ui
         If Errore IsNot Nothing Then Throw New Exception(Errore.Message, Errore)
     End Sub
 
+    ''' <summary>The program's default form instances (My.Forms) of the UI thread.</summary>
+    ReadOnly Property Finestre As WindowsApplication1.My.MyProject.MyForms
+        Get
+            Return WindowsApplication1.My.MyProject.Forms
+        End Get
+    End Property
+
     Private Pronto As Boolean
 
     ''' <summary>The INI beside the tests, and the program's connection, as FrmMDI's start sets them.</summary>
