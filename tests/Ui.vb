@@ -89,6 +89,15 @@ Module Ui
         T.Start()
     End Sub
 
+    ''' <summary>The text of the PDF the program wrote last (UltimoPDF, below the working folder).</summary>
+    Function TestoPdf(Optional ByVal percorso As String = Nothing) As String
+        Dim File As String = IO.Path.Combine(Environment.CurrentDirectory, If(percorso, UltimoPDF).Replace("\", "/"))
+        Dim P = Process.Start(New ProcessStartInfo("pdftotext", "-layout """ & File & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim Testo As String = P.StandardOutput.ReadToEnd()
+        P.WaitForExit()
+        Return Testo
+    End Function
+
     ''' <summary>Lets queued window messages run (what a user's waiting does).</summary>
     Sub Attendi(Optional ByVal ms As Integer = 300)
         Dim Fine = Now.AddMilliseconds(ms)

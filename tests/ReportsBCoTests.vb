@@ -1,0 +1,94 @@
+''' <summary>The reports window Frm_ReportsBCo and the PDF reports its buttons run (REP-01 … REP-28).</summary>
+Public Class ReportsBCoTests
+
+    ''' <summary>Companies R1/R2 on the ERP database DorbeVan_Net, their archives (budget 01/01/2019, forecast 30/06/2019) and the rate.</summary>
+    Private Shared Sub Dati()
+        Sql("Delete from AA_Aziende where Codice in ('R1', 'R2')",
+            "Insert into AA_Aziende (Codice, Descrizione, DatabaseName, RagSociale, SequenzaReport) Values ('R1', 'Rnove uno', 'DorbeVan_Net', 'R1 Costruzioni Spa', 1), ('R2', 'Rnove due', 'DorbeVan_Net', 'R2 Immobiliare Srl', 2)",
+            "Insert into AA_Parametri (Id, Valore) Select 16, '2.5' from DUAL where not exists (Select * from AA_Parametri where Id = 16)",
+            "Delete from BCO_ArchivioBudget where Azienda in ('R1', 'R2')",
+            "Delete from BCO_ArchivioBudgetDinamico where Azienda in ('R1', 'R2')",
+            "Delete from BCO_ZRiclassifica_PDC_DB where ID_Az in ('R1', 'R2')",
+            "Insert into BCO_ArchivioBudget (Azienda, Commessa, Pdc, DataArchiviazione, MeseComp, ImportoBudget) Values " &
+            "('R1', '', 'R9RICAVI0001', '2019-01-01', 2, 1000), ('R1', '', 'R9RICAVI0001', '2019-01-01', 5, 2000), ('R1', 'R9JOB1', 'R9COSTI00001', '2019-01-01', 4, -700)",
+            "Insert into BCO_ArchivioBudgetDinamico (Azienda, Commessa, Pdc, Descri, DataArchiviazione, AnnoComp, MeseComp, ImportoBudget) Values " &
+            "('R1', '', 'R9RICAVI0001', 'Ricavi vendite R9', '2019-06-30', 2019, 2, 1300), ('R1', '', 'R9RICAVI0001', 'Ricavi vendite R9', '2019-06-30', 2019, 5, 2100), ('R1', 'R9JOB1', 'R9COSTI00001', 'Costi cantiere R9', '2019-06-30', 2019, 4, -900)",
+            "Insert into BCO_ZRiclassifica_PDC_DB (ID_Az, Conto, Descri, Riclassifica, RiclAgg, Riclassifica_GS_C) Values " &
+            "('R1', 'R9RICAVI0001', 'Ricavi vendite R9', 'A1', 'RICAVI', 'RICAVI'), ('R1', 'R9COSTI00001', 'Costi cantiere R9', 'B7', 'COSTI', 'COSTI')")
+        If NomeUtente Is Nothing Then NomeUtente = "h9a"
+    End Sub
+
+    ''' <summary>The window as Frm_BCo's Reports › BCo opens it: the default instance, company R1 chosen.</summary>
+    Private Shared Function Apri(Optional ByVal azienda As String = "R1 - Rnove uno") As Frm_ReportsBCo
+        Dim F = Finestre.Frm_ReportsBCo
+        F.Show()
+        Attendi(100)
+        If azienda <> "" Then F.ComboBox1.Text = azienda
+        F.ComboDataTrim.Text = "30/06/2019"
+        Return F
+    End Function
+
+    ''' <summary>The queries of AA_Queries 8 (Forecast YTD), 9 (Bilancio CEE) and 10 (Analisi dati direzionale).</summary>
+    Private Shared Sub Query()
+        Dim Q8 = "Select Pdc as Conto, DescriLivo, Descri," & vbCrLf &
+            vbTab & "Sum(Case when MeseComp <= 3 then Bdg else 0 End) as B1, Sum(Case when MeseComp <= 6 then Bdg else 0 End) as B2, Sum(Case when MeseComp <= 9 then Bdg else 0 End) as B3, Sum(Bdg) as B4," & vbCrLf &
+            vbTab & "Sum(Case when MeseComp <= 3 then Act else 0 End) as A1, Sum(Case when MeseComp <= 6 then Act else 0 End) as A2, Sum(Case when MeseComp <= 9 then Act else 0 End) as A3, Sum(Act) as A4" & vbCrLf &
+            "from (Select A.Pdc, B.RiclAgg as DescriLivo, B.Descri, A.MeseComp, A.ImportoBudget as Bdg, 0 as Act from BCO_ArchivioBudget as A Left Join BCO_ZRiclassifica_PDC_DB as B on A.Azienda = B.ID_Az and A.Pdc = B.Conto where A.Azienda = 'AB' and Year(A.DataArchiviazione) = 1023" & vbCrLf &
+            "Union All Select A.Pdc, B.RiclAgg, B.Descri, A.MeseComp, 0, A.ImportoBudget from BCO_ArchivioBudgetDinamico as A Left Join BCO_ZRiclassifica_PDC_DB as B on A.Azienda = B.ID_Az and A.Pdc = B.Conto where A.Azienda = 'AB' and CONVERT(VARCHAR, A.DataArchiviazione, 103) = '28/04/2023') as Tbl" & vbCrLf &
+            "Group By Pdc, DescriLivo, Descri Order By DescriLivo Desc, Pdc"
+        Dim Q9 = "Select B.Riclassifica, B.RiclAgg as DescriLiv, A.Pdc as Cod, B.Descri as Descri_1, Sum(A.ImportoBudget) as Importo" & vbCrLf &
+            "from BCO_ArchivioBudgetDinamico as A Left Join BCO_ZRiclassifica_PDC_DB as B on A.Azienda = B.ID_Az and A.Pdc = B.Conto" & vbCrLf &
+            "where A.Azienda = 'AB' and CONVERT(VARCHAR, A.DataArchiviazione, 103) = '28/04/2023' Group By B.Riclassifica, B.RiclAgg, A.Pdc, B.Descri Order By B.Riclassifica, A.Pdc"
+        Dim Q10 = "Select A.Pdc, A.Commessa, Sum(A.ImportoBudget) as Importo from BCO_ArchivioBudgetDinamico as A" & vbCrLf &
+            "where A.Azienda = 'AB' and CONVERT(VARCHAR, A.DataArchiviazione, 103) = '28/04/2023' and A.AnnoComp = 1023 and A.MeseComp >= XX1 and A.MeseComp <= XX12 Group By A.Pdc, A.Commessa Order By A.Pdc"
+        Sql("Delete from AA_Queries where Id in (8, 9, 10)")
+        Dim C As New ADODB.Command
+        C.ActiveConnection = Db
+        C.CommandText = "Insert into AA_Queries (Id, Query) Values (8, ?), (9, ?), (10, ?)"
+        For Each q In {Q8, Q9, Q10}
+            C.Parameters.Append(C.CreateParameter("Q", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 4000, q))
+        Next
+        C.Execute()
+    End Sub
+
+    <Fact>
+    Public Sub LoadFillsCompaniesYearsMonthsAndArchiveDates()
+        Esegui(Sub()
+                   Dati()
+                   Dim F = Apri("")
+                   Try
+                       Assert.Contains("R1 - Rnove uno", F.ComboBox1.Items.Cast(Of Object).Select(Function(o) o.ToString()))
+                       Assert.Equal(CStr(Year(Now)), F.ComboAnnoBudget.Text)
+                       Assert.Equal("1", F.ComboBoxMeseInizio.Text)
+                       Assert.Equal("12", F.ComboBoxMeseFine.Text)
+                       Dim Date1 = F.ComboData1.Items.Cast(Of Object).Select(Function(o) o.ToString()).ToList()
+                       Assert.Single(Date1.Where(Function(d) d = "30/06/2019"))
+                       Assert.Contains("01/01/2019", Date1)
+                       Assert.Equal("2,500", F.TextBox2.Text.Replace(".", ","))
+                   Finally
+                       F.Close()
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ForecastYtdPrintsQuarterlyBudgetAndActual()
+        Esegui(Sub()
+                   Dati()
+                   Query()
+                   Dim F = Apri()
+                   Try
+                       F.Button1.PerformClick()
+                       Dim T = TestoPdf()
+                       Assert.Contains("FORECAST YEAR TO DATE", T)
+                       Assert.Contains("R1 Costruzioni Spa", T)
+                       Assert.Contains("Ricavi vendite R9", T)
+                       Assert.Contains("3.000", T)
+                       Assert.Contains("3.400", T)
+                   Finally
+                       F.Close()
+                   End Try
+               End Sub)
+    End Sub
+
+End Class
