@@ -16,4 +16,9 @@ Public Class FrmCashFlow
         rs.Close()
     End Sub
 
+    Private Sub FrmCashFlow_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
+        ' FrmMDI sets the flag before Show and allows one open window; closing clears it.
+        frm_CashFlow_attivo = False
+    End Sub
+
 End Class

@@ -137,7 +137,7 @@ Partial Public Class FrmMDI
             Loop
             RSElenco.Close()
 
-            strSQL = "Select Job, CostCenter, ISNULL(Sum(Amount),0) as Budget, Commessa, CentroDiCosto FROM Briririo_Net.dbo.MA_CostAccEntriesDetail as TblA Left Join "
+            strSQL = "Select Job, CostCenter, ISNULL(Sum(Amount),0) as Budget, Commessa, CentroDiCosto FROM DorbeVan_Net.dbo.MA_CostAccEntriesDetail as TblA Left Join "
             strSQL = strSQL & "(Select * from CC_BudgetStorico_IE) as TblB on TblA.Job = TblB.Commessa and TblA.CostCenter = TblB.CentroDiCosto where CodeType = 7995392 "
             strSQL = strSQL & "and Commessa Is Null Group By CostCenter, Job, Commessa, CentroDiCosto Order By Job, CostCenter"
             RSElenco.Open(strSQL, Db, 3, 1)
@@ -187,7 +187,7 @@ Partial Public Class FrmMDI
                 RS.MoveNext()
             Loop
             RS.Close()
-            strSQL = "Select * from Briririo_Net.dbo.MA_PurchaseOrdDetails as A Left Join Briririo_Net.dbo.MA_PurchaseOrd as B on A.PurchaseOrdId = B.PurchaseOrdId where B.CostCenter < '700' and B.CostCenter <> '' and B.Job = '' and Year(A.OrderDate) > 2020 " & _
+            strSQL = "Select * from Briririo_Net.dbo.MA_PurchaseOrdDetails as A Left Join Briririo_Net.dbo.MA_PurchaseOrd as B on A.PurchaseOrdId = B.PurchaseOrdId where B.Job <> 'GENER001' and B.Job <> '' and B.CostCenter = '' and Year(A.OrderDate) > 2020 " & _
                     "and (Left(OffSet,2) = 'CB' or OffSet = 'BD0602020010' or OffSet = 'AB0204010010' or OffSet = 'AB0201070010' or OffSet = 'AB0203010010' or OffSet = 'AB0204020010')"
             RS.Open(strSQL, Db, 3, 1)
             Do Until RS.EOF
@@ -195,7 +195,7 @@ Partial Public Class FrmMDI
                 RS.MoveNext()
             Loop
             RS.Close()
-            strSQL = "Select * from Briririo_Net.dbo.MA_PurchaseOrdDetails as A Left Join Briririo_Net.dbo.MA_PurchaseOrd as B on A.PurchaseOrdId = B.PurchaseOrdId where B.Job <> 'GENER001' and B.Job <> '' and B.CostCenter = '' and Year(A.OrderDate) > 2020 " & _
+            strSQL = "Select * from Briririo_Net.dbo.MA_PurchaseOrdDetails as A Left Join Briririo_Net.dbo.MA_PurchaseOrd as B on A.PurchaseOrdId = B.PurchaseOrdId where A.Job <> 'GENER001' and A.Job <> '' and A.CostCenter = '' and Year(A.OrderDate) > 2020 " & _
                     "and (Left(OffSet,2) = 'CB' or OffSet = 'BD0602020010' or OffSet = 'AB0204010010' or OffSet = 'AB0201070010' or OffSet = 'AB0203010010' or OffSet = 'AB0204020010')"
             RS.Open(strSQL, Db, 3, 1)
             Do Until RS.EOF
@@ -229,7 +229,7 @@ Partial Public Class FrmMDI
                 RS.MoveNext()
             Loop
             RS.Close()
-            strSQL = "Select * from Briririo_Net.dbo.MA_PurchaseDocDetail as A Left Join Briririo_Net.dbo.MA_PurchaseDoc as B on A.PurchaseDocId = B.PurchaseDocId where B.CostCenter < '700' and B.CostCenter <> '' and B.Job = '' and Year(A.DocumentDate) > 2020 " & _
+            strSQL = "Select * from Briririo_Net.dbo.MA_PurchaseDocDetail as A Left Join Briririo_Net.dbo.MA_PurchaseDoc as B on A.PurchaseDocId = B.PurchaseDocId where B.Job <> 'GENER001' and B.Job <> '' and B.CostCenter = '' and Year(A.DocumentDate) > 2020 " & _
                      "and (Left(OffSet,2) = 'CB' or OffSet = 'BD0602020010' or OffSet = 'AB0204010010' or OffSet = 'AB0201070010' or OffSet = 'AB0203010010' or OffSet = 'AB0204020010')"
             RS.Open(strSQL, Db, 3, 1)
             Do Until RS.EOF
@@ -237,7 +237,7 @@ Partial Public Class FrmMDI
                 RS.MoveNext()
             Loop
             RS.Close()
-            strSQL = "Select * from Briririo_Net.dbo.MA_PurchaseDocDetail as A Left Join Briririo_Net.dbo.MA_PurchaseDoc as B on A.PurchaseDocId = B.PurchaseDocId where B.Job <> 'GENER001' and B.Job <> '' and B.CostCenter = '' and Year(A.DocumentDate) > 2020 " & _
+            strSQL = "Select * from Briririo_Net.dbo.MA_PurchaseDocDetail as A Left Join Briririo_Net.dbo.MA_PurchaseDoc as B on A.PurchaseDocId = B.PurchaseDocId where A.Job <> 'GENER001' and A.Job <> '' and A.CostCenter = '' and Year(A.DocumentDate) > 2020 " & _
                     "and (Left(OffSet,2) = 'CB' or OffSet = 'BD0602020010' or OffSet = 'AB0204010010' or OffSet = 'AB0201070010' or OffSet = 'AB0203010010' or OffSet = 'AB0204020010')"
             RS.Open(strSQL, Db, 3, 1)
             Do Until RS.EOF

@@ -210,7 +210,7 @@ Partial Public Class FrmMDI
         ' and rebuilds it as yyyy-MM-dd from midnight.
         QryElenco = "Select XX_Partite.* from XX_Partite where TbModified >= CONVERT(DATETIME, '" & Mid(DataScelta, 7, 4) & "-" & Mid(DataScelta, 4, 2) & "-" & Mid(DataScelta, 1, 2) & " 00:00', 102) and Bloccata = 0"
         RSElenco.Open(QryElenco, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
-        riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "Righe incomplete partitari", 1000, 1000, False, Nothing, 0, False)
+        riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "Partite aperte dal " & DataScelta, 1000, 1000, False, Nothing, 0, False)
         Frmelenco.ShowDialog()
         RSElenco.Close()
     End Sub
@@ -351,7 +351,7 @@ Partial Public Class FrmMDI
             Qry = Qry & "DataProtocollo >= Convert(DateTime, '" & Format(DataStart, "MM-dd-yyyy") & " 00:00:00', 102) and DataProtocollo <= Convert(DateTime, '" & Format(DataEnd, "MM-dd-yyyy") & " 23:59:59', 102) "
             Qry = Qry & "order by Barcode"
             RSElenco.Open(Qry, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
-            riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "Righe incomplete partitari", 1000, 1000, False, Nothing, 0, False)
+            riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "Fatture senza riferimenti pagamento", 1000, 1000, False, Nothing, 0, False)
             Frmelenco.ShowDialog()
             RSElenco.Close()
 

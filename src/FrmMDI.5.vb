@@ -35,7 +35,7 @@ Partial Public Class FrmMDI
                 "Select  CustSupp from " & RsAz.Fields("DatabaseName").Value & ".dbo.MA_PyblsRcvbls where Year(DocumentDate) > 2021 and CustSuppType = 3211264 Group By CustSupp) as Partite " &
                 "Left Join " & RsAz.Fields("DatabaseName").Value & ".dbo.MA_CustSuppCustomerOptions as Categoria on Partite.CustSupp = Categoria.Customer " &
                 "left Join " & RsAz.Fields("DatabaseName").Value & ".dbo.MA_CustSupp as Anagr on Partite.CustSupp = Anagr.CustSupp and Anagr.CustSuppType = 3211264 " &
-                "where Categoria.CustSuppType is Null or Categoria.Category = ''" & vbCrLf &
+                "where (Categoria.CustSuppType is Null or Categoria.Category = '')" & vbCrLf &
                 "and Left(Partite.CustSupp, 2) not in ('FN','CE')" & vbCrLf & vbCrLf
 
             ' The supplier block mirrors the customer block with type 3211265, tag 'F', the
@@ -46,7 +46,7 @@ Partial Public Class FrmMDI
                     "Select  CustSupp from " & RsAz.Fields("DatabaseName").Value & ".dbo.MA_PyblsRcvbls where Year(DocumentDate) > 2021 and CustSuppType = 3211265 Group By CustSupp) as Partite " &
                     "Left Join " & RsAz.Fields("DatabaseName").Value & ".dbo.MA_CustSuppSupplierOptions as Categoria on Partite.CustSupp = Categoria.Supplier " &
                     "left Join " & RsAz.Fields("DatabaseName").Value & ".dbo.MA_CustSupp as Anagr on Partite.CustSupp = Anagr.CustSupp and Anagr.CustSuppType = 3211265 " &
-                    "where Categoria.CustSuppType is Null or Categoria.Category = '' " & vbCrLf &
+                    "where (Categoria.CustSuppType is Null or Categoria.Category = '') " & vbCrLf &
                     "and Left(Partite.CustSupp, 2) not in ('CZ','AF','CC','CN','OB','CE','FG','CD','ER')"
 
             RsAz.MoveNext()
@@ -108,7 +108,7 @@ Partial Public Class FrmMDI
 
         RsElenco.Open(Str, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
 
-        riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "CLI/FOR senza categoria", 1000, 1000, False, Nothing, 0, False)
+        riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "Clienti senza commessa", 1000, 1000, False, Nothing, 0, False)
 
         ' ShowDialog blocks, so RsElenco stays open until the list window closes.
         Frmelenco.ShowDialog()

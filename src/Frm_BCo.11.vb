@@ -17,6 +17,7 @@ Partial Public Class Frm_BCo
         Dim rs As ADODB.Recordset = New ADODB.Recordset
         Dim Anno As Integer = 2024
         Dim Primo As Boolean = True
+        Dim BC As Integer
 
         Cursor.Current = Cursors.WaitCursor
         SQLOpzionale = "Select * from AA_Parametri where Id = 19"

@@ -270,8 +270,6 @@ where EntryId = " & Id & " and C.Stato = 'OK'"
                 ListView5.Columns(7).Width = 70
                 ListView5.Columns(8).Width = 290
                 ListView5.Columns(9).Width = 10
-                ListView5.Columns(10).Width = 10
-                ListView5.Columns(11).Width = 10
 
                 ListView5.Columns(6).TextAlign = HorizontalAlignment.Right
                 ListView5.Columns(7).TextAlign = HorizontalAlignment.Right
@@ -357,7 +355,6 @@ where EntryId = " & Id & " and C.Stato = 'OK'"
             ListView4.Columns(8).Width = 290
             ListView4.Columns(9).Width = 10
             ListView4.Columns(10).Width = 10
-            ListView4.Columns(11).Width = 10
 
             ListView4.Columns(6).TextAlign = HorizontalAlignment.Right
             ListView4.Columns(7).TextAlign = HorizontalAlignment.Right

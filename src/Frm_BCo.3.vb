@@ -103,7 +103,7 @@ Partial Public Class Frm_BCo
         ModVariabili.RSElenco.Open(StringaSql, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
 
         While ModVariabili.RSElenco.EOF = False
-            Db.Execute("Insert INTO BCO_MovBudgetRDVociMovAnaRCompleto Values('" & Replace(ComboBox1.Text.Substring(0, 2), "'", "''") & "', " & ModVariabili.RSElenco.Fields("IdMovAna").Value & ", " & ModVariabili.RSElenco.Fields("Riga").Value & ", '" & Replace(ModVariabili.RSElenco.Fields("Stato").Value & "", "'", "''") & "', " & ModVariabili.RSElenco.Fields("IdMov").Value & ")")
+            Db.Execute("Insert INTO BCO_MovBudgetRDVociMovAnaRCompleto Values('" & Replace(ComboBox1.Text.Substring(0, 2), "'", "''") & "', " & ModVariabili.RSElenco.Fields("IdMovAna").Value & ", " & ModVariabili.RSElenco.Fields("Riga").Value & ", '" & Replace(ModVariabili.RSElenco.Fields("Stato").Value & "", "'", "''") & "', " & ModVariabili.RSElenco.Fields("IdMov").Value & ", " & CInt(ComboBox3.Text) & ")")
             ModVariabili.RSElenco.MoveNext()
         End While
         ModVariabili.RSElenco.Close()
@@ -129,7 +129,7 @@ Partial Public Class Frm_BCo
         Else
             StringaSql = StringaSql & "LEFT JOIN (Select Conto, Descri as Description from BCO_ZRiclassifica_PDC_DB where Id_AZ = '" & Replace(ComboBox1.Text.Substring(0, 2), "'", "''") & "') as TbPdC on TblB.Account = TbPdC.Conto "
         End If
-        StringaSql = StringaSql & "LEFT JOIN BCO_MovBudgetRDVociMovAnaRCompleto as TblC on TblA.EntryId = TblC.IdMovAna and TblA.Line = TblC.Riga and Anno = " & CInt(ComboBox3.Text)
+        StringaSql = StringaSql & "LEFT JOIN BCO_MovBudgetRDVociMovAnaRCompleto as TblC on TblA.EntryId = TblC.IdMovAna and TblA.Line = TblC.Riga and TblC.Azienda = '" & Replace(ComboBox1.Text.Substring(0, 2), "'", "''") & "' and Anno = " & CInt(ComboBox3.Text)
 
         ' IdMovAna is Null keeps only entries with no match in the snapshot table, so the list
         ' shows entries not yet linked to any budget line.

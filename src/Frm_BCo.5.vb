@@ -30,7 +30,7 @@ Partial Public Class Frm_BCo
         Dim rs As New ADODB.Recordset
 
         ' Doubling single quotes keeps the company code a single SQL string literal.
-        rs.Open("Select * from AA_Aziende where Codice = '" & Replace(ComboBox1.Text, "'", "''") & "'", Db, 3, 1)
+        rs.Open("Select * from AA_Aziende where Codice = '" & Replace(ComboBox1.Text.Substring(0, 2), "'", "''") & "'", Db, 3, 1)
         Database = rs.Fields("DatabaseName").Value
         Dim BordoColonnaC As Integer = rs.Fields("BC").Value
         rs.Close()
@@ -47,8 +47,8 @@ Partial Public Class Frm_BCo
             Qry = "Select A.Account as ContoMago, 
 Case when Len(CIExternalCode) <> 0 then (
 Case when Len(CIExternalCode) = 6 then 
- Concat (Left(CIExternalCode,2), '.', Right(Left(CIExternalCode,2),4), '.', Right(CIExternalCode,2)) else
- Concat (Left(CIExternalCode,2), '.', Right(Left(CIExternalCode,2),6), '.', Right(Left(CIExternalCode,2),4), '.', Right(CIExternalCode,2)) End) else '' End 
+ Concat (Left(CIExternalCode,2), '.', Right(Left(CIExternalCode,4),2), '.', Right(CIExternalCode,2)) else
+ Concat (Left(CIExternalCode,2), '.', Right(Left(CIExternalCode,4),2), '.', Right(Left(CIExternalCode,6),2), '.', Right(CIExternalCode,2)) End) else '' End 
 
 as ContoPROFIS, 
 
@@ -83,7 +83,7 @@ Cast(Sum(Case when DebitCreditSign = 4980737 and AC = 'A' then Amount else 0 End
 Cast(Sum(Case when DebitCreditSign = 4980736 and AC <> 'A'  then Amount else 0 End) as Decimal(15,2)) as Dare, 
 Cast(Sum(Case when DebitCreditSign = 4980737 and AC <> 'A'   then Amount else 0 End) as Decimal(15,2)) as Avere  
 
-from BC_MovimentiCoGe as A where Year(ValueDate) = " & anno & " and Month(ValueDate) <= " & mese & " and AC <> 'C' and Azienda = '" & Replace(ComboBox1.Text, "'", "''") & "' Group By A.Account) as A Left Join BC_PianoDeiConti as B on A.Account = B.Conto and B.Azienda = '" & Replace(ComboBox1.Text, "'", "''") & "'
+from BC_MovimentiCoGe as A where Year(ValueDate) = " & anno & " and Month(ValueDate) <= " & mese & " and AC <> 'C' and Azienda = '" & Replace(ComboBox1.Text.Substring(0, 2), "'", "''") & "' Group By A.Account) as A Left Join BC_PianoDeiConti as B on A.Account = B.Conto and B.Azienda = '" & Replace(ComboBox1.Text.Substring(0, 2), "'", "''") & "'
 Order By A.Account"
         End If
         ' The SQL literal relies on its line breaks to separate words, so they are turned into

@@ -404,7 +404,7 @@ FROM
         StrSql = StrSql & "LEFT JOIN " & nDataBase & ".dbo.MA_ChartOfAccounts AS TblD ON TblA.Pdc = TblD.Account "
 
         If BC = True Then
-            StrSql = StrSql & "LEFT JOIN (Select Conto as Account, Descri as Description from BCO_ZRiclassifica_PDC_DB where Id_AZ = '" & Azienda & "') as TbPdC on TblA.Pdc = TblD.account "
+            StrSql = StrSql & "LEFT JOIN (Select Conto as Account, Descri as Description from BCO_ZRiclassifica_PDC_DB where Id_AZ = '" & Azienda & "') as TbPdC on TblA.Pdc = TbPdC.account "
         End If
 
         StrSql = StrSql & "LEFT OUTER JOIN ( SELECT IdMov, SUM ( ImportoBudget ) AS ImportoBudget FROM BCO_MovBudgetRDVociTempi GROUP BY IdMov ) AS TblE ON TblB.IdMov = TblE.IdMov 

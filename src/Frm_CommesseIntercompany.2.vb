@@ -791,6 +791,7 @@ Partial Public Class Frm_CommesseIntercompany
 			SqlSub = Replace(SqlSub, vbCrLf, " ")
 			SqlSub = Replace(SqlSub, "ABIDO006", Ese)
 			SqlSub = Replace(SqlSub, "Briririo_Net", Rs.Fields("NomeDatabase").Value)
+			If Committente Then SqlSub = Replace(Replace(SqlSub, "1 - COSTRUZIONE", Rs.Fields("Azienda").Value & ""), "X - Progettazione", Rs.Fields("Azienda").Value & "")
 			SqlSub = Replace(SqlSub, "1 - COSTRUZIONE", Format(Rs.Fields("Sequenza").Value, "00") & " - " & Replace(Rs.Fields("DescrizioneAttività").Value & "", "'", "''"))
 			SqlSub = Replace(SqlSub, "X - Progettazione", Format(DimensioniCS, "00") & " - " & DimensioniAtt)
 			SqlSub = Replace(SqlSub, "XXX", Replace(Rs.Fields("Azienda").Value & "", "'", "''"))
@@ -801,7 +802,7 @@ Partial Public Class Frm_CommesseIntercompany
 
 			SqlSub = Replace(SqlSub, "'AB'", "'" & Replace(Az & "", "'", "''") & "'")
 
-			SqlSub = Replace(SqlSub, "700", "ZZZ")
+			SqlSub = Replace(SqlSub, "< '700'", "< 'ZZZ'")
 
 			If Az = "AB" Then SqlSub = Replace(SqlSub, "AC0105010010", "AC0205070010")
 
@@ -832,6 +833,11 @@ Partial Public Class Frm_CommesseIntercompany
 		QryElenco = SqlUni
 
 		TipoStampa = 5002
+		If Committente Then
+			QryElenco = Replace(QryElenco, "Select Attività,", "Select Attività as Azienda,", 1, 1)
+			Call Stampe_Cantieri.RiepilogoFinanziarioDiCommessa_Committente("")
+			Exit Sub
+		End If
 		Call Stampe_Cantieri.RiepilogoFinanziarioDiCommessa_Direzione_New("")
 	End Sub
 

@@ -71,12 +71,45 @@ Partial Public Class Frm_CommesseIntercompany
         RSElenco.Open(GruppoTotale, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
 
         Call riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "Elenco note spese", 1000, 1000, False, Nothing, 0, False)
+        Frm_Attesa.Close()
 
         ' ShowDialog blocks, so RSElenco stays open while the list is shown and is closed only
         ' after it is dismissed.
         Frmelenco.ShowDialog()
         RSElenco.Close()
 
+    End Sub
+
+    ''' <summary>
+    ''' Quadro committente: CmdStampa's blocks with each company's rows under the company's code
+    ''' (one row per Azienda instead of per Attività), printed by Stampe_Cantieri.
+    ''' </summary>
+    Private Committente As Boolean
+
+    Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button4.Click
+        Committente = True
+        Try
+            CmdStampa_Click(sender, e)
+        Finally
+            Committente = False
+        End Try
+    End Sub
+
+    ' The fields described by their Tag (Load), through the Text module as in the other forms.
+    Private Sub TextBox_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TextBox1.KeyPress, TextBox2.KeyPress, TextBox3.KeyPress
+        KeyP(sender, e)
+    End Sub
+
+    Private Sub TextBox_KeyUp(sender As Object, e As KeyEventArgs) Handles TextBox1.KeyUp, TextBox2.KeyUp, TextBox3.KeyUp
+        KeyU(sender, e, Nothing)
+    End Sub
+
+    Private Sub TextBox_GotFocus(sender As Object, e As EventArgs) Handles TextBox1.GotFocus, TextBox2.GotFocus, TextBox3.GotFocus, TextBox1.Click, TextBox2.Click, TextBox3.Click
+        GotF(sender, Nothing)
+    End Sub
+
+    Private Sub TextBox_Leave(sender As Object, e As EventArgs) Handles TextBox1.Leave, TextBox2.Leave, TextBox3.Leave
+        LostF(sender, Val(sender.Tag), Nothing, Val(Split(sender.Tag, ",")(2)))
     End Sub
 
 End Class

@@ -12,7 +12,9 @@ Public Class Frm_ControlloScadenze_US
         Dim Lock As Boolean = False
         Dim StrOggetto As String = ""
         Dim objMsg1 As New Net.Mail.MailMessage
-        Dim objSmtp As New System.Net.Mail.SmtpClient("smtp.office365.com")
+        ' The mail server of this machine (WA1_SMTP_HOST, WA1_SMTP_PORT; default 127.0.0.1:25), reached
+        ' without TLS, as the Chilkat stand-in reaches it.
+        Dim objSmtp As New System.Net.Mail.SmtpClient(If(Environment.GetEnvironmentVariable("WA1_SMTP_HOST"), "127.0.0.1"), CInt(If(Environment.GetEnvironmentVariable("WA1_SMTP_PORT"), "25")))
         ' All writes, including the Avviso flags and the last-run date, are committed together at
         ' the end.
         Db.BeginTrans()
@@ -111,9 +113,7 @@ Public Class Frm_ControlloScadenze_US
                 If Rs_ControlloScadenze.Fields("UfficioCompetente").Value <> Ufficio And Primo = False Then
                     Rs_mail.Open("Select Mail FROM AA_Uffici WHERE Ufficio = '" & Replace(Ufficio, "'", "''") & "'", Db, 3, 1)
                     objSmtp.Credentials = New System.Net.NetworkCredential("noreplay@avvisi-scadenze.example", "<SMTP_PASSWORD>")
-                    objSmtp.Port = 25
                     objSmtp.EnableSsl = False
-                    objSmtp.Host = "172.28.1.108"
                     objSmtp.UseDefaultCredentials = False
                     Dim ObjNetMail As New System.Net.Mail.MailMessage
                     ObjNetMail.From = New System.Net.Mail.MailAddress("noreplay@avvisi-scadenze.example")
@@ -138,9 +138,7 @@ Public Class Frm_ControlloScadenze_US
                     objMsg1.Subject = "Avviso contratti scaduti o in scadenza"
                     objMsg1.Body = StrMailOrdine
                     'Configurazione server di invio
-                    objSmtp.Port = 587
                     objSmtp.Credentials = New System.Net.NetworkCredential("noreply@notifiche-contratti.example", "<SMTP_PASSWORD>")
-                    objSmtp.EnableSsl = True
                     objSmtp.Send(objMsg1)
                     Rs_mail.Close()
                     ' The buffer is emptied so the next office starts with its own rows.
@@ -192,9 +190,7 @@ Public Class Frm_ControlloScadenze_US
                 objMsg1.Subject = "Avviso contratti scaduti o in scadenza"
                 objMsg1.Body = StrMailOrdine
                 'Configurazione server di invio
-                objSmtp.Port = 587
                 objSmtp.Credentials = New System.Net.NetworkCredential("noreply@notifiche-contratti.example", "<SMTP_PASSWORD>")
-                objSmtp.EnableSsl = True
                 objSmtp.Send(objMsg1)
                 Rs_mail.Close()
             End If

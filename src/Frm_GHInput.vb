@@ -104,7 +104,7 @@ Public Class Frm_GHInput
 
    End Sub
 
-   Private Sub ComboBox2_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBox2.SelectedIndexChanged
+   Private Sub ComboBox2_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBox2.SelectedIndexChanged, ComboBox3.SelectedIndexChanged
       VisualizzaDati()
    End Sub
 
@@ -155,7 +155,7 @@ Public Class Frm_GHInput
       Loop
       RS.Close()
       Grd1.Focus()
-      Grd1.Cell(1, 5).SetFocus()
+      Grd1.Cell(1, 2).SetFocus()
    End Sub
 
    Private Sub CmdRegistra_Click(sender As Object, e As EventArgs) Handles CmdRegistra.Click

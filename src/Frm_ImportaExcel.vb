@@ -47,7 +47,7 @@ Public Class Frm_ImportaExcel
                 ' Excel is closed and released before leaving, so no instance stays running.
                 App_Excel.Workbooks.Close()
                 App_Excel.Quit()
-                Marshal.ReleaseComObject(App_Excel)
+                ReleaseObject(App_Excel)
                 Exit Sub
             End If
         End If
@@ -119,7 +119,7 @@ Public Class Frm_ImportaExcel
 
         App_Excel.Workbooks.Close()
         App_Excel.Quit()
-        Marshal.ReleaseComObject(App_Excel)
+        ReleaseObject(App_Excel)
         Application.DoEvents()
 
         ' c stays 0 only when the import prompt is declined, because every confirmed run scans at
@@ -179,7 +179,7 @@ Public Class Frm_ImportaExcel
 
         ExcelObj.Workbooks.Close()
         ExcelObj.Quit()
-        Marshal.ReleaseComObject(ExcelObj)
+        ReleaseObject(ExcelObj)
 
     End Sub
 

@@ -339,6 +339,7 @@ Partial Public Class Frm_Operativo
         ' A job whose group code equals its own code is treated as ungrouped, so only the
         ' single-job report prints.
         If Gruppo = Commessa Then
+            Gruppo = ""
             Exit Sub
         End If
 

@@ -86,8 +86,8 @@ Partial Public Class Frm_Operativo
     Private Sub Button25_Click(sender As System.Object, e As System.EventArgs) Handles Button25.Click
         Do
 
-            ' MA_PurchaseDoc is always read from Briririo_Net. The joined tables use NDataBase,
-            ' which keeps whatever value the last Button24 click set.
+            ' Every table is read from NDataBase, which keeps whatever value the company choice or
+            ' the last Button24 click set.
             Dim Qry As String = "SELECT
 CASE
 		
@@ -106,7 +106,7 @@ CASE
 		TblA.PymtSchedId,
 	  Sum(TblD.TaxableAmount) as Importo_Documento	
 	FROM
-		Briririo_Net.dbo.MA_PurchaseDoc AS TblA
+		" & NDataBase & ".dbo.MA_PurchaseDoc AS TblA
 		LEFT JOIN " & NDataBase & ".dbo.MA_PyblsRcvbls AS TblB ON TblA.PymtSchedId = TblB.PymtSchedId
 		LEFT JOIN " & NDataBase & ".dbo.MA_CustSupp AS TblC ON TblA.Supplier = TblC.CustSupp 
 		AND TblC.CustSuppType = 3211265

@@ -30,6 +30,8 @@ Partial Class Frm_Operativo
         Me.ComboBox4 = New System.Windows.Forms.ComboBox()
         Me.Label4 = New System.Windows.Forms.Label()
         Me.DataLimite = New System.Windows.Forms.DateTimePicker()
+        Me.Label6 = New System.Windows.Forms.Label()
+        Me.ComboBox2 = New System.Windows.Forms.ComboBox()
         Me.Label5 = New System.Windows.Forms.Label()
         Me.TextBox1 = New System.Windows.Forms.TextBox()
         Me.CheckBox3 = New System.Windows.Forms.CheckBox()
@@ -107,6 +109,21 @@ Partial Class Frm_Operativo
         Me.DataLimite.Name = "DataLimite"
         Me.DataLimite.Size = New System.Drawing.Size(160, 20)
         Me.DataLimite.TabIndex = 3
+        '
+        'Label6
+        '
+        Me.Label6.AutoSize = True
+        Me.Label6.Location = New System.Drawing.Point(300, 75)
+        Me.Label6.Name = "Label6"
+        Me.Label6.Text = "Centro di costo"
+        '
+        'ComboBox2
+        '
+        Me.ComboBox2.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.ComboBox2.Location = New System.Drawing.Point(390, 72)
+        Me.ComboBox2.Name = "ComboBox2"
+        Me.ComboBox2.Size = New System.Drawing.Size(130, 21)
+        Me.ComboBox2.TabIndex = 3
         '
         'Label5
         '
@@ -230,6 +247,8 @@ Partial Class Frm_Operativo
         Me.Controls.Add(Me.ComboBox4)
         Me.Controls.Add(Me.Label4)
         Me.Controls.Add(Me.DataLimite)
+        Me.Controls.Add(Me.Label6)
+        Me.Controls.Add(Me.ComboBox2)
         Me.Controls.Add(Me.Label5)
         Me.Controls.Add(Me.TextBox1)
         Me.Controls.Add(Me.CheckBox3)
@@ -255,6 +274,8 @@ Partial Class Frm_Operativo
     Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents Label4 As System.Windows.Forms.Label
     Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents ComboBox2 As System.Windows.Forms.ComboBox
     Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
     Friend WithEvents RadioButton1 As System.Windows.Forms.RadioButton

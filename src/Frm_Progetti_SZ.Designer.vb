@@ -74,6 +74,7 @@ Partial Class Frm_Progetti_SZ
         Me.Grd6 = New BaiqiSoft.GridControl.MstGrid()
         Me.Grd7 = New BaiqiSoft.GridControl.MstGrid()
         Me.Grd8 = New BaiqiSoft.GridControl.MstGrid()
+        Me.CmdStampaScheda = New System.Windows.Forms.Button()
         Me.SuspendLayout()
         '
         'PictureBox2
@@ -461,6 +462,15 @@ Partial Class Frm_Progetti_SZ
         Me.Grd8.Size = New System.Drawing.Size(460, 150)
         Me.Grd8.TabIndex = 51
         '
+        'CmdStampaScheda
+        '
+        Me.CmdStampaScheda.Location = New System.Drawing.Point(820, 246)
+        Me.CmdStampaScheda.Name = "CmdStampaScheda"
+        Me.CmdStampaScheda.Size = New System.Drawing.Size(120, 23)
+        Me.CmdStampaScheda.TabIndex = 60
+        Me.CmdStampaScheda.Text = "Stampa scheda"
+        Me.CmdStampaScheda.UseVisualStyleBackColor = True
+        '
         'Frm_Progetti_SZ
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
@@ -519,6 +529,7 @@ Partial Class Frm_Progetti_SZ
         Me.Controls.Add(Me.Grd6)
         Me.Controls.Add(Me.Grd7)
         Me.Controls.Add(Me.Grd8)
+        Me.Controls.Add(Me.CmdStampaScheda)
         Me.Name = "Frm_Progetti_SZ"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Progetti"
@@ -578,4 +589,5 @@ Partial Class Frm_Progetti_SZ
     Friend WithEvents Grd6 As BaiqiSoft.GridControl.MstGrid
     Friend WithEvents Grd7 As BaiqiSoft.GridControl.MstGrid
     Friend WithEvents Grd8 As BaiqiSoft.GridControl.MstGrid
+    Friend WithEvents CmdStampaScheda As System.Windows.Forms.Button
 End Class

@@ -26,6 +26,7 @@ Partial Class Frm_ReportGH
         Me.ComboBox1 = New System.Windows.Forms.ComboBox()
         Me.Label2 = New System.Windows.Forms.Label()
         Me.ComboBox2 = New System.Windows.Forms.ComboBox()
+        Me.CmdStampa = New System.Windows.Forms.Button()
         Me.SuspendLayout()
         '
         'Label1
@@ -58,6 +59,15 @@ Partial Class Frm_ReportGH
         Me.ComboBox2.Size = New System.Drawing.Size(80, 21)
         Me.ComboBox2.TabIndex = 3
         '
+        'CmdStampa
+        '
+        Me.CmdStampa.Location = New System.Drawing.Point(330, 40)
+        Me.CmdStampa.Name = "CmdStampa"
+        Me.CmdStampa.Size = New System.Drawing.Size(100, 23)
+        Me.CmdStampa.TabIndex = 10
+        Me.CmdStampa.Text = "Stampa"
+        Me.CmdStampa.UseVisualStyleBackColor = True
+        '
         'Frm_ReportGH
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
@@ -67,6 +77,7 @@ Partial Class Frm_ReportGH
         Me.Controls.Add(Me.ComboBox1)
         Me.Controls.Add(Me.Label2)
         Me.Controls.Add(Me.ComboBox2)
+        Me.Controls.Add(Me.CmdStampa)
         Me.Name = "Frm_ReportGH"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Report GH"
@@ -78,4 +89,5 @@ Partial Class Frm_ReportGH
     Friend WithEvents ComboBox1 As System.Windows.Forms.ComboBox
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents ComboBox2 As System.Windows.Forms.ComboBox
+    Friend WithEvents CmdStampa As System.Windows.Forms.Button
 End Class

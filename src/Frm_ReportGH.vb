@@ -20,4 +20,10 @@ Public Class Frm_ReportGH
         ComboBox2.SelectedIndex = Year(Now) - 2010
     End Sub
 
+    Private Sub CmdStampa_Click(sender As Object, e As EventArgs) Handles CmdStampa.Click
+        ' The list reads the company (ComboBox1) and the year (ComboBox2) of this window and its rows
+        ' from QryElenco.
+        StampaOrdiniGHAD()
+    End Sub
+
 End Class

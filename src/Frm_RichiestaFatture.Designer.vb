@@ -24,6 +24,7 @@ Partial Class Frm_RichiestaFatture
     Private Sub InitializeComponent()
         Me.Label1 = New System.Windows.Forms.Label()
         Me.ComboBox1 = New System.Windows.Forms.ComboBox()
+        Me.CmdStampa = New System.Windows.Forms.Button()
         Me.SuspendLayout()
         '
         'Label1
@@ -41,13 +42,23 @@ Partial Class Frm_RichiestaFatture
         Me.ComboBox1.Size = New System.Drawing.Size(300, 21)
         Me.ComboBox1.TabIndex = 1
         '
+        'CmdStampa
+        '
+        Me.CmdStampa.Location = New System.Drawing.Point(330, 40)
+        Me.CmdStampa.Name = "CmdStampa"
+        Me.CmdStampa.Size = New System.Drawing.Size(100, 23)
+        Me.CmdStampa.TabIndex = 10
+        Me.CmdStampa.Text = "Stampa"
+        Me.CmdStampa.UseVisualStyleBackColor = True
+        '
         'Frm_RichiestaFatture
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(442, 45)
+        Me.ClientSize = New System.Drawing.Size(442, 73)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.ComboBox1)
+        Me.Controls.Add(Me.CmdStampa)
         Me.Name = "Frm_RichiestaFatture"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Richiesta emissione fatture"
@@ -57,4 +68,5 @@ Partial Class Frm_RichiestaFatture
     End Sub
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents ComboBox1 As System.Windows.Forms.ComboBox
+    Friend WithEvents CmdStampa As System.Windows.Forms.Button
 End Class

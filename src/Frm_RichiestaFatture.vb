@@ -15,4 +15,10 @@ Public Class Frm_RichiestaFatture
         rs.Close()
     End Sub
 
+    Private Sub CmdStampa_Click(sender As Object, e As EventArgs) Handles CmdStampa.Click
+        ' The letter is printed on the paper of the company in ComboBox1; the invoice data come from
+        ' QryElenco.
+        StampaRichiestaEmissioneFattura()
+    End Sub
+
 End Class

@@ -28,6 +28,7 @@ Partial Class Frm_SituazionePartite
         Me.DateTimePicker1 = New System.Windows.Forms.DateTimePicker()
         Me.Label3 = New System.Windows.Forms.Label()
         Me.DateTimePicker2 = New System.Windows.Forms.DateTimePicker()
+        Me.CmdStampa = New System.Windows.Forms.Button()
         Me.SuspendLayout()
         '
         'Label1
@@ -75,6 +76,15 @@ Partial Class Frm_SituazionePartite
         Me.DateTimePicker2.Size = New System.Drawing.Size(120, 21)
         Me.DateTimePicker2.TabIndex = 5
         '
+        'CmdStampa
+        '
+        Me.CmdStampa.Location = New System.Drawing.Point(330, 68)
+        Me.CmdStampa.Name = "CmdStampa"
+        Me.CmdStampa.Size = New System.Drawing.Size(100, 23)
+        Me.CmdStampa.TabIndex = 10
+        Me.CmdStampa.Text = "Stampa"
+        Me.CmdStampa.UseVisualStyleBackColor = True
+        '
         'Frm_SituazionePartite
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
@@ -86,6 +96,7 @@ Partial Class Frm_SituazionePartite
         Me.Controls.Add(Me.DateTimePicker1)
         Me.Controls.Add(Me.Label3)
         Me.Controls.Add(Me.DateTimePicker2)
+        Me.Controls.Add(Me.CmdStampa)
         Me.Name = "Frm_SituazionePartite"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Situazione partite"
@@ -99,4 +110,5 @@ Partial Class Frm_SituazionePartite
     Friend WithEvents DateTimePicker1 As System.Windows.Forms.DateTimePicker
     Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents DateTimePicker2 As System.Windows.Forms.DateTimePicker
+    Friend WithEvents CmdStampa As System.Windows.Forms.Button
 End Class

@@ -14,4 +14,10 @@ Public Class Frm_SituazionePartite
         rs.Close()
     End Sub
 
+    Private Sub CmdStampa_Click(sender As Object, e As EventArgs) Handles CmdStampa.Click
+        ' The list reads the company (ComboBox1) and the period (DateTimePicker1/2) of this window and
+        ' its rows from QryElenco.
+        ListaPartiteFornitori()
+    End Sub
+
 End Class

@@ -74,7 +74,7 @@ Partial Module Mod_Stampa
         Loop
         RSElenco.Close()
 
-        PrintForm.PictureBox6.Image = System.Drawing.Image.FromFile("C:\windows\temp\Lettera_" & Format(A, "000") & ".jpg")
+        PrintForm.PictureBox6.Image = System.Drawing.Image.FromStream(New IO.MemoryStream(IO.File.ReadAllBytes("C:\windows\temp\Lettera_" & Format(A, "000") & ".jpg")))
         Gfx.DrawImage(PrintForm.PictureBox6.Image, 0, 0, Pagina.Width, Pagina.Height)
         rst.Open(QryElenco, Db, 3, 1)
         Dim IntestazioneCentrale As String = "Direzione Amministrativa"
@@ -143,7 +143,7 @@ Partial Module Mod_Stampa
                 ' Same retry rule as the letterhead: a locked Firma_000.jpg moves the save to
                 ' Firma_001.jpg.
                 st.SaveToFile("C:\windows\temp\Firma_" & Format(A, "000") & ".jpg", 2)
-                PrintForm.PictureBox13.Image = System.Drawing.Image.FromFile("C:\windows\temp\Firma_" & Format(A, "000") & ".jpg")
+                PrintForm.PictureBox13.Image = System.Drawing.Image.FromStream(New IO.MemoryStream(IO.File.ReadAllBytes("C:\windows\temp\Firma_" & Format(A, "000") & ".jpg")))
                 ' Size comes from the PictureBox, not the image; a 200-pixel-wide box gives 60,
                 ' then 44.4 on the page.
                 Dim W As Integer = PrintForm.PictureBox13.Width * 0.3

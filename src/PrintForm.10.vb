@@ -105,6 +105,9 @@ Partial Public Class PrintForm
         ' page, label in the first 160 units and colonne columns right-aligned, bracketed
         ' (negative) values in red.
         _currentPage += 1
+        ' Rows are spaced by the measured text, from y 90 down to the bottom margin.
+        boxHeigth = e.Graphics.MeasureString("X", fontArg).Height + 3
+        rowForPage = CInt((e.MarginBounds.Bottom - 90) / boxHeigth) - 1
         Dim tabella = FrmCashFlow.Grd1
         Dim larghezza As Single = If(colonne < 14, 70, 75)
         Dim primaRiga As Integer = (_currentPage - 1) * rowForPage + 1

@@ -67,8 +67,7 @@ Partial Public Class PrintForm
         ' With print type 3003 the CINIS-ATF job is reported under CINIS-APP, both for the CME
         ' check and for every query below.
         If SuffissoTab = "CINIS-ATF" And TipoStampa = 3003 Then SuffissoTab = "CINIS-APP"
-        ' Cme is only ever set to True here, never back to False, so a True value left from before
-        ' keeps the CME layout and budget source.
+        Cme = False
         If NDataBase = "Briririo_Net" Then
             RsTMP.Open("Select Top 1 Commessa from CC_CME where Commessa = '" & Replace(SuffissoTab, "'", "''") & "'", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             If Not RsTMP.EOF Then Cme = True

@@ -123,8 +123,7 @@ Partial Public Class PrintForm
         Dim L As Integer = Frm_Operativo.ComboBox1.Text.IndexOf(" - ")
         Dim Commessax As String = Mid(Frm_Operativo.ComboBox1.Text, 1, L)
 
-        ' CME is only ever set to True here, never cleared. A True left from an earlier value
-        ' carries into the BUDGET/CME choices below.
+        CME = False
         If NDataBase = "Briririo_Net" Then
             RSAux.Open("Select Top 1 Commessa from CC_CME where Commessa = '" & Replace(Commessax, "'", "''") & "'", Db, 3, 1)
             If Not RSAux.EOF Then

@@ -336,9 +336,9 @@ Partial Public Class PrintForm
                 ' Pagato is printed with its sign flipped, and the same flipped value is added to
                 ' TotOrdine(16), so the column and its total agree.
                 Stampa(e, 16, 0, _Font, _defaultBrush, "D", Format(-Rs1.Fields("Pagato").Value, "#,##0;(#,##0)"), CurrentY, True, Nothing, False)
-                Stampa(e, 17, 0, _Font, _defaultBrush, "D", Format(RS.Fields("Autorizzazioni").Value - (Rs1.Fields("Pagato").Value), "#,##0;(#,##0)"), CurrentY, True, Nothing, False)
+                Stampa(e, 17, 0, _Font, _defaultBrush, "D", Format(RS.Fields("Autorizzazioni").Value + (Rs1.Fields("Pagato").Value), "#,##0;(#,##0)"), CurrentY, True, Nothing, False)
                 TotOrdine(16) += -Rs1.Fields("Pagato").Value
-                TotOrdine(17) += RS.Fields("Autorizzazioni").Value - (Rs1.Fields("Pagato").Value)
+                TotOrdine(17) += RS.Fields("Autorizzazioni").Value + (Rs1.Fields("Pagato").Value)
             Else
                 ' With no payment rows the paid column shows 0 and the whole authorised amount
                 ' counts as still to pay; TotOrdine(16) is left unchanged.

@@ -115,7 +115,7 @@ Partial Public Class PrintForm
         For c = 1 To NCol
             Stampa(e, c, 0, _Font, Brushes.DarkBlue, "C", RS.Fields(c - 1).Name, CurrentY, False, Nothing, False)
         Next
-        CurrentY += Corpo.GetHeight(e.Graphics) + 4
+        CurrentY += e.Graphics.MeasureString("X", Corpo).Height + 4
         e.Graphics.DrawLine(Pens.Black, 45, CInt(CurrentY), e.PageBounds.Width - 39, CInt(CurrentY))
         CurrentY += 4
 
@@ -131,7 +131,7 @@ Partial Public Class PrintForm
                 End If
             Next
             RS.MoveNext()
-            CurrentY += Corpo.GetHeight(e.Graphics) + 3
+            CurrentY += e.Graphics.MeasureString("X", Corpo).Height + 3
         Loop
 
         If RS.EOF Then
@@ -196,7 +196,7 @@ Partial Public Class PrintForm
                 TotOrdine(c) += Voci(c - 1)
             Next
             RS.MoveNext()
-            CurrentY += _Font.GetHeight(e.Graphics) + 4
+            CurrentY += e.Graphics.MeasureString("X", _Font).Height + 4
         Loop
 
         If RS.EOF OrElse TestoDi(RS("SupplierOrdine").Value) <> SupplierTesta Then
@@ -263,7 +263,7 @@ Partial Public Class PrintForm
             TotOrdine(11) += Netto
             TotOrdine(12) += ImportoDi(RS("TaxAmount").Value)
             RS.MoveNext()
-            CurrentY += _Font.GetHeight(e.Graphics) + 4
+            CurrentY += e.Graphics.MeasureString("X", _Font).Height + 4
             e.Graphics.DrawLine(Pens.LightGray, 45, CInt(CurrentY - 2), 1130, CInt(CurrentY - 2))
         Loop
 
@@ -310,7 +310,7 @@ Partial Public Class PrintForm
         CurrentY += 5
 
         Dim Normale As Font = New Font("Arial", 9, GraphicsUnit.World)
-        Dim Riga As Single = Normale.GetHeight(e.Graphics) + 4
+        Dim Riga As Single = e.Graphics.MeasureString("X", Normale).Height + 4
         Do While Not RS.EOF And CurrentY < Fondo - 90
             Dim CdC As String = TestoDi(RS("CostCenter").Value)
             If CdC <> OldCostCenter Then
@@ -388,7 +388,7 @@ Partial Public Class PrintForm
             TotFornitore(c) += TotOrdine(c)
             TotOrdine(c) = 0
         Next
-        CurrentY += _Font.GetHeight(e.Graphics) + 12
+        CurrentY += e.Graphics.MeasureString("X", _Font).Height + 12
     End Sub
 
     ''' <summary>
@@ -437,7 +437,7 @@ Partial Public Class PrintForm
             TotOrdine(6) += Contratto
             TotOrdine(7) += SAL
             RS.MoveNext()
-            CurrentY += _Font.GetHeight(e.Graphics) + 4
+            CurrentY += e.Graphics.MeasureString("X", _Font).Height + 4
             e.Graphics.DrawLine(Pens.LightGray, 45, CInt(CurrentY - 2), 1130, CInt(CurrentY - 2))
         Loop
 

@@ -687,6 +687,7 @@ Ripeti:
         LCol(24) = 0
 
         _Font = New XFont("Arial", 11)
+        CME = False
         If TipoStampa > 5000 Then
 
             gfx2.DrawImage(PrintForm.PictureBox8.Image, 35, 21, 105, 56)
@@ -1522,9 +1523,9 @@ Ripeti:
             Stampa(gfx2, 16, 0, _Font, brush, "D", Format(RS.Fields("Fatturato").Value + RS.Fields("ExtraFatturato").Value, "#,##0;(#,##0)"), CurrentY, True, , False, 30)
 
             Stampa(gfx2, 22, 0, _Font, brush, "D", Format(RS.Fields("Pagato").Value + RS.Fields("ExtraFatturato").Value, "#,##0;(#,##0)"), CurrentY, True, , False, 30)
-            Stampa(gfx2, 23, 0, _Font, brush, "D", Format(Ordinato - (RS.Fields("Pagato").Value + RS.Fields("ExtraFatturato").Value / 100), "#,##0;(#,##0)"), CurrentY, True, , False, 30)
-            TotOrdine(22) += RS.Fields("Pagato").Value + RS.Fields("ExtraFatturato").Value / 100
-            TotOrdine(23) += Ordinato - (RS.Fields("Pagato").Value + RS.Fields("ExtraFatturato").Value / 100)
+            Stampa(gfx2, 23, 0, _Font, brush, "D", Format(Ordinato - (RS.Fields("Pagato").Value + RS.Fields("ExtraFatturato").Value), "#,##0;(#,##0)"), CurrentY, True, , False, 30)
+            TotOrdine(22) += RS.Fields("Pagato").Value + RS.Fields("ExtraFatturato").Value
+            TotOrdine(23) += Ordinato - (RS.Fields("Pagato").Value + RS.Fields("ExtraFatturato").Value)
             TotOrdine(24) += RS.Fields("Fatturato").Value - RS.Fields("Pagato").Value - RS.Fields("DaPagare").Value
 
 

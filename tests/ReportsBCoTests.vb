@@ -16,6 +16,8 @@ Public Class ReportsBCoTests
             "Insert into BCO_ZRiclassifica_PDC_DB (ID_Az, Conto, Descri, Riclassifica, RiclAgg, Riclassifica_GS_C) Values " &
             "('R1', 'R9RICAVI0001', 'Ricavi vendite R9', 'A1', 'RICAVI', 'RICAVI'), ('R1', 'R9COSTI00001', 'Costi cantiere R9', 'B7', 'COSTI', 'COSTI')")
         If NomeUtente Is Nothing Then NomeUtente = "h9a"
+        ' CreaPDF retries until it can save: its folder (below the runner's working folder) must exist.
+        IO.Directory.CreateDirectory("C:\windows\temp")
     End Sub
 
     ''' <summary>The window as Frm_BCo's Reports › BCo opens it: the default instance, company R1 chosen.</summary>
@@ -64,7 +66,10 @@ Public Class ReportsBCoTests
                        Dim Date1 = F.ComboData1.Items.Cast(Of Object).Select(Function(o) o.ToString()).ToList()
                        Assert.Single(Date1.Where(Function(d) d = "30/06/2019"))
                        Assert.Contains("01/01/2019", Date1)
-                       Assert.Equal("2,500", F.TextBox2.Text.Replace(".", ","))
+                       Dim Rs As New ADODB.Recordset
+                       Rs.Open("Select Valore from AA_Parametri where Id = 16", Db, 3, 1)
+                       Assert.Equal(CDbl(Rs!Valore.Value).ToString("0.000"), F.TextBox2.Text)
+                       Rs.Close()
                    Finally
                        F.Close()
                    End Try

@@ -6,9 +6,9 @@ ROOT=$(cd "$(dirname "$0")/.." && pwd)
 dotnet build "$ROOT/tests/Tests.vbproj" -nologo -v q
 OUT="$ROOT/tests/bin/Debug/net48"
 RUNNER=$(ls -d "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net472 | head -1)
-# The program writes its PDFs to C:\windows\temp, which MONO_IOMAP puts below the working folder.
-WORK="$ROOT/tests/bin/work"
-mkdir -p "$WORK/C:/windows/temp"
-cd "$WORK"
+# The program writes its PDFs to C:\windows\temp, which MONO_IOMAP puts below the working folder
+# (xunit works in the folder of the tests).
+mkdir -p "$OUT/C:/windows/temp"
+cd "$OUT"
 export LANG=it_IT.UTF-8 LC_ALL=it_IT.UTF-8 MONO_IOMAP=all PATH="$ROOT/stubs/xdg-open:$PATH"
 mono "$RUNNER/xunit.console.exe" "$OUT/Tests.dll" -noshadow -parallel none "$@"

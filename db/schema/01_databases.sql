@@ -5,6 +5,10 @@
 CREATE DATABASE IF NOT EXISTS XX_ForeCash CHARACTER SET utf8mb4 COLLATE utf8mb4_general_ci;
 CREATE DATABASE IF NOT EXISTS Briririo_Net CHARACTER SET utf8mb4 COLLATE utf8mb4_general_ci;
 CREATE DATABASE IF NOT EXISTS DorbeVan_Net CHARACTER SET utf8mb4 COLLATE utf8mb4_general_ci;
+-- The other companies of "Report spese straordinarie" (Mod_Stampa.vb:395-404).
+CREATE DATABASE IF NOT EXISTS Dallarix_Net CHARACTER SET utf8mb4 COLLATE utf8mb4_general_ci;
+CREATE DATABASE IF NOT EXISTS NorneDex_Net CHARACTER SET utf8mb4 COLLATE utf8mb4_general_ci;
+CREATE DATABASE IF NOT EXISTS ZensaRo_Net CHARACTER SET utf8mb4 COLLATE utf8mb4_general_ci;
 
 -- The INI's User/PassWord. The server listens on 127.0.0.1 and on its socket (localhost).
 CREATE USER IF NOT EXISTS 'syvonor'@'127.0.0.1' IDENTIFIED BY 'syvonor';

@@ -243,15 +243,14 @@ CREATE TABLE IF NOT EXISTS BCO_MovBudgetRDVociMovAnaR (
   Stato VARCHAR(10)
 );
 
--- Positional: Frm_BCo.3.vb:106 (5 values). Anno is filtered on (Frm_BCo.3.vb:99, 132) but never
--- inserted: it is INVISIBLE so the 5-value insert fits, and stays NULL.
+-- Positional: Frm_BCo.3.vb:106 (6 values; the snapshot is kept per company and year, 3.vb:99, 132).
 CREATE TABLE IF NOT EXISTS BCO_MovBudgetRDVociMovAnaRCompleto (
   Azienda VARCHAR(20),
   IdMovAna INT,
   Riga INT,
   Stato VARCHAR(10),
   IdMov INT,
-  Anno INT INVISIBLE
+  Anno INT
 );
 
 CREATE TABLE IF NOT EXISTS BCO_MovBudgetRDVociSingole (

@@ -337,3 +337,11 @@ CREATE TABLE IF NOT EXISTS MA_SaleDoc LIKE Briririo_Net.MA_SaleDoc;
 CREATE TABLE IF NOT EXISTS MA_SaleDocDetail LIKE Briririo_Net.MA_SaleDocDetail;
 CREATE TABLE IF NOT EXISTS MA_SuppQuotas LIKE Briririo_Net.MA_SuppQuotas;
 CREATE TABLE IF NOT EXISTS MA_SuppQuotasDetail LIKE Briririo_Net.MA_SuppQuotasDetail;
+
+-- The companies that only "Report spese straordinarie" reads (Mod_Stampa.vb:395-404).
+USE Dallarix_Net;
+CREATE TABLE IF NOT EXISTS MA_PurchaseDocDetail LIKE Briririo_Net.MA_PurchaseDocDetail;
+USE NorneDex_Net;
+CREATE TABLE IF NOT EXISTS MA_PurchaseDocDetail LIKE Briririo_Net.MA_PurchaseDocDetail;
+USE ZensaRo_Net;
+CREATE TABLE IF NOT EXISTS MA_PurchaseDocDetail LIKE Briririo_Net.MA_PurchaseDocDetail;

@@ -20,6 +20,11 @@ Namespace ADODB
                                                                    End Function)
             T = Regex.Replace(T, "\[([^\]]+)\]", "`$1`")
             T = Regex.Replace(T, "\.dbo\.", ".", Opz)
+            ' A number glued to the keyword that follows it ("= 2024order by"): T-SQL splits them, MariaDB reads one name.
+            T = Regex.Replace(T, "(?<![\w.`@#$])(\d+)(?=(?:order|where|group|union|and|or|having|from)\b)", "$1 ", Opz)
+            ' "Select expr, * from t [alias]": MariaDB wants the star qualified after other items.
+            T = Regex.Replace(T, ",\s*\*(\s+from\s+)([\w.`]+)(\s+(?:as\s+)?(?!(?:where|inner|left|right|join|group|order|union|on|cross|full|having|limit)\b)(\w+))?",
+                              Function(m) ", " & If(m.Groups(4).Success, m.Groups(4).Value, m.Groups(2).Value) & ".*" & m.Groups(1).Value & m.Groups(2).Value & m.Groups(3).Value, Opz)
             ' OffSet, a column of the ERP tables, is a reserved word in MariaDB.
             T = Regex.Replace(T, "(?<![`\w])OffSet(?![`\w])", "`OffSet`", Opz)
             T = Regex.Replace(T, "\bISNULL\s*\(", "IFNULL(", Opz)

@@ -1,0 +1,53 @@
+Imports ADODB
+
+''' <summary>
+''' Menu items and toolbar buttons of the main window that the designer declares and no handler
+''' joined: each one opens the window or runs the routine of the program that its text names.
+''' </summary>
+Partial Public Class FrmMDI
+
+    ''' <summary>The toolbar buttons do what the menu item of the same action does (e.Button.Tag).</summary>
+    Private Sub ToolBar1_ButtonClick(sender As Object, e As ToolBarButtonClickEventArgs) Handles ToolBar1.ButtonClick
+        Select Case e.Button.Tag
+            Case "Cashflow"
+                ToolStripMenuItem4.PerformClick()
+            Case "AggiornaProgramma"
+                MenuItem53.PerformClick()
+            Case "Fine"
+                MenuItem4.PerformClick()
+        End Select
+    End Sub
+
+    ' File › Aggiornamento programma
+    Private Sub MenuItem53_Click(sender As Object, e As EventArgs) Handles MenuItem53.Click
+        ControllaAggSyvoNor()
+    End Sub
+
+    ' File › Fine
+    Private Sub MenuItem4_Click(sender As Object, e As EventArgs) Handles MenuItem4.Click
+        Me.Close()
+    End Sub
+
+    ' Interrogazioni › BCo storico (the same window as Frm_BCo's "BCo storico", Frm_BCo.8.vb)
+    Private Sub ToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem1.Click
+        Frm_BCoStorico.ShowDialog()
+    End Sub
+
+    Private Sub ReportSpeseStraordinarieToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ReportSpeseStraordinarieToolStripMenuItem.Click
+        StampaReportSpeseStraordinarie()
+    End Sub
+
+    ''' <summary>
+    ''' The report reads QryElenco (Commessa, Mese, ImportoBdg, ImportoAC, ImportoAP by Commessa,
+    ''' year 2023 replaced by the chosen one): its text is kept in AA_Queries, as the other report
+    ''' queries (Frm_ReportsBCo.2.vb), under Id 11.
+    ''' </summary>
+    Private Sub ReportSituazioneCommesseOperativeToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ReportSituazioneCommesseOperativeToolStripMenuItem.Click
+        Dim Rs As New Recordset
+        Rs.Open("Select * from AA_Queries where Id = 11", Db, 3, 1)
+        QryElenco = Replace(Replace(Rs!Query.Value, vbCrLf, " "), vbTab, " ")
+        Rs.Close()
+        StampaReportCommesseOperative()
+    End Sub
+
+End Class
