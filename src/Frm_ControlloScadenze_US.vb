@@ -212,6 +212,12 @@ Public Class Frm_ControlloScadenze_US
         Me.Close()
         Frm_ElaborazioneInCorso.Close()
     End Sub
+    ' Mono ignores the Close that Load calls while Show is still making the window visible (and
+    ' any later Close), so the window, whose work is done, is disposed when it is first shown.
+    Private Sub Frm_ControlloScadenze_US_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+        Me.Dispose()
+    End Sub
+
     ''' <summary>
     ''' This runs on LoadingThread. ShowDialog gives the progress form its own message loop while
     ''' Load keeps the UI thread busy.

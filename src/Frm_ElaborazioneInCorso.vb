@@ -21,6 +21,11 @@ Public Class Frm_ElaborazioneInCorso
             If Finestra.Filo.IsAlive Then Finestra.BeginInvoke(New MethodInvoker(AddressOf Finestra.Chiudi))
             Finestra.Filo.Join(2000)
             If Not Finestra.IsDisposed Then Finestra.Dispose()
+            ' Under Mono the modal loop disables every open window and, aborted with its thread,
+            ' never enables them again: they are given back to the user here.
+            For Each Altra As Form In Application.OpenForms
+                Altra.Enabled = True
+            Next
         End If
         MyBase.Close()
     End Sub

@@ -20,8 +20,9 @@ Partial Public Class Frm_Operativo
 
     ''' <summary>
     ''' The company picks the ERP database, as Button24 does, the suffix of its CC_ tables (CC, IE as
-    ''' in the schema; the queries read CC_Fatturato_Correzioni_ and CC_TAG_ with it), and the jobs ("Job - Description", the
-    ''' form the prints split at " - ") and cost centres (first item empty: all) read from it.
+    ''' in the schema; the queries read CC_Fatturato_Correzioni_ and CC_TAG_ with it), and the jobs
+    ''' ("Job - Description", the form the prints split at " - ") and cost centres (first item
+    ''' empty: all) read from it.
     ''' </summary>
     Private Sub RadioButton1_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton1.CheckedChanged
         NDataBase = If(RadioButton2.Checked, "DorbeVan_Net", "Briririo_Net")

@@ -3,8 +3,8 @@ Imports System.Runtime.InteropServices
 ''' <summary>
 ''' The printer's hard margins and page height, in hundredths of an inch, read from the device
 ''' context the print page event lends (Graphics.GetHdc). Where the device gives nothing (Mono has
-''' no GDI device context), the margins are 0 and the page height is the printable height of the
-''' default page settings.
+''' no GDI device context), the margins are 0 and the page height is the paper height of the page
+''' being printed.
 ''' </summary>
 Public Class MarginInfo
 
@@ -35,9 +35,17 @@ Public Class MarginInfo
             End If
         Catch ex As Exception When TypeOf ex Is DllNotFoundException Or TypeOf ex Is EntryPointNotFoundException
         End Try
+        ' Mono gives no printable area (0) and its hdc, cut to an Integer, cannot be read back: the
+        ' page is the one of the report being drawn (the document of the open PrintForm, the only
+        ' form that reads MarginInfo), else the default printer's, turned as it is turned.
         Left = 0
         Top = 0
-        PageH = New Printing.PageSettings().PrintableArea.Height
+        Dim Pagina As Printing.PageSettings = Nothing
+        For Each f In Application.OpenForms.OfType(Of PrintForm)()
+            If f.PrintPreviewControl1?.Document IsNot Nothing Then Pagina = f.PrintPreviewControl1.Document.DefaultPageSettings
+        Next
+        If Pagina Is Nothing Then Pagina = New Printing.PrinterSettings().DefaultPageSettings
+        PageH = If(Pagina.Landscape, Pagina.PaperSize.Width, Pagina.PaperSize.Height)
     End Sub
 
 End Class

@@ -251,7 +251,7 @@ Partial Module Mod_Stampa
 
                 ' The title uses 12-point Arial bold. The font is then reset to Calibri 10 for the
                 ' project line.
-                xFontS = New System.Drawing.Font("Arial", 12, FontStyle.Bold, GraphicsUnit.World)
+                xFontS = New XFont("Arial", 12, XFontStyle.Bold)
 
                 ScriviStringa(gfx, Page, Numero, xFontS, XBrushes.Blue, Colonne(5) - 10, Top, 280, "S", True, True)
                 Top = Top + 30

@@ -385,7 +385,7 @@ Partial Module Mod_Stampa
         y += 30
 
         Dim xTitolo As String = "ORDINARIO VS STRAORDINARIO – ANNO " & Anno
-        FontNormal = New Font("Arial", 12, FontStyle.Bold, GraphicsUnit.World)
+        FontNormal = New PdfSharp.Drawing.XFont("Arial", 12, PdfSharp.Drawing.XFontStyle.Bold)
         ScriviStringa(XGFX, MyPage, xTitolo, FontNormal, PdfSharp.Drawing.XBrushes.Blue, 50, y, 280, "S", True, True)
 
         FontNormal = New PdfSharp.Drawing.XFont("Calibri", 10, PdfSharp.Drawing.XFontStyle.Regular)

@@ -201,6 +201,7 @@ Partial Public Class PrintForm
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
 
         ' If no printer by this name is installed, Print raises InvalidPrinterException.
+        QuerySet()
         _PDoc.PrinterSettings.PrinterName = "Microsoft print to PDF"
         _PDoc.Print()
 

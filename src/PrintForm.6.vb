@@ -263,7 +263,7 @@ Inizio:
 
     Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button4.Click
         Dim pg As Int16
-        pg = Val(InputBox("Pagina da visualizzare:", , PrintPreviewControl1.StartPage))
+        pg = Val(InputBox("Pagina da visualizzare:", , PrintPreviewControl1.StartPage + 1))
         ' Empty or non-numeric input gives 0 and leaves the page unchanged. pg - 1 converts the
         ' one-based entry to StartPage.
         If Val(pg) <> 0 Then

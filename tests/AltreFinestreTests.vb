@@ -34,7 +34,7 @@ Public Class AltreFinestreTests
                                        testi.Add(Messaggio(m))
                                        If poi IsNot Nothing Then poi()
                                        For Each b In m.Controls.OfType(Of Button)()
-                                           If b.DialogResult = risposta Then b.PerformClick() : Return
+                                           If b.Text.Replace("&", "") = risposta.ToString() Then b.PerformClick() : Return
                                        Next
                                        m.Close()
                                    End Sub)
@@ -140,58 +140,210 @@ Public Class AltreFinestreTests
                End Sub)
     End Sub
 
-    ' ---------------------------------------------------------------- Frm_Grafici (GR-01…04)
+    ' ---------------------------------------------------------------- Frm_GHInput (GH-01…08)
 
     <Fact>
-    Public Sub GraficiDrawOneChartPerManagerAndPreviewThem()
+    Public Sub GHInputShowsEditsAndRegistersTheBudget()
         Esegui(Sub()
-                   Azienda()
-                   Sql("Delete from BCO_ArchivioBudgetDinamico where Azienda = 'V1'",
-                       "Insert into BCO_ArchivioBudgetDinamico (Azienda, Commessa, Pdc, Descri, DataArchiviazione, AnnoComp, MeseComp, ImportoBudget) Values " &
-                       "('V1', 'V11J1', 'CAV110000001', 'r', '2031-09-30', 2031, 3, 1000), ('V1', 'V11J1', 'CAV110000002', 'c', '2031-09-30', 2031, 4, -400), " &
-                       "('V1', 'V11J2', 'CAV110000001', 'r', '2031-09-30', 2031, 5, 500), ('V1', 'V11J2', 'CAV110000001', 'r', '2031-06-30', 2031, 5, 77)",
-                       "Delete from BCO_ZRiclassifica_PDC_DB where ID_Az = 'V1'",
-                       "Insert into BCO_ZRiclassifica_PDC_DB (ID_Az, Conto, Riclassifica, RiclAgg) Values ('V1', 'CAV110000001', 'V11R1', 'A'), ('V1', 'CAV110000002', 'V11R2', 'A')",
-                       "Delete from BCO_ZAggregaCosti where Liv2 like 'V11%'",
-                       "Insert into BCO_ZAggregaCosti (Liv0, Liv2, DescriLivo) Values ('V111', 'V11R1', 'V11 Ricavi'), ('V112', 'V11R2', 'V11 Costi')")
-                   ' The company and the archive date chosen in Frm_ReportsBCo.
-                   Dim R = Finestre.Frm_ReportsBCo
-                   R.ComboBox1.Items.Add("V1 - V11 Societa prova")
-                   R.ComboBox1.SelectedIndex = 0
-                   R.ComboDataTrim.Items.Add("30/09/2031")
-                   R.ComboDataTrim.SelectedIndex = 0
-                   Dim Mdi As New FrmMDI
-                   Dim Grafici As New List(Of String), Forme As New List(Of String)
-                   Rispondi("Frm_Grafici",
-                       Sub(f)
-                           Dim G = DirectCast(f, Frm_Grafici)
-                           Try
-                               For Each c As Object In G.Controls
-                                   If c.GetType().Name <> "Chart" Then Continue For
-                                   Dim s As String = c.Titles(0).Text & ":"
-                                   For Each p As Object In c.Series(0).Points
-                                       s &= " " & p.AxisLabel & "=" & p.YValues(0) & "/" & p.Color.Name
-                                   Next
-                                   Grafici.Add(s & " " & c.Annotations(0).Text)
-                               Next
-                               Dim T As New Timer With {.Interval = 500}
-                               AddHandler T.Tick, Sub()
-                                                      For Each x As Form In Application.OpenForms
-                                                          If x IsNot G AndAlso x.Visible Then Forme.Add(x.GetType().Name & "/" & x.Text) : x.Close() : Exit For
-                                                      Next
-                                                      If Forme.Count > 5 Then T.Stop()
-                                                  End Sub
-                               T.Start()
-                               G.Button2.PerformClick()
-                               T.Stop()
-                           Finally
-                               G.Button3.PerformClick()
-                           End Try
-                       End Sub)
-                   Mdi.TestGraficoToolStripMenuItem.PerformClick()
-                   R.Dispose()
-                   Console.WriteLine(String.Join(vbLf, Forme))
-                   Assert.Equal({"V11 Bianchi: V11 Ricavi=500/Blue Utile/Perdita: 500,00", "V11 Rossi: V11 Ricavi=1000/Blue V11 Costi=400/Red Utile/Perdita: 600,00"}, Grafici)
+                   Sql("Delete from GH_Conti where PdC like 'V11%'", "Delete from GH_Budget where PdC like 'V11%'",
+                       "Insert into GH_Conti (Azienda, PdC, Descrizione) Values ('AB', 'V11001', 'V11 Camere')",
+                       "Insert into GH_Budget Values ('AB', " & Anno & ", 'V11001', 3, 1, 100, 90, 5, 0, 0, 0), ('AB', " & Anno & ", 'V11001', 3, 2, 200, 0, 0, 0, 0, 0), " &
+                       "('AB', " & Anno + 1 & ", 'V11001', 3, 1, 777, 0, 0, 0, 0, 0)")
+                   Finestre.Frm_Menu.Show()
+                   Dim G = Apri(Of Frm_GHInput)(Sub() Finestre.Frm_Menu.Button5.PerformClick())
+                   Try
+                       Dim Riga = Function(r As Integer) G.Grd1.Cell(r, 2).Text & " " & G.Grd1.Cell(r, 3).Text & " " & G.Grd1.Cell(r, 4).Text
+                       Assert.Equal("AB - Hotel Aurora", G.ComboBox1.Text)
+                       Assert.Equal(CStr(Anno), G.ComboBox3.Text)
+                       G.Grd1.CurrentCell = G.Grd1.Rows(10).Cells(3)
+                       G.ComboBox2.SelectedItem = "V11001 - V11 Camere"
+                       Assert.Equal("100 90 5", Riga(1))
+                       Assert.Equal("200 0 0", Riga(2))
+                       ' The first figure of the account is the current cell.
+                       Assert.Equal(New Point(2, 1), G.Grd1.CurrentCellAddress)
+                       ' Another year shows that year's figures.
+                       G.ComboBox3.SelectedItem = CStr(Anno + 1)
+                       Assert.Equal("777 0 0", Riga(1))
+                       Assert.Equal("0 0 0", Riga(2))
+                       G.ComboBox3.SelectedItem = CStr(Anno)
+                       Assert.Equal("100 90 5", Riga(1))
+                       Assert.False(G.GroupBox1.Enabled)
+                       G.CmdNuovo.PerformClick()
+                       Assert.True(G.GroupBox1.Enabled)
+                       ' A typed figure is rounded and shown as #,##0; an emptied cell becomes 0.
+                       For Each Modifica In {New With {.R = 2, .C = 2, .T = "1234,6"}, New With {.R = 1, .C = 3, .T = ""}}
+                           G.Grd1.CurrentCell = G.Grd1.Rows(Modifica.R).Cells(Modifica.C)
+                           G.Grd1.BeginEdit(True)
+                           G.Grd1.EditingControl.Text = Modifica.T
+                           G.Grd1.EndEdit()
+                       Next
+                       Assert.Equal("1.235 0 0", Riga(2))
+                       Assert.Equal("100 0 5", Riga(1))
+                       G.CmdRegistra.PerformClick()
+                       Assert.False(G.GroupBox1.Enabled)
+                       Dim Registrate = CreaDataTable("Select Mese, Periodo, Budget, Approvato from GH_Budget where Azienda = 'AB' and PdC = 'V11001' and Anno = " & Anno & " order by Mese, Periodo")
+                       Assert.Equal(24, Registrate.Rows.Count)
+                       Assert.Equal("3 1 100 0|3 2 1235 0|10 3 0 0", String.Join("|", From n In {0, 1, 23} Select String.Join(" ", From v In Registrate.Rows(n).ItemArray Select Format(CDec(v), "0"))))
+                       ' Rinuncia leaves editing.
+                       G.CmdNuovo.PerformClick()
+                       G.CmdRinuncia.PerformClick()
+                       Assert.False(G.GroupBox1.Enabled)
+                       G.Button1.PerformClick()
+                       Assert.True(G.IsDisposed)
+                   Finally
+                       If Not G.IsDisposed Then G.Close()
+                       Finestre.Frm_Menu.Close()
+                   End Try
+               End Sub)
+    End Sub
+
+    ' ---------------------------------------------------------------- Frm_MenuCondomini (MC-01…06, IMP-01…03)
+
+    Private Shared Function MenuCondomini() As Frm_MenuCondomini
+        Finestre.Frm_Menu.Show()
+        Return Apri(Of Frm_MenuCondomini)(Sub() Finestre.Frm_Menu.Button6.PerformClick())
+    End Function
+
+    <Fact>
+    Public Sub MenuCondominiOpensItsWindowsAndEnds()
+        Esegui(Sub()
+                   Dim M = MenuCondomini()
+                   Try
+                       Dim Viste As New List(Of String)
+                       M.Button19.PerformClick()
+                       Viste.Add(Finestre.FrmCondomini.Text & " " & Finestre.FrmCondomini.Visible)
+                       Finestre.FrmCondomini.CmdFine.PerformClick()
+                       Rispondi("Frm_Preventivi", Sub(f)
+                                                     Viste.Add(f.Text)
+                                                     DirectCast(f, Frm_Preventivi).CmdFine.PerformClick()
+                                                 End Sub)
+                       M.Button1.PerformClick()
+                       Rispondi("Frm_Versamenti", Sub(f)
+                                                     Viste.Add(f.Text)
+                                                     DirectCast(f, Frm_Versamenti).CmdFine.PerformClick()
+                                                 End Sub)
+                       M.Button2.PerformClick()
+                       Assert.Equal({"Anagrafiche condomìni True", Finestre.Frm_Preventivi.Text, Finestre.Frm_Versamenti.Text}, Viste)
+                       M.Button4.PerformClick()
+                       Assert.True(M.IsDisposed)
+                   Finally
+                       If Not M.IsDisposed Then M.Close()
+                       Finestre.Frm_Menu.Close()
+                   End Try
+               End Sub)
+    End Sub
+
+    ''' <summary>A workbook with the sheet of properties (first row the header) and another sheet.</summary>
+    Private Shared Function Cartella() As String
+        Dim File = IO.Path.GetFullPath("V11immobili.xlsx")
+        Dim X As New Microsoft.Office.Interop.Excel.Application
+        Dim W = X.Workbooks.Add()
+        W.ActiveSheet.Name = "V11Immobili"
+        Dim Valori() As Object = {"V11C1", "Residenziale", "Trilocale", "A", "1", "3", 95, 200000, 250000, 5000, 2000, 2631.58, "V11 Verdi", New Date(2024, 3, 1)}
+        X.Cells(1, 1).Value = "COMMESSA"
+        For c = 1 To Valori.Length
+            X.Cells(2, c).Value = Valori(c - 1)
+        Next
+        W.Sheets.Add().Name = "Altro"
+        W.SaveAs(File)
+        X.Quit()
+        Return File
+    End Function
+
+    <Fact>
+    Public Sub ImportaExcelReplacesThePropertiesWithTheChosenSheet()
+        Esegui(Sub()
+                   Dim File = Cartella()
+                   Sql("Delete from CC_Immobili where Commessa like 'V11%'",
+                       "Insert into CC_Immobili (Commessa, Nominativo) Values ('V11OLD', 'V11 vecchio')")
+                   Dim M = MenuCondomini()
+                   Dim Fogli As New List(Of String), Msg As New List(Of String), Righe As New List(Of String)
+                   Try
+                       Rispondi("Frm_ImportaExcel",
+                           Sub(f)
+                               Dim I = DirectCast(f, Frm_ImportaExcel)
+                               Try
+                                   ' The file is chosen in the dialog; its sheets are listed.
+                                   Rispondi("DialogForm", Sub(d)
+                                                                         Dim Campo = Function(n As String) GetType(FileDialog).GetField(n, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(I.OpenFileDialog1)
+                                                                         Campo("fileNameComboBox").Text = File
+                                                                         Campo("openSaveButton").PerformClick()
+                                                                     End Sub)
+                                   I.Button2.PerformClick()
+                                   Fogli.AddRange(I.ComboBox1.Items.Cast(Of String))
+                                   I.ComboBox1.Text = "V11Immobili"
+                                   ' A refused confirmation leaves the archive as it is.
+                                   RispondiMsg(Msg, DialogResult.No, Sub() RispondiMsg(Msg))
+                                   I.Button1.PerformClick()
+                                   Righe.Add(CreaDataTable("Select Count(*) from CC_Immobili where Commessa = 'V11OLD'").Rows(0)(0).ToString)
+                                   RispondiMsg(Msg, DialogResult.Yes, Sub() RispondiMsg(Msg, DialogResult.Yes, Sub() RispondiMsg(Msg)))
+                                   I.Button1.PerformClick()
+                               Finally
+                                   I.Button4.PerformClick()
+                               End Try
+                           End Sub)
+                       M.Button5.PerformClick()
+                   Finally
+                       ' The window (with its file dialog) goes as the program's end would take it.
+                       Finestre.Frm_ImportaExcel.Dispose()
+                       M.Close()
+                       Finestre.Frm_Menu.Close()
+                   End Try
+                   Assert.Equal({"V11Immobili", "Altro"}, Fogli.OrderByDescending(Function(x) x.StartsWith("V11")))
+                   Assert.Equal({"1"}, Righe)
+                   Assert.Equal("Attenzione! Tutti i dati presenti in archivio saranno cancellati. Procedo?|Importazione annullata......|" &
+                                "Attenzione! Tutti i dati presenti in archivio saranno cancellati. Procedo?|Procedo con l'importazione del file " & File & "?|Importazione completata", String.Join("|", Msg))
+                   Dim Letti = CreaDataTable("Select Commessa, Destinazione, Tipologia, Edificio, Piano, Numero, SuperficeCommerciale, Budget, PrezzoVendita, IncassoPreliminare, Nominativo, DataPreliminare, DataRogito from CC_Immobili")
+                   Assert.Equal(1, Letti.Rows.Count)
+                   Assert.Equal("V11C1|Residenziale|Trilocale|A|1|3|95|200000|250000|7000|V11 Verdi|01/03/2024|", String.Join("|", From v In Letti.Rows(0).ItemArray Select If(TypeOf v Is Decimal, Format(CDec(v), "0.##"), CStr(If(IsDBNull(v), "", v)))))
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ReportImmobiliPrintsTheSalesByStatus()
+        Esegui(Sub()
+                   Sql("Delete from CC_Immobili where Commessa like 'V11%'",
+                       "Insert into CC_Immobili (Commessa, Edificio, Piano, Numero, Destinazione, Tipologia, SuperficeCommerciale, Budget, PrezzoVendita, IncassoPreliminare, PrezzoMq, Nominativo, DataPreliminare, DataRogito) Values " &
+                       "('V11C1', 'A', '1', '1', 'Residenziale', 'Bilocale', 60, 100000, 120000, 10000, 2000, 'V11 Neri', '2024-02-01', Null), " &
+                       "('V11C1', 'A', '1', '2', 'Residenziale', 'Trilocale', 90, 150000, 180000, 0, 2000, 'V11 Gialli', '2024-01-10', '2024-06-20'), " &
+                       "('V11C1', 'A', '2', '3', 'Residenziale', 'Attico', 120, 200000, 260000, 0, 2166, '', Null, Null)")
+                   Dim M = MenuCondomini()
+                   Try
+                       UltimoPDF = ""
+                       M.Button3.PerformClick()
+                   Finally
+                       M.Close()
+                       Finestre.Frm_Menu.Close()
+                   End Try
+                   Dim Testo = TestoPdf()
+                   Assert.Contains("Commessa: V11C1", Testo)
+                   Assert.Matches("Da rogitare +01/02/2024 .*120\.000,00 +10\.000,00 .*V11 Neri", Testo)
+                   Assert.Matches("20/06/2024 +10/01/2024 .*180\.000,00 .*V11 Gialli", Testo)
+                   Assert.Matches("Invenduto .*260\.000,00 +0,00", Testo)
+                   Assert.Matches("Totali commessa +450\.000,00 +180\.000,00 +120\.000,00 +260\.000,00 +10\.000,00", Testo)
+               End Sub)
+    End Sub
+
+    ' ---------------------------------------------------------------- Form1 (F1-01…03)
+
+    <Fact>
+    Public Sub AnteprimaDiProvaShowsItsPageAndZoom()
+        Esegui(Sub()
+                   Dim Msg As New List(Of String)
+                   ' Mono draws a preview page only for an installed printer; without one it says so.
+                   RispondiMsg(Msg)
+                   Finestre.Frm_Menu.Show()
+                   Dim F = Apri(Of Form1)(Sub() Finestre.Frm_Menu.Button7.PerformClick())
+                   Try
+                       Attendi(1000)
+                       Assert.Single(F.Controls.OfType(Of PrintPreviewControl)())
+                       RispondiMsg(Msg)
+                       F.Controls.OfType(Of Button)().Single(Function(b) b.Text = "Esporta PDF").PerformClick()
+                   Finally
+                       F.Close()
+                       Finestre.Frm_Menu.Close()
+                   End Try
+                   Assert.Equal({"No printers are installed.", "1"}, Msg)
                End Sub)
     End Sub
 

@@ -35,7 +35,7 @@ Public Class BcoTests
         Dim F = Finestre.Frm_BCo
         F.ComboBox3.SelectedItem = Anno.ToString
         For Each a As String In F.ComboBox1.Items
-            If a.StartsWith(azienda) Then F.ComboBox1.SelectedItem = a
+            If azienda <> "" AndAlso a.StartsWith(azienda) Then F.ComboBox1.SelectedItem = a
         Next
         If F.ListView1.Items.Count > 0 Then
             F.ListView1.Items(0).Selected = True

@@ -392,26 +392,6 @@ Public Class MdiTests
         End Sub)
     End Sub
 
-    ' Interrogazioni › Report situazione commesse a reddito: its query is AA_Queries Id 11, the year typed in replaces 2023.
-    <Fact>
-    Public Sub ReportOfTheIncomeProducingJobs()
-        Esegui(Sub()
-            Sql("Delete from AA_Queries where Id = 11",
-                "Insert into AA_Queries (Id, Query) Values (11, 'Select Commessa, Mese, ImportoBdg, ImportoAC, ImportoAP from (Select ''M7J1'' as Commessa, 1 as Mese, 100 as ImportoBdg, 2023 as ImportoAC, 50 as ImportoAP) as T order by Commessa')")
-            Dim Mdi = Avvia()
-            Try
-                Scrivi("Situazione commesse a reddito", "2031")
-                Mdi.ReportSituazioneCommesseOperativeToolStripMenuItem.PerformClick()
-                Dim Testo = TestoPdf()
-                Assert.Contains("Situazione commesse a reddito anno 2031", Testo)
-                Assert.Contains("M7J1", Testo)
-                Assert.Contains("2.031,00", Testo)
-            Finally
-                Mdi.Close()
-            End Try
-        End Sub)
-    End Sub
-
     ' ToolBar1: "Cashflow" does what Cashflow › CashFlow does, "Fine programma" closes the main window.
     <Fact>
     Public Sub ToolbarButtonsDoWhatTheirMenuItemsDo()

@@ -17,7 +17,7 @@ Public Class ReportsBCoTests
             "('R1', 'R9RICAVI0001', 'Ricavi vendite R9', 'A1', 'RICAVI', 'RICAVI'), ('R1', 'R9COSTI00001', 'Costi cantiere R9', 'B7', 'COSTI', 'COSTI')")
         If NomeUtente Is Nothing Then NomeUtente = "h9a"
         ' CreaPDF retries until it can save: its folder (below the runner's working folder) must exist.
-        IO.Directory.CreateDirectory("C:\windows\temp")
+        IO.Directory.CreateDirectory("C:/windows/temp")
     End Sub
 
     ''' <summary>The window as Frm_BCo's Reports › BCo opens it: the default instance, company R1 chosen.</summary>
@@ -90,6 +90,178 @@ Public Class ReportsBCoTests
                        Assert.Contains("Ricavi vendite R9", T)
                        Assert.Contains("3.000", T)
                        Assert.Contains("3.400", T)
+                   Finally
+                       F.Close()
+                   End Try
+               End Sub)
+    End Sub
+
+    ''' <summary>Answers the InputBoxes (under Mono a plain form captioned with the title) one after another.</summary>
+    Private Shared Sub Titoli(ByVal titolo As String, ByVal ParamArray testi() As String)
+        If testi.Length = 0 Then Return
+        Rispondi(titolo, Sub(f)
+                                  Dim Figli = Discendenti(f)
+                                  Figli.OfType(Of TextBox)().First().Text = testi(0)
+                                  Titoli(titolo, testi.Skip(1).ToArray())
+                                  Figli.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+                              End Sub)
+    End Sub
+
+    Private Shared Function Discendenti(ByVal c As Control) As List(Of Control)
+        Dim L As New List(Of Control)
+        For Each x As Control In c.Controls
+            L.Add(x)
+            L.AddRange(Discendenti(x))
+        Next
+        Return L
+    End Function
+
+    ''' <summary>Reads the rows of the list window (Frmelenco) the job opens, then closes it.</summary>
+    Private Shared Sub Elenco(ByVal righe As List(Of String))
+        Rispondi("Frmelenco", Sub(f)
+                                  For Each r As ListViewItem In DirectCast(f, Frmelenco).ListView1.Items
+                                      righe.Add(String.Join("|", r.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(x) x.Text)))
+                                  Next
+                                  f.Close()
+                              End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub BilancioCeePrintsTheLinesOfQuery9()
+        Esegui(Sub()
+                   Dati()
+                   Query()
+                   Dim F = Apri()
+                   Try
+                       F.Button5.PerformClick()
+                       Dim T = TestoPdf()
+                       Assert.Contains("FORECAST ECONOMICO CEE", T)
+                       Assert.Contains("Costi cantiere R9", T)
+                       Assert.Contains("3.400", T)
+                       Assert.Contains("(900)", T)
+                   Finally
+                       F.Close()
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AnalisiDatiListsQuery10AndExportRepeatsIt()
+        Esegui(Sub()
+                   Dati()
+                   Query()
+                   Dim F = Apri()
+                   Try
+                       F.ComboBoxMeseInizio.Text = "3"
+                       Dim Righe As New List(Of String)
+                       Elenco(Righe)
+                       F.Button16.PerformClick()
+                       Assert.Equal(2, Righe.Count)
+                       Assert.Contains(Righe, Function(r) r.EndsWith("|R9COSTI00001|R9JOB1|-900,0000"))
+                       Assert.Contains(Righe, Function(r) r.EndsWith("|R9RICAVI0001||2100,0000"))
+                       Dim Ancora As New List(Of String)
+                       Elenco(Ancora)
+                       F.Button14.PerformClick()
+                       Assert.Equal(Righe, Ancora)
+                   Finally
+                       F.Close()
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub NoCompanyChosenIsRefused()
+        Esegui(Sub()
+                   Dati()
+                   Dim F = Apri("")
+                   Try
+                       Dim Msg As String = Nothing
+                       Rispondi("MessageBoxForm", Sub(m)
+                                                      Msg = m.Text
+                                                      m.Close()
+                                                  End Sub)
+                       UltimoPDF = ""
+                       F.Button1.PerformClick()
+                       Assert.Equal("A T T E N Z I O N E !!!", Msg)
+                       Assert.Equal("", UltimoPDF)
+                   Finally
+                       F.Close()
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DirezionalePerCommessaComparesTwoSituations()
+        Esegui(Sub()
+                   Dati()
+                   Sql("Delete from BCO_ZAggregaCosti_Commesse where Liv0 = 'R9'",
+                       "Insert into BCO_ZAggregaCosti_Commesse (Ordine, Liv0, Liv1, Liv2, Descri, Scratch) Values (9001, 'R9', 'RICAVI', '', 'Ricavi R9 generali', 1), (9002, 'R9', 'COSTI', 'C', 'Costi R9 di commessa', 1)")
+                   Dim F = Apri()
+                   Try
+                       F.ComboData1.Text = "01/01/2019"
+                       F.ComboData2.Text = "30/06/2019"
+                       Titoli("Intestazione colonne", "Bdg R9", "Fcs R9")
+                       F.Button34.PerformClick()
+                       Dim T = TestoPdf()
+                       Assert.Contains("REPORT DIREZIONALE (per commesse)", T)
+                       Assert.Contains("Bdg R9", T)
+                       Assert.Contains("Ricavi R9 generali", T)
+                       Assert.Contains("3.000", T)
+                       Assert.Contains("3.400", T)
+                       Assert.Contains("(700)", T)
+                   Finally
+                       F.Close()
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub PosizioneFinanziariaNettaWithAndWithoutDetail()
+        Esegui(Sub()
+                   Dati()
+                   Giornale()
+                   Dim F = Apri()
+                   Try
+                       F.TextBox1.Text = "31/03/2019"
+                       F.Button17.PerformClick()
+                       Dim T = TestoPdf()
+                       Assert.Contains("POSIZIONE FINANZIARIA NETTA", T)
+                       Assert.Contains("R1 Costruzioni Spa", T)
+                       Assert.Contains("1.234", T)
+                       Assert.Contains("(3.766)", T)
+                       Assert.DoesNotContain("R9CASSA00001", T)
+                       F.Button18.PerformClick()
+                       Assert.Contains("R9CASSA00001", TestoPdf())
+                   Finally
+                       F.Close()
+                   End Try
+               End Sub)
+    End Sub
+
+    ''' <summary>Cash account R9CASSA00001 of R1 (line A of the net financial position): 5000 in 2018, 1234 and -800 in 2019.</summary>
+    Private Shared Sub Giornale()
+        Sql("Delete from DorbeVan_Net.MA_JournalEntriesGLDetail where Account like 'R9%'",
+            "Delete from BCO_ZRiclassifica_PDC_DB_StatoPatrimoniale where Id_Az = 'R1'",
+            "Insert into BCO_ZRiclassifica_PDC_DB_StatoPatrimoniale (Id_Az, Conto, RigaDare, RigaAvere) Values ('R1', 'R9CASSA00001', 'A', 'A')",
+            "Insert into DorbeVan_Net.MA_JournalEntriesGLDetail (JournalEntryId, Line, Account, DebitCreditSign, Amount, AccRsn, AccrualDate) Values " &
+            "(990001, 1, 'R9CASSA00001', 4980736, 5000, 'R9', '2018-11-20'), (990002, 1, 'R9CASSA00001', 4980736, 1234, 'R9', '2019-02-10'), (990003, 1, 'R9CASSA00001', 4980737, 800, 'R9', '2019-05-10')")
+    End Sub
+
+    <Fact>
+    Public Sub DettaglioPrimanotaListsEntriesOfBothYears()
+        Esegui(Sub()
+                   Dati()
+                   Giornale()
+                   Dim F = Apri()
+                   Try
+                       F.TextBox1.Text = "31/03/2019"
+                       Dim Righe As New List(Of String)
+                       Elenco(Righe)
+                       F.Button19.PerformClick()
+                       Dim Mie = Righe.Where(Function(r) r.Contains("R9CASSA00001")).ToList()
+                       Assert.Equal(2, Mie.Count)
+                       Assert.Contains(Mie, Function(r) r.Contains("|990002|") AndAlso r.Contains("|1234,00|0,00"))
+                       Assert.Contains(Mie, Function(r) r.Contains("|990001|") AndAlso r.EndsWith("|0,00|5000,00"))
                    Finally
                        F.Close()
                    End Try

@@ -7,38 +7,70 @@ Imports System.Threading
 ''' </summary>
 Module Ui
 
-    Private ReadOnly Lavori As New Concurrent.BlockingCollection(Of Action)
-    Private Filo As Thread
+    Private Lavori As Concurrent.BlockingCollection(Of Action)
 
-    ''' <summary>Runs the action on the UI thread and waits for it; its exception fails the test.</summary>
+    ''' <summary>
+    ''' Runs the action on the UI thread and waits for it; its exception fails the test. A test that
+    ''' hangs leaves its thread behind, and the next test gets a new one.
+    ''' </summary>
     Sub Esegui(ByVal azione As Action)
-        SyncLock Lavori
-            If Filo Is Nothing Then
-                Filo = New Thread(Sub()
-                                      For Each a In Lavori.GetConsumingEnumerable()
-                                          a()
-                                      Next
-                                  End Sub)
+        Dim Coda As Concurrent.BlockingCollection(Of Action)
+        SyncLock GetType(Ui)
+            If Lavori Is Nothing Then
+                Lavori = New Concurrent.BlockingCollection(Of Action)
+                Dim Mia = Lavori
+                Dim Filo As New Thread(Sub()
+                                           For Each a In Mia.GetConsumingEnumerable()
+                                               a()
+                                           Next
+                                       End Sub)
                 Filo.IsBackground = True
                 Filo.SetApartmentState(ApartmentState.STA)
                 Filo.Start()
             End If
+            Coda = Lavori
         End SyncLock
         Dim Errore As Exception = Nothing
-        Using Fatto As New ManualResetEventSlim
-            Lavori.Add(Sub()
-                           Try
-                               Preparati()
-                               azione()
-                           Catch ex As Exception
-                               Errore = ex
-                           Finally
-                               Fatto.Set()
-                           End Try
-                       End Sub)
-            If Not Fatto.Wait(TimeSpan.FromMinutes(3)) Then Throw New TimeoutException("UI thread did not finish")
-        End Using
+        Dim Fatto As New ManualResetEventSlim
+        Coda.Add(Sub()
+                     Try
+                         Preparati()
+                         azione()
+                     Catch ex As Exception
+                         Errore = ex
+                     Finally
+                         ' Answers the test did not use must not answer the next test's windows.
+                         For Each T In Risposte
+                             T.Dispose()
+                         Next
+                         Risposte.Clear()
+                         Riordina()
+                         Fatto.Set()
+                     End Try
+                 End Sub)
+        If Not Fatto.Wait(TimeSpan.FromMinutes(3)) Then
+            Lavori = Nothing
+            Throw New TimeoutException("UI thread did not finish")
+        End If
         If Errore IsNot Nothing Then Throw New Exception(Errore.Message, Errore)
+    End Sub
+
+    ''' <summary>
+    ''' Disposes the windows a test left behind, the default instances among them (a closed dialog
+    ''' stays undisposed): Mono's finalizer cannot dispose a form, and the next test gets new ones.
+    ''' </summary>
+    Private Sub Riordina()
+        Dim Rimaste As New List(Of Form)(Application.OpenForms.Cast(Of Form)())
+        For Each Campo In GetType(WindowsApplication1.My.MyProject.MyForms).GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic)
+            Dim F = TryCast(Campo.GetValue(Finestre), Form)
+            If F IsNot Nothing Then Rimaste.Add(F)
+        Next
+        For Each F In Rimaste
+            Try
+                If Not F.IsDisposed Then F.Dispose()
+            Catch
+            End Try
+        Next
     End Sub
 
     ''' <summary>The program's default form instances (My.Forms) of the UI thread.</summary>
@@ -53,6 +85,8 @@ Module Ui
     ''' <summary>The INI beside the tests, and the program's connection, as FrmMDI's start sets them.</summary>
     Private Sub Preparati()
         If Pronto Then Return
+        ' Where the program's C:\windows\temp lands under MONO_IOMAP: below the working folder.
+        IO.Directory.CreateDirectory(IO.Path.Combine(Environment.CurrentDirectory, "C:/windows/temp"))
         fileini = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Ui).Assembly.Location), "SyvoNor.ini")
         DataBaseXXX = LeggiINI(fileini, "DATABASE", "DataBase")
         ServerXXX = LeggiINI(fileini, "DATABASE", "host")
@@ -70,16 +104,20 @@ Module Ui
         Next
     End Sub
 
+    Private ReadOnly Risposte As New List(Of Windows.Forms.Timer)
+
     ''' <summary>
     ''' From now on, the first open form whose caption or type name fits gets the answer (once),
     ''' while the job that opened it waits in its modal loop.
     ''' </summary>
     Sub Rispondi(ByVal nome As String, ByVal risposta As Action(Of Form))
         Dim T As New Windows.Forms.Timer With {.Interval = 150}
+        Risposte.Add(T)
         AddHandler T.Tick, Sub()
                                For Each f As Form In Application.OpenForms
                                    If f.Visible AndAlso (f.Text = nome OrElse f.GetType().Name = nome) Then
                                        T.Stop()
+                                       Risposte.Remove(T)
                                        T.Dispose()
                                        risposta(f)
                                        Return
