@@ -49,8 +49,8 @@ EOF
   for i in $(seq 50); do lpstat -r 2>/dev/null | grep -q "is running" && break; sleep 0.2; done
   lpstat -r | grep -q "is running" || { echo "cupsd did not start; see $DIR/log/error_log" >&2; exit 1; }
 fi
-# cups-pdf reads /etc/cups/cups-pdf-NAME.conf for the device cups-pdf:/NAME.
-cat >/etc/cups/cups-pdf-wa1.conf <<EOF
+# cups-pdf reads /etc/cups/cups-pdf-NAME.conf for the device cups-pdf:/NAME (one per port).
+cat >"/etc/cups/cups-pdf-wa1$PORT.conf" <<EOF
 Out $DIR/pdf
 AnonDirName $DIR/pdf
 Spool $DIR/spool-pdf
@@ -63,7 +63,7 @@ if ! lpstat -v PDF >/dev/null 2>&1; then
     printf '%s\n' '*OpenUI *InputSlot/Media Source: PickOne' '*OrderDependency: 20 AnySetup *InputSlot' \
       '*DefaultInputSlot: Auto' '*InputSlot Auto/Automatic: ""' '*CloseUI: *InputSlot'
   } >"$DIR/etc/wa1-pdf.ppd"
-  lpadmin -p PDF -E -v cups-pdf:/wa1 -P "$DIR/etc/wa1-pdf.ppd" \
+  lpadmin -p PDF -E -v "cups-pdf:/wa1$PORT" -P "$DIR/etc/wa1-pdf.ppd" \
     -o PageSize=A4 -o printer-is-shared=false 2>/dev/null
   lpadmin -d PDF
 fi

@@ -393,7 +393,7 @@ Partial Public Class Frm_BCo
     Private Sub AggiungiParametro(cmd As ADODB.Command, tipo As ADODB.DataTypeEnum, valore As Object)
         Dim dimensione As Integer = 0
         If tipo = ADODB.DataTypeEnum.adVarChar Then
-            dimensione = Math.Max(1, CStr(valore).Length)
+            dimensione = Math.Max(1, Len(CStr(valore)))
         End If
         cmd.Parameters.Append(cmd.CreateParameter("", tipo, ADODB.ParameterDirectionEnum.adParamInput, dimensione, valore))
     End Sub

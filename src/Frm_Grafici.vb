@@ -107,9 +107,9 @@ Public Class Frm_Grafici
             Dim Dati_Margine As DataTable = CreaDataTable(pSQL)
 
             ' The margin is the Blue values minus the Red values, e.g. Blue 100 and Red 30 and
-            ' 20 give 50, shown as "50.00" with the current culture's separators. If the inner
-            ' query has no rows, SUM is NULL, the cell text is empty and Double.Parse throws.
-            Dim Margine As String = Double.Parse(Dati_Margine.Rows(0).Item(0).ToString).ToString("#,##0.00")
+            ' 20 give 50, shown as "50.00" with the current culture's separators. A manager with
+            ' no rows for this company and date gets no margin; AggiungiGraficoDinamico says so.
+            Dim Margine As String = If(dati.Rows.Count = 0, "", Double.Parse(Dati_Margine.Rows(0).Item(0).ToString).ToString("#,##0.00"))
 
 
             ' Aggiungi il grafico dinamico

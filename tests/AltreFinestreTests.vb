@@ -330,20 +330,32 @@ Public Class AltreFinestreTests
     Public Sub AnteprimaDiProvaShowsItsPageAndZoom()
         Esegui(Sub()
                    Dim Msg As New List(Of String)
-                   ' Mono draws a preview page only for an installed printer; without one it says so.
-                   RispondiMsg(Msg)
                    Finestre.Frm_Menu.Show()
                    Dim F = Apri(Of Form1)(Sub() Finestre.Frm_Menu.Button7.PerformClick())
                    Try
-                       Attendi(1000)
-                       Assert.Single(F.Controls.OfType(Of PrintPreviewControl)())
+                       ' The preview draws its page on the default printer (print/cups.sh): the
+                       ' page holds the five words, each with its clickable rectangle.
+                       Dim Anteprima = F.Controls.OfType(Of PrintPreviewControl)().Single()
+                       Dim Campo = Function(o As Object, n As String) o.GetType().GetField(n, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(o)
+                       Dim Fine = Now.AddSeconds(20)
+                       Do While Campo(Anteprima, "page_infos") Is Nothing And Now < Fine
+                           Attendi(100)
+                       Loop
+                       Assert.Single(DirectCast(Campo(Anteprima, "page_infos"), Printing.PreviewPageInfo()))
+                       Dim Parole = DirectCast(Campo(F, "clickableWords"), List(Of Rectangle))
+                       Assert.Equal(5, Parole.Count)
+                       ' A click on the second word, where the form maps it on the control.
+                       Dim Scala = Anteprima.ClientSize.Width / Anteprima.Document.DefaultPageSettings.Bounds.Width
+                       RispondiMsg(Msg)
+                       Alza(Anteprima, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, CInt((Parole(1).X + 5) * Scala), CInt((Parole(1).Y + 5) * Scala), 0))
+                       Attendi(500)
                        RispondiMsg(Msg)
                        F.Controls.OfType(Of Button)().Single(Function(b) b.Text = "Esporta PDF").PerformClick()
                    Finally
                        F.Close()
                        Finestre.Frm_Menu.Close()
                    End Try
-                   Assert.Equal({"No printers are installed.", "1"}, Msg)
+                   Assert.Equal({"Testo", "1"}, Msg)
                End Sub)
     End Sub
 

@@ -41,60 +41,140 @@ Public Class GraficiTests
         Return String.Join(" ", c.Series("Serie1").Points.Select(Function(p) p.AxisLabel & "=" & p.YValues(0) & ":" & p.Color.Name))
     End Function
 
-    Shared Sub Elenca(n As Integer)
-        Dim T As New Windows.Forms.Timer With {.Interval = 700}
-        AddHandler T.Tick, Sub()
-                               T.Stop()
-                               Dim L = Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible).ToList()
-                               Console.WriteLine(n & ": " & String.Join(" | ", L.Select(Function(f) f.GetType().FullName & "/" & f.Text)))
-                               Process.Start("import", "-window root /tmp/h19/shot" & n & ".png").WaitForExit()
-                               If n < 6 Then Elenca(n + 1)
-                               If n = 2 Or n = 4 Then L.Last().Close()
-                           End Sub
-        T.Start()
-    End Sub
+    ''' <summary>The charts of the window when Rispondi finds it (after the action prima), then "Fine" (GR-04) or the action chiudi.</summary>
+    Private Shared Function Grafici(Optional ByVal prima As Action(Of Frm_Grafici) = Nothing, Optional ByVal chiudi As Action(Of Frm_Grafici) = Nothing) As List(Of Chart)
+        Dim Letti As New List(Of Chart)
+        Rispondi("Frm_Grafici", Sub(f)
+                                    Dim G = DirectCast(f, Frm_Grafici)
+                                    If prima IsNot Nothing Then prima(G)
+                                    Letti.AddRange(G.Controls.OfType(Of Chart)())
+                                    If chiudi Is Nothing Then G.Button3.PerformClick() Else chiudi(G)
+                                End Sub)
+        Return Letti
+    End Function
 
-    <Fact>
-    Public Sub Esplora()
-        Esegui(Sub()
-                   Dati()
-                   Dim R = Report()
-                   Rispondi("Frm_Grafici", Sub(f)
-                                               Elenca(1)
-                                               DirectCast(f, Frm_Grafici).Button2.PerformClick()
-                                               Console.WriteLine("after button2")
-                                               f.Close()
-                                           End Sub)
-                   Try
-                       R.Button39.PerformClick()
-                   Catch ex As Exception
-                       Console.WriteLine("EXC " & ex.ToString())
-                   End Try
-                   Console.WriteLine("after; disposed=" & Finestre.Frm_Grafici.IsDisposed)
-                   Attendi(3000)
-                   R.Close()
-               End Sub)
-    End Sub
-
+    ' GR-01, opened by Frm_ReportsBCo's "Test Riepilogo commesse (grafico)".
     <Fact>
     Public Sub OpeningDrawsOneChartPerManager()
         Esegui(Sub()
                    Dati()
                    Dim R = Report()
-                   Dim Grafici As List(Of Chart) = Nothing
-                   Rispondi("Frm_Grafici", Sub(f)
-                                               Grafici = f.Controls.OfType(Of Chart)().ToList()
-                                               Console.WriteLine(GetType(Chart).Assembly.Location)
-                                               DirectCast(f, Frm_Grafici).Button3.PerformClick()
-                                           End Sub)
+                   Dim Letti = Grafici()
                    R.Button39.PerformClick()
                    R.Close()
-                   Assert.Equal({"G19 Bianchi", "G19 Rossi"}, Grafici.Select(Function(c) c.Titles(0).Text))
-                   Assert.Equal("Costi G19=300:Red", Punti(Grafici(0)))
-                   Assert.Equal("Ricavi G19=1500:Blue Costi G19=600:Red", Punti(Grafici(1)))
-                   Assert.Equal("Utile/Perdita: -300,00", Grafici(0).Annotations(0).Text)
-                   Assert.Equal("Utile/Perdita: 900,00", Grafici(1).Annotations(0).Text)
-                   Assert.Equal({10, 330}, Grafici.Select(Function(c) c.Left))
+                   Assert.Equal({"G19 Bianchi", "G19 Rossi"}, Letti.Select(Function(c) c.Titles(0).Text))
+                   Assert.Equal("Costi G19=300:Red", Punti(Letti(0)))
+                   Assert.Equal("Ricavi G19=1500:Blue Costi G19=600:Red", Punti(Letti(1)))
+                   Assert.Equal("Utile/Perdita: -300,00", Letti(0).Annotations(0).Text)
+                   Assert.Equal("Utile/Perdita: 900,00", Letti(1).Annotations(0).Text)
+                   Assert.Equal({10, 330}, Letti.Select(Function(c) c.Left))
+               End Sub)
+    End Sub
+
+    ' GR-01: a manager listed for the year (the list is not filtered by company) whose jobs have no rows in
+    ' the chosen company: the window says so and draws the others (it stopped on Double.Parse of no margin).
+    <Fact>
+    Public Sub ManagerWithoutRowsForTheCompanyIsReportedAndSkipped()
+        Esegui(Sub()
+                   Dati()
+                   Sql("Insert into DorbeVan_Net.MA_Jobs (Job, Description, ContactPerson) Values ('G19J4', 'Cantiere G19 quattro', 'G19 Verdi')",
+                       "Insert into BCO_ArchivioBudgetDinamico (Azienda, Commessa, Pdc, Descri, DataArchiviazione, AnnoComp, MeseComp, ImportoBudget) Values ('G2', 'G19J4', 'G19RICAVI', 'Ricavi', '2047-09-30', 2047, 6, 700)")
+                   Dim R = Report()
+                   Dim Messaggio As String = Nothing, Letti As List(Of Chart) = Nothing
+                   Rispondi("MessageBoxForm", Sub(m)
+                                                  Messaggio = m.Text & ": " & CStr(m.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(m))
+                                                  Letti = Grafici()
+                                                  m.Close()
+                                              End Sub)
+                   R.Button39.PerformClick()
+                   R.Close()
+                   Assert.Equal("Errore: Il DataTable non contiene dati da visualizzare", Messaggio)
+                   Assert.Equal({"G19 Bianchi", "G19 Rossi"}, Letti.Select(Function(c) c.Titles(0).Text))
+               End Sub)
+    End Sub
+
+    ' GR-04, opened by FrmMDI's Cantieri › Test grafico: "Fine" closes and disposes the window, and the next
+    ' opening (closed by its title bar) reads the rows afresh.
+    <Fact>
+    Public Sub FineClosesAndTheMenuOpensItAfresh()
+        Esegui(Sub()
+                   Dati()
+                   Dim R = Report()
+                   Dim Prima = Grafici()
+                   Dim Mdi As New FrmMDI
+                   Mdi.TestGraficoToolStripMenuItem.PerformClick()
+                   Sql("Delete from BCO_ArchivioBudgetDinamico where Commessa = 'G19J3'")
+                   Dim Dopo = Grafici(, Sub(g) g.Close())
+                   Mdi.TestGraficoToolStripMenuItem.PerformClick()
+                   R.Close()
+                   Mdi.Dispose()
+                   Assert.Equal(2, Prima.Count)
+                   Assert.True(Prima(0).IsDisposed)
+                   Assert.Equal({"G19 Rossi"}, Dopo.Select(Function(c) c.Titles(0).Text))
+               End Sub)
+    End Sub
+
+    ' GR-02: "Crea grafici" (hidden in the designer) adds the three sample charts after the managers'.
+    <Fact>
+    Public Sub CreaGraficiAddsThreeSampleCharts()
+        Esegui(Sub()
+                   Dati()
+                   Dim R = Report()
+                   Dim Letti = Grafici(Sub(g)
+                                           g.Button1.Visible = True
+                                           g.Button1.PerformClick()
+                                       End Sub)
+                   R.Button39.PerformClick()
+                   R.Close()
+                   Assert.Equal({"G19 Bianchi", "G19 Rossi", "Grafico 1", "Grafico 2", "Grafico 3"}, Letti.Select(Function(c) c.Titles(0).Text))
+                   Assert.Equal("A=10:Blue B=20:Red C=15:Red", Punti(Letti(2)))
+                   Assert.Equal("X=50:Blue Y=25:Red Z=3:Red", Punti(Letti(4)))
+                   Assert.Equal("Utile/Perdita: ", Letti(4).Annotations(0).Text)
+                   Assert.Equal(1290, Letti(4).Left)
+               End Sub)
+    End Sub
+
+    ' GR-03: "Anteprima stampa" asks for the printer, then previews all the charts on one landscape page, two columns.
+    <Fact>
+    Public Sub AnteprimaStampaShowsAllChartsOnOneLandscapePage()
+        Esegui(Sub()
+                   ' Mono previews only with an installed printer (print/cups.sh, CUPS_SERVER); without one it stops in a message.
+                   Assert.True(Printing.PrinterSettings.InstalledPrinters.Count > 0, "No printer: start print/cups.sh and export CUPS_SERVER")
+                   Dati()
+                   Dim R = Report()
+                   Dim Pagine As Printing.PreviewPageInfo() = Nothing, Orizzontale As Boolean
+                   Rispondi("DialogForm", Sub(d) d.AcceptButton.PerformClick())
+                   Rispondi("PrintPreviewDialog", Sub(f)
+                                                      Dim Doc = DirectCast(f, PrintPreviewDialog).Document
+                                                      Orizzontale = Doc.DefaultPageSettings.Landscape
+                                                      Dim Anteprima As New Printing.PreviewPrintController
+                                                      Doc.PrintController = Anteprima
+                                                      Doc.Print()
+                                                      Pagine = Anteprima.GetPreviewPageInfo()
+                                                      f.Close()
+                                                  End Sub)
+                   Grafici(Sub(g) g.Button2.PerformClick())
+                   R.Button39.PerformClick()
+                   R.Close()
+                   Assert.True(Orizzontale)
+                   Assert.Single(Pagine)
+                   ' Rossi's blue column is in the right half of the page only; both halves have red ones.
+                   Using Pagina As New Bitmap(Pagine(0).Image)
+                       Dim Colori = Function(x0 As Integer, x1 As Integer) As HashSet(Of Integer)
+                                        Dim Trovati As New HashSet(Of Integer)
+                                        For x = x0 To x1 - 1 Step 3
+                                            For y = 0 To Pagina.Height - 1 Step 3
+                                                Trovati.Add(Pagina.GetPixel(x, y).ToArgb())
+                                            Next
+                                        Next
+                                        Return Trovati
+                                    End Function
+                       Dim Sinistra = Colori(0, Pagina.Width \ 2), Destra = Colori(Pagina.Width \ 2, Pagina.Width)
+                       Assert.Contains(Color.Red.ToArgb(), Sinistra)
+                       Assert.DoesNotContain(Color.Blue.ToArgb(), Sinistra)
+                       Assert.Contains(Color.Red.ToArgb(), Destra)
+                       Assert.Contains(Color.Blue.ToArgb(), Destra)
+                   End Using
                End Sub)
     End Sub
 

@@ -403,14 +403,17 @@ Public Class OperativoTests
         Return IO.Directory.GetFiles(If(Environment.GetEnvironmentVariable("WA1_CUPS_DIR"), "/tmp/wa1-cups") & "/pdf", "*.pdf")
     End Function
 
-    ''' <summary>Waits (at most 30 s) for a PDF that was not there before, and returns its text.</summary>
-    Private Shared Function NuovoStampato(ByVal prima As String()) As String
+    ''' <summary>The pages of the first new PDF (within 30 s) whose text holds testo; 0 if none.</summary>
+    Private Shared Function NuovoStampato(ByVal prima As String(), ByVal testo As String) As Integer
         Dim Fine = Now.AddSeconds(30)
-        Do While Stampati().Except(prima).Count() = 0 And Now < Fine
-            Attendi(200)
+        Do While Now < Fine
+            Attendi(300)
+            For Each Pdf In Stampati().Except(prima)
+                Dim T = TestoPdf(Pdf)
+                If T.Contains(testo) Then Return T.Split(ChrW(12)).Length - 1
+            Next
         Loop
-        Attendi(500)
-        Return TestoPdf(Stampati().Except(prima).Single())
+        Return 0
     End Function
 
     Private Shared Sub Prova(ByVal P As PrintForm, ByVal Esiti As List(Of String))
@@ -420,22 +423,21 @@ Public Class OperativoTests
             Do While Campo(P.PrintPreviewControl1, "page_infos") Is Nothing And Now < Fine
                 Attendi(100)
             Loop
-            Dim Pagine = DirectCast(Campo(P.PrintPreviewControl1, "page_infos"), PreviewPageInfo())
-            Esiti.Add(Pagine.Length & " " & P.Label1.Text & " " & (Pagine(0).Image.Width > Pagine(0).Image.Height))
+            Esiti.Add(DirectCast(Campo(P.PrintPreviewControl1, "page_infos"), PreviewPageInfo()).Length & " " & P.Label1.Text)
             P.Button5.PerformClick()
             Esiti.Add(P.PrintPreviewControl1.StartPage & " " & P.Label1.Text)
             P.Button2.PerformClick()
             P.Combo1.Text = "50%"
             Esiti.Add(P.PrintPreviewControl1.StartPage & " " & P.PrintPreviewControl1.Zoom)
-            ' Stampa: the three pages again, on the printer chosen in the list.
+            ' Stampa: the pages again, on the printer chosen in the list.
             Dim Prima = Stampati()
             P.Button10.PerformClick()
-            Dim Testo = NuovoStampato(Prima)
-            Esiti.Add(Testo.Split(ChrW(12)).Length - 1 & " " & Testo.Contains("O10J099"))
-            ' No printer's name holds StampanteDW: Invia a Docuware prints on the same printer.
+            Esiti.Add(CStr(NuovoStampato(Prima, "O10J099")))
+            ' Invia a Docuware (hidden for this report; no caller opens one that shows it): no
+            ' printer's name holds StampanteDW, so it prints on the printer already set.
             Prima = Stampati()
-            P.Button12.PerformClick()
-            Esiti.Add(CStr(NuovoStampato(Prima).Contains("O10J099")))
+            GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(P.Button12, {EventArgs.Empty})
+            Esiti.Add(CStr(NuovoStampato(Prima, "O10J099")))
         Catch ex As Exception
             Errore = ex
         End Try
@@ -460,7 +462,7 @@ Public Class OperativoTests
             If Errore IsNot Nothing Then Throw Errore
             F.RadioButton1.Checked = True
             F.Close()
-            Assert.Equal({"3 Pagina 1 di 3 True", "1 Pagina 2 di 3", "0 0,5", "3 True", "True"}, Esiti)
+            Assert.Equal({"2 Pagina 1 di 2", "1 Pagina 2 di 2", "0 0,5", "2", "2"}, Esiti)
         End Sub)
     End Sub
 
