@@ -6,6 +6,9 @@ set -eo pipefail
 ROOT=$(cd "$(dirname "$0")" && pwd)
 command -v mono >/dev/null || { apt-get update -qq; DEBIAN_FRONTEND=noninteractive apt-get install -y -qq mono-complete xvfb >/dev/null; }
 "$ROOT/db/mariadb.sh"
+# Print previews and printing need a printer: a private CUPS whose PDF queue writes /tmp/wa1-cups/pdf.
+CUPS_ENV=$("$ROOT/print/cups.sh")
+eval "$CUPS_ENV"
 SOCK=${WA1_MARIADB_DIR:-/tmp/wa1-mariadb}/mariadb.sock
 # Users to log in with, only while the users table is empty (the README names them).
 if [ "$(mariadb --socket="$SOCK" -uroot -N -e 'SELECT COUNT(*) FROM XX_ForeCash.AA_Utenti')" = "0" ]; then

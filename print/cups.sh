@@ -6,6 +6,8 @@
 # made the default, whose pages become PDF files in $WA1_CUPS_DIR/pdf.
 # It prints the line callers need (also kept in $WA1_CUPS_DIR/env):  eval "$(print/cups.sh)"
 set -eo pipefail
+# lpstat answers in the language of the locale; the checks below read its English text.
+export LC_ALL=C LANG=C
 DIR=${WA1_CUPS_DIR:-/tmp/wa1-cups}
 PORT=${WA1_CUPS_PORT:-6310}
 export CUPS_SERVER=127.0.0.1:$PORT

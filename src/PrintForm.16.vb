@@ -315,6 +315,7 @@ AltroNome:
             _PDoc.PrinterSettings.PrintToFile = True
             _PDoc.PrinterSettings.PrinterName = "Microsoft Print to PDF"
 
+            _PDoc.PrintController = New Printing.StandardPrintController
             _PDoc.Print()
             UltimoPDF = sName
         Catch ex As Exception
@@ -351,6 +352,7 @@ AltroNome:
             _PDoc.PrinterSettings.PrintToFile = True
             _PDoc.PrinterSettings.PrinterName = "Microsoft Print to PDF"
 
+            _PDoc.PrintController = New Printing.StandardPrintController
             _PDoc.Print()
             UltimoPDF = sName
         Catch ex As Exception

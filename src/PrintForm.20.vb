@@ -203,6 +203,7 @@ Partial Public Class PrintForm
         ' If no printer by this name is installed, Print raises InvalidPrinterException.
         QuerySet()
         _PDoc.PrinterSettings.PrinterName = "Microsoft print to PDF"
+        _PDoc.PrintController = New Printing.StandardPrintController
         _PDoc.Print()
 
     End Sub

@@ -300,6 +300,7 @@ Partial Public Class PrintForm
         _PDoc.PrinterSettings.PrinterName = Combo2.Text
         ' Takes the printer's first paper source, so the printer must report at least one.
         _PDoc.PrinterSettings.DefaultPageSettings.PaperSource = _PDoc.PrinterSettings.PaperSources.Item(0)
+        _PDoc.PrintController = New Printing.StandardPrintController
         _PDoc.Print()
 
     End Sub

@@ -14,6 +14,7 @@ Partial Public Class PrintForm
         For Each Stampante As String In PrinterSettings.InstalledPrinters
             If InStr(Stampante, StampanteDW) > 0 Then _PDoc.PrinterSettings.PrinterName = Stampante
         Next
+        _PDoc.PrintController = New Printing.StandardPrintController
         _PDoc.Print()
     End Sub
 

@@ -11,4 +11,7 @@ RUNNER=$(ls -d "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2
 mkdir -p "$OUT/C:/windows/temp"
 cd "$OUT"
 export LANG=it_IT.UTF-8 LC_ALL=it_IT.UTF-8 MONO_IOMAP=all PATH="$ROOT/stubs/xdg-open:$PATH"
+# The print previews and printing need a printer: a private CUPS with a PDF queue.
+CUPS_ENV=$("$ROOT/print/cups.sh")
+eval "$CUPS_ENV"
 mono "$RUNNER/xunit.console.exe" "$OUT/Tests.dll" -noshadow -parallel none "$@"
