@@ -50,6 +50,9 @@ CREATE TABLE IF NOT EXISTS AA_Parametri (
   Id INT NOT NULL,
   Valore VARCHAR(255)
 );
+-- Parameter 16, the interest rate of "Estratto conto", is read by Frm_ReportsBCo's Load, which
+-- cannot open without it.
+INSERT INTO AA_Parametri (Id, Valore) SELECT 16, '0' FROM DUAL WHERE NOT EXISTS (SELECT * FROM AA_Parametri WHERE Id = 16);
 
 CREATE TABLE IF NOT EXISTS AA_PdC (
   Pdc VARCHAR(50),
