@@ -1,14 +1,14 @@
 Public Class FrmAcconti
+    Inherits Frm_Tabella
 
-    Private Sub FrmAcconti_VisibleChanged(sender As Object, e As EventArgs) Handles MyBase.VisibleChanged
-        ' Filled each time the window appears: a dialog that is only hidden is shown again.
-        ' The advance payments of the cash flow.
-        If Visible Then DataGridView1.DataSource = CreaDataTable("Select * from XX_PartiteAcconti")
+    Public Sub New()
+        Text = "Gestione Acconti"
     End Sub
 
-    Private Sub CmdFine_Click(sender As Object, e As EventArgs) Handles CmdFine.Click
-        Me.Close()
-    End Sub
+    ' The advance payments of the cash flow.
+    Protected Overrides Function Query() As String
+        Return "Select * from XX_PartiteAcconti"
+    End Function
 
     Private Sub FrmAcconti_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
         ' FrmMDI sets the flag before Show and allows one open window; closing clears it.

@@ -1,14 +1,14 @@
 Public Class FrmRegFineMese
+    Inherits Frm_Tabella
 
-    Private Sub FrmRegFineMese_VisibleChanged(sender As Object, e As EventArgs) Handles MyBase.VisibleChanged
-        ' Filled each time the window appears: a dialog that is only hidden is shown again.
-        ' The month-end forecast entries of the cash flow.
-        If Visible Then DataGridView1.DataSource = CreaDataTable("Select * from XX_RegFineMese")
+    Public Sub New()
+        Text = "Gestione registrazioni previsionali di fine mese"
     End Sub
 
-    Private Sub CmdFine_Click(sender As Object, e As EventArgs) Handles CmdFine.Click
-        Me.Close()
-    End Sub
+    ' The month-end forecast entries of the cash flow.
+    Protected Overrides Function Query() As String
+        Return "Select * from XX_RegFineMese"
+    End Function
 
     Private Sub FrmRegFineMese_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
         ' FrmMDI sets the flag before Show and allows one open window; closing clears it.

@@ -20,7 +20,7 @@ Partial Public Class Frm_AssociaScritture
 
         Try
             Db.BeginTrans()
-            Dim Rs As ADODB.Recordset = ComandoSql("Select Count(*) as N from BCO_MovBudgetRDVociTempi where IdMov = ?", IdMov).Execute()
+            Dim Rs As ADODB.Recordset = Comando("Select Count(*) as N from BCO_MovBudgetRDVociTempi where IdMov = ?", IdMov).Execute()
             Dim SenzaMesi As Boolean = (Rs("N").Value = 0)
             Rs.Close()
             If SenzaMesi Then
@@ -28,12 +28,12 @@ Partial Public Class Frm_AssociaScritture
                 Dim T As Long = Rs("IdMovTempi").Value
                 Rs.Close()
                 For Mese As Integer = 1 To 12
-                    ComandoSql("Insert into BCO_MovBudgetRDVociTempi Values(?, ?, ?, ?, ?, ?, 0, 0, 0)", T + Mese, IdMov, Anno, Mese, Anno, Mese).Execute()
+                    Comando("Insert into BCO_MovBudgetRDVociTempi Values(?, ?, ?, ?, ?, ?, 0, 0, 0)", T + Mese, IdMov, Anno, Mese, Anno, Mese).Execute()
                 Next
             End If
 
             For Each Riga As ListViewItem In ListView1.SelectedItems
-                ComandoSql("Insert INTO BCO_MovBudgetRDVociMovAnaR Select ?, A.EntryId, A.Line, ?, A.Account, A.Job, A.AccrualDate, IsNull(D.DebitCreditSign, 0), IsNull(D.Amount, 0), ?, 'OK' " &
+                Comando("Insert INTO BCO_MovBudgetRDVociMovAnaR Select ?, A.EntryId, A.Line, ?, A.Account, A.Job, A.AccrualDate, IsNull(D.DebitCreditSign, 0), IsNull(D.Amount, 0), ?, 'OK' " &
                            "from " & NDataBase & ".dbo.MA_CostAccEntriesDetail as A Left Join " & NDataBase & ".dbo.MA_CostAccEntries as B on A.EntryId = B.EntryId " &
                            "Left Join " & NDataBase & ".dbo.MA_JournalEntriesGLDetail as D on B.CrRefId = D.JournalEntryId and B.CrRefSubId = D.SubId where A.EntryId = ? and A.Line = ?",
                            Azienda, IdMov, Anno, CLng(Riga.SubItems(14).Text), CInt(Riga.SubItems(15).Text)).Execute()
@@ -52,23 +52,5 @@ Partial Public Class Frm_AssociaScritture
         GroupBox1.Visible = True
         ListView1.Focus()
     End Sub
-
-    ''' <summary>Comando con i parametri ? nell'ordine di Valori (come Frm_BCo.ComandoSql).</summary>
-    Private Function ComandoSql(Sql As String, ParamArray Valori() As Object) As ADODB.Command
-        Dim Cmd As New ADODB.Command
-        Cmd.ActiveConnection = Db
-        Cmd.CommandType = CommandTypeEnum.adCmdText
-        Cmd.CommandText = Sql
-        For Each Valore As Object In Valori
-            If TypeOf Valore Is String Then
-                Cmd.Parameters.Append(Cmd.CreateParameter("", DataTypeEnum.adVarChar, ParameterDirectionEnum.adParamInput, Math.Max(1, CStr(Valore).Length), Valore))
-            ElseIf TypeOf Valore Is Long Then
-                Cmd.Parameters.Append(Cmd.CreateParameter("", DataTypeEnum.adBigInt, ParameterDirectionEnum.adParamInput, , Valore))
-            Else
-                Cmd.Parameters.Append(Cmd.CreateParameter("", DataTypeEnum.adInteger, ParameterDirectionEnum.adParamInput, , Valore))
-            End If
-        Next
-        Return Cmd
-    End Function
 
 End Class

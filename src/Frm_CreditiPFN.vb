@@ -1,13 +1,13 @@
 Public Class Frm_CreditiPFN
+    Inherits Frm_Tabella
 
-    Private Sub Frm_CreditiPFN_VisibleChanged(sender As Object, e As EventArgs) Handles MyBase.VisibleChanged
-        ' Filled each time the window appears: a dialog that is only hidden is shown again.
-        ' Frm_ReportsBCo (Button21) puts the query in QryElenco before opening this window.
-        If Visible Then DataGridView1.DataSource = CreaDataTable(QryElenco)
+    Public Sub New()
+        Text = "Dettaglio crediti finanziari PFN"
     End Sub
 
-    Private Sub CmdFine_Click(sender As Object, e As EventArgs) Handles CmdFine.Click
-        Me.Close()
-    End Sub
+    ' Frm_ReportsBCo (Button21) puts the query in QryElenco before opening this window.
+    Protected Overrides Function Query() As String
+        Return QryElenco
+    End Function
 
 End Class

@@ -1,13 +1,13 @@
 Public Class Frm_Scadenze_Atti
+    Inherits Frm_Tabella
 
-    Private Sub Frm_Scadenze_Atti_VisibleChanged(sender As Object, e As EventArgs) Handles MyBase.VisibleChanged
-        ' Filled each time the window appears: a dialog that is only hidden is shown again.
-        ' The deadlines that Frm_ControlloScadenze_US checks and mails to the offices.
-        If Visible Then DataGridView1.DataSource = CreaDataTable("Select * from SC_Scadenze order by Scadenza")
+    Public Sub New()
+        Text = "Gestione scadenze"
     End Sub
 
-    Private Sub CmdFine_Click(sender As Object, e As EventArgs) Handles CmdFine.Click
-        Me.Close()
-    End Sub
+    ' The deadlines that Frm_ControlloScadenze_US checks and mails to the offices.
+    Protected Overrides Function Query() As String
+        Return "Select * from SC_Scadenze order by Scadenza"
+    End Function
 
 End Class

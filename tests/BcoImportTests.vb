@@ -5,7 +5,7 @@ Public Class BcoImportTests
 
     Private Const Anno As Integer = 2031
 
-    ''' <summary>Company X1 (budget), X2 (BC); the rows of the imports for them.</summary>
+    ''' <summary>Company X1 (budget), X2 (BC); the rows of the imports for them. The budget import numbers its voci from the highest one there is, so one of company X0 stands.</summary>
     Private Shared Sub Dati()
         Sql("Delete from AA_Aziende where Codice in ('X1','X2')",
             "Insert into AA_Aziende (Codice, Descrizione, DatabaseName, BC, Attiva, SequenzaReport, AnnoBco) values ('X1','Prova X1','Briririo_Net',0,1,0," & Anno & "), ('X2','Prova X2','',1,1,0," & Anno & ")",
@@ -13,7 +13,11 @@ Public Class BcoImportTests
             "Delete from BCO_MovBudgetRDVoci where Azienda = 'X1'",
             "Delete from BCO_MovBudgetRD where Azienda = 'X1'",
             "Delete from BC_MovimentiGL where Azienda = 'X2'",
-            "Delete from BC_MovimentiCoGe where Azienda = 'X2'")
+            "Delete from BC_MovimentiCoGe where Azienda = 'X2'",
+            "Delete from BCO_MovBudgetRDVociTempi where IdMovTempi = 8790001",
+            "Delete from BCO_MovBudgetRDVoci where IdMov = 8790001",
+            "Insert into BCO_MovBudgetRDVoci (IdMov, Azienda) values (8790001, 'X0')",
+            "Insert into BCO_MovBudgetRDVociTempi (IdMovTempi, IdMov) values (8790001, 8790001)")
     End Sub
 
     ''' <summary>Writes sheet 1 of a workbook below the working folder: row 1 header, then the rows (column → value).</summary>
@@ -49,40 +53,6 @@ Public Class BcoImportTests
                          End Sub)
     End Sub
 
-    Private Shared Function Controlli(ByVal c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(Controlli(x)))
-    End Function
-
-    ''' <summary>Answers the next MsgBox Yes (or No), keeping its text.</summary>
-    Private Shared Sub Msg(ByVal testi As List(Of String), Optional ByVal si As Boolean = True)
-        Rispondi("MessageBoxForm", Sub(m)
-                                       testi.Add(CStr(m.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(m)))
-                                       m.DialogResult = If(si, DialogResult.Yes, DialogResult.No)
-                                   End Sub)
-    End Sub
-
-    ''' <summary>Opens Frm_BCo from Frm_Menu's button and picks the company.</summary>
-    Private Shared Function Apri(ByVal azienda As String) As Frm_BCo
-        Dim Mdi As New Form With {.IsMdiContainer = True}
-        Mdi.Show()
-        Finestre.Frm_Menu.MdiParent = Mdi
-        Finestre.Frm_Menu.Show()
-        Finestre.Frm_Menu.Button1.PerformClick()
-        Dim F = Finestre.Frm_BCo
-        F.ComboBox3.SelectedItem = Anno.ToString
-        For Each a As String In F.ComboBox1.Items
-            If azienda <> "" AndAlso a.StartsWith(azienda) Then F.ComboBox1.SelectedItem = a
-        Next
-        Return F
-    End Function
-
-    Private Shared Sub Chiudi(ByVal f As Form)
-        Dim Mdi = f.MdiParent
-        f.Close()
-        Finestre.Frm_Menu.Close()
-        If Mdi IsNot Nothing Then Mdi.Close()
-    End Sub
-
     Private Shared Function Righe(ByVal testo As String) As String
         Dim Rs As New ADODB.Recordset, L As New List(Of String)
         Rs.Open(testo, Db, 3, 1)
@@ -103,12 +73,12 @@ Public Class BcoImportTests
                                   R(1, "X1", 4, "X21C1", 5, "X21CONTO1", 6, "F1", 7, "Voce X21", 8, 22, 9, Anno, 10, 11, 11, Anno, 12, 11, 13, 100, 15, "TEST", 16, New Date(Anno, 1, 5)),
                                   R(1, "X1", 4, "X21C1", 5, "X21CONTO1", 6, "F1", 7, "Voce X21", 8, 22, 9, Anno, 10, 12, 11, Anno + 1, 12, 1, 13, 250, 15, "TEST", 16, New Date(Anno, 1, 5)),
                                   R(1, "X1", 2, "S", 4, "X21C1", 5, "X21CONTO1", 9, Anno, 10, 12, 13, 50))
-                   Dim F = Apri("")
+                   Dim F = ApriBCo("", Anno)
                    Dim Testi As New List(Of String)
                    Try
                        File("Importazione budget", P)
-                       Msg(Testi)
-                       Msg(Testi)
+                       Msg(testi:=Testi)
+                       Msg(testi:=Testi)
                        F.ImportaBudgetDaExcelToolStripMenuItem.PerformClick()
                        Assert.Equal({"Procedo con l'elaborazione del file " & P & "?", "Fine elaborazione"}, Testi.ToArray())
                        Assert.Equal("X21C1|X21CONTO1|" & Anno & "|400|0", Righe("Select Commessa, PdC, Anno, Cast(ImportoBGTInizio as int), Cast(ImportoBGT as int) from BCO_MovBudgetRD where Azienda = 'X1'"))
@@ -129,11 +99,11 @@ Public Class BcoImportTests
                    Dim P = Foglio("x21impropri",
                                   R(1, "a", 45, 101, 49, "X21CONTO1", 50, New Date(Anno, 3, 1), 57, 150),
                                   R(1, "b", 45, 102, 49, "X21CONTO2", 50, New Date(Anno, 3, 2), 57, -80))
-                   Dim F = Apri("X2")
+                   Dim F = ApriBCo("X2", Anno)
                    Dim Testi As New List(Of String)
                    Try
                        File("Importazione budget", P)
-                       Msg(Testi) : Msg(Testi)
+                       Msg(testi:=Testi) : Msg(testi:=Testi)
                        F.ImportazioneMovimentiImpropriPerCalcoloInteressiToolStripMenuItem.PerformClick()
                        Assert.Equal("Fine elaborazione", Testi.Last())
                        Assert.Equal("2|AC04X21||6||;101|X21CONTO1|" & Anno & "-03-01|4980736|150|150|0;102|X21CONTO2|" & Anno & "-03-02|4980737|80|0|-80",
@@ -154,11 +124,11 @@ Public Class BcoImportTests
                    Dim P = Foglio("x21banca",
                                   R(1, New Date(Anno, 3, 1), 4, "RIP.SALDO X21", 5, "X21BANCA", 6, "Saldo", 9, -200, 17, "CF1", 19, 201),
                                   R(1, New Date(Anno, 3, 2), 4, "DOC2", 5, "X21BANCA", 6, "Pagamento", 9, 80, 19, 202))
-                   Dim F = Apri("X2")
+                   Dim F = ApriBCo("X2", Anno)
                    Dim Testi As New List(Of String)
                    Try
                        File("Importazione budget", P)
-                       Msg(Testi) : Msg(Testi)
+                       Msg(testi:=Testi) : Msg(testi:=Testi)
                        F.ImportazioneMovimentiBancaPerCashFlowToolStripMenuItem.PerformClick()
                        Assert.Equal("Fine elaborazione", Testi.Last())
                        Assert.Equal("2|X21PRIMA|" & Anno - 1 & "-02-01|||||||||;201|X21BANCA|" & Anno & "-03-01|4980737|-200|0|200|A|1|Saldo|CF1|RIP.SALDO X21;202|X21BANCA|" & Anno & "-03-02|4980736|80|80|0||1|Pagamento||DOC2",
@@ -179,11 +149,11 @@ Public Class BcoImportTests
                                   R(1, "b", 11, "X21CONTO2", 12, 150, 13, 0),
                                   R(1, "c", 12, 99),
                                   R(1, "d", 11, "Contropartita", 12, 5))
-                   Dim F = Apri("X2")
+                   Dim F = ApriBCo("X2", Anno)
                    Dim Testi As New List(Of String)
                    Try
                        File("Importazione budget", P)
-                       Msg(Testi) : Msg(Testi)
+                       Msg(testi:=Testi) : Msg(testi:=Testi)
                        F.ImportazioneToolStripMenuItem.PerformClick()
                        Assert.Equal("Fine elaborazione", Testi.Last())
                        Assert.Equal("2|2|X21CONTO1|" & Anno & "-04-01|4980736|150|150|0;3|3|X21CONTO2|" & Anno & "-04-01|4980737|-150|0|150",
@@ -199,14 +169,14 @@ Public Class BcoImportTests
     Public Sub BcImportsNeedABcCompany()
         Esegui(Sub()
                    Dati()
-                   Dim F = Apri("X1")
+                   Dim F = ApriBCo("X1", Anno)
                    Dim Testi As New List(Of String)
                    Try
-                       Msg(Testi)
+                       Msg(testi:=Testi)
                        F.ImportazioneToolStripMenuItem.PerformClick()
                        F.ComboBox1.SelectedIndex = -1
                        F.ComboBox1.Text = ""
-                       Msg(Testi)
+                       Msg(testi:=Testi)
                        F.ImportazioneMovimentiBancaPerCashFlowToolStripMenuItem.PerformClick()
                        Assert.Equal({"Operazione consentita solo per gli alberghi......", "Scegliere azienda........"}, Testi.ToArray())
                    Finally
@@ -224,11 +194,11 @@ Public Class BcoImportTests
                                   R(1, 1, 2, "R1", 3, "Ricavi X21", 5, "X21000000001|X21000000002..X21000000009|X21CORTO"),
                                   R(1, 2, 2, "R2", 3, "Totale", 4, "Formula", 5, "X21000000001"),
                                   R(1, 3, 2, "R3", 3, "Costi X21", 5, "X21000000010", 16, "0100|0200..0299"))
-                   Dim F = Apri("")
+                   Dim F = ApriBCo("", Anno)
                    Dim Testi As New List(Of String)
                    Try
                        File("Importazione schema riclassificazione", P)
-                       Msg(Testi) : Msg(Testi)
+                       Msg(testi:=Testi) : Msg(testi:=Testi)
                        F.AnalisiRiclassificaContabilitàIndustrialeToolStripMenuItem.PerformClick()
                        Assert.Equal("Fine importazione", Testi.Last())
                        Assert.Equal("X21000000001|X21000000001|0000|9999|R1|Ricavi X21;X21000000002|X21000000009|0000|9999|R1|Ricavi X21;X21000000010|X21000000010|0100|0100|R3|Costi X21;X21000000010|X21000000010|0200|0299|R3|Costi X21",

@@ -27,16 +27,7 @@ Public Class BcoTests
 
     ''' <summary>Opens Frm_BCo from Frm_Menu's button (a child of the main window) and picks company, year, job and account.</summary>
     Private Shared Function Apri(Optional ByVal azienda As String = "B1") As Frm_BCo
-        Dim Mdi As New Form With {.IsMdiContainer = True}
-        Mdi.Show()
-        Finestre.Frm_Menu.MdiParent = Mdi
-        Finestre.Frm_Menu.Show()
-        Finestre.Frm_Menu.Button1.PerformClick()
-        Dim F = Finestre.Frm_BCo
-        F.ComboBox3.SelectedItem = Anno.ToString
-        For Each a As String In F.ComboBox1.Items
-            If azienda <> "" AndAlso a.StartsWith(azienda) Then F.ComboBox1.SelectedItem = a
-        Next
+        Dim F = ApriBCo(azienda, Anno)
         If F.ListView1.Items.Count > 0 Then
             F.ListView1.Items(0).Selected = True
             Clic(F.ListView1)
@@ -49,22 +40,6 @@ Public Class BcoTests
         GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
     End Sub
 
-    Private Shared Sub Chiudi(ByVal f As Form)
-        Dim Mdi = f.MdiParent
-        f.Close()
-        Finestre.Frm_Menu.Close()
-        If Mdi IsNot Nothing Then Mdi.Close()
-    End Sub
-
-    ''' <summary>Answers the next MsgBox Yes or No (or closes it), keeping its text.</summary>
-    Private Shared Sub Msg(Optional ByVal si As Boolean = True, Optional ByVal testi As List(Of String) = Nothing, Optional ByVal poi As Action = Nothing)
-        Rispondi("MessageBoxForm", Sub(m)
-                                       If testi IsNot Nothing Then testi.Add(CStr(m.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(m)))
-                                       If poi IsNot Nothing Then poi()
-                                       m.DialogResult = If(si, DialogResult.Yes, DialogResult.No)
-                                   End Sub)
-    End Sub
-
     ''' <summary>Answers the next InputBox with the text (then the action registers what follows).</summary>
     Private Shared Sub Scrivi(ByVal testo As String, Optional ByVal poi As Action = Nothing)
         Rispondi("InputBoxForm", Sub(f)
@@ -72,21 +47,6 @@ Public Class BcoTests
                                      If poi IsNot Nothing Then poi()
                                      f.AcceptButton.PerformClick()
                                  End Sub)
-    End Sub
-
-    Private Shared Function Controlli(ByVal c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(Controlli(x)))
-    End Function
-
-    ''' <summary>Reads the rows (columns from 1) of the next list window, then closes it.</summary>
-    Private Shared Sub Elenco(ByVal righe As List(Of String), Optional ByVal poi As Action = Nothing)
-        Rispondi("Frmelenco", Sub(f)
-                                  For Each i As ListViewItem In DirectCast(f, Frmelenco).ListView1.Items
-                                      righe.Add(String.Join("|", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Skip(1).Select(Function(x) x.Text)))
-                                  Next
-                                  If poi IsNot Nothing Then poi()
-                                  f.Close()
-                              End Sub)
     End Sub
 
     ''' <summary>Selects the row of the list whose column c holds the text, and clicks it.</summary>

@@ -33,18 +33,6 @@ Public Class MdiTests
                   End Sub)
     End Sub
 
-    ''' <summary>Answers the next MsgBox Yes or No.</summary>
-    Private Shared Sub Conferma(ByVal si As Boolean, Optional ByVal poi As Action = Nothing)
-        Rispondi("MessageBoxForm", Sub(m)
-                                If poi IsNot Nothing Then poi()
-                                m.DialogResult = If(si, DialogResult.Yes, DialogResult.No)
-                            End Sub)
-    End Sub
-
-    Private Shared Function Controlli(ByVal c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(Controlli(x)))
-    End Function
-
     ''' <summary>Reads the next list window (caption, rows), then picks the row whose first column is scelta, or closes it.</summary>
     Private Shared Sub Elenco(ByVal letto As Action(Of String, List(Of String())), Optional ByVal scelta As String = Nothing, Optional ByVal poi As Action = Nothing)
         Rispondi("Frmelenco", Sub(f)
@@ -97,7 +85,7 @@ Public Class MdiTests
                                 Liste.Add(r)
                             End Sub
                 Elenco(Leggi, "7100001", Sub()
-                                             Scrivi(Sistemazione, "4242", Sub() Conferma(True, Sub() Elenco(Leggi)))
+                                             Scrivi(Sistemazione, "4242", Sub() Msg(True, poi:=Sub() Elenco(Leggi)))
                                          End Sub)
                 Mdi.ElencoPartiteSenzaPrimanotaToolStripMenuItem.PerformClick()
                 Assert.Equal(2, Liste.Count)
@@ -147,7 +135,7 @@ Public Class MdiTests
                                 Liste.Add(r)
                             End Sub
                 ' The first pick is refused at the confirmation, the second one is written.
-                Dim Scegli = Sub(si As Boolean, poi As Action) Scrivi("Pagamenti", "42", Sub() Conferma(si, poi))
+                Dim Scegli = Sub(si As Boolean, poi As Action) Scrivi("Pagamenti", "42", Sub() Msg(si, poi:=poi))
                 Scrivi("Data", "01/03/2031", Sub() Scrivi("Data", "31/03/2031"))
                 Elenco(Leggi, "7100001", Sub() Scegli(False, Sub() Elenco(Leggi, "7100001", Sub() Scegli(True, Sub() Elenco(Leggi)))))
                 Mdi.ElencoFattureSenzaRiferimentiPagamentoToolStripMenuItem.PerformClick()
@@ -338,7 +326,7 @@ Public Class MdiTests
                     Assert.True(V.Item2.Visible, V.Item2.Name)
                     Assert.Same(Mdi, V.Item2.MdiParent)
                     Dim Avviso As Boolean = False
-                    Conferma(False, Sub() Avviso = True)
+                    Msg(False, poi:=Sub() Avviso = True)
                     V.Item1.PerformClick()
                     Attendi()
                     Assert.True(Avviso, V.Item2.Name)

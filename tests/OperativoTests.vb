@@ -99,27 +99,6 @@ Public Class OperativoTests
           End Sub)
     End Sub
 
-    Private Shared Sub Msg(ByVal si As Boolean, ByVal testi As List(Of String), Optional ByVal poi As Action = Nothing)
-        Rispondi("MessageBoxForm", Sub(m)
-                   testi.Add(CStr(m.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(m)))
-                   If poi IsNot Nothing Then poi()
-                   m.DialogResult = If(si, DialogResult.Yes, DialogResult.No)
-               End Sub)
-    End Sub
-
-    ''' <summary>Reads the rows (columns from 1, joined by |) of the next list window; picks the row starting with scelta, if any.</summary>
-    Private Shared Sub Elenco(ByVal righe As List(Of String), Optional ByVal scelta As String = Nothing, Optional ByVal poi As Action = Nothing)
-        Rispondi("Frmelenco", Sub(f)
-              Dim L = DirectCast(f, Frmelenco).ListView1
-              For Each i As ListViewItem In L.Items
-                  righe.Add(String.Join("|", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Skip(1).Select(Function(x) x.Text)))
-                  If scelta IsNot Nothing AndAlso righe.Last().StartsWith(scelta) Then i.Selected = True
-              Next
-              If poi IsNot Nothing Then poi()
-              If scelta IsNot Nothing Then GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(L, {EventArgs.Empty}) Else f.Close()
-          End Sub)
-    End Sub
-
     Private Shared Sub Scrivi(ByVal testo As String, Optional ByVal poi As Action = Nothing)
         Rispondi("Sistemazione SAL senza partite", Sub(f)
                  Controlli(f).OfType(Of TextBox)().First().Text = testo
@@ -127,10 +106,6 @@ Public Class OperativoTests
                  f.AcceptButton.PerformClick()
              End Sub)
     End Sub
-
-    Private Shared Function Controlli(ByVal c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(Controlli(x)))
-    End Function
 
     <Fact>
     Public Sub Ope01_PerSupplierPreviewForTheJobThenItsGroup()

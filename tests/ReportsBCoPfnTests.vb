@@ -16,25 +16,6 @@ Public Class ReportsBCoPfnTests
         If NomeUtente Is Nothing Then NomeUtente = "h22"
     End Sub
 
-    ''' <summary>The window as Frm_BCo's Reports › BCo opens it: the default instance, company Y1 chosen.</summary>
-    Private Shared Function Apri(ByVal azienda As String) As Frm_ReportsBCo
-        Dim F = Finestre.Frm_ReportsBCo
-        F.Show()
-        Attendi(100)
-        If azienda <> "" Then F.ComboBox1.Text = azienda
-        Return F
-    End Function
-
-    ''' <summary>Reads the rows of the list window (Frmelenco) the job opens, then closes it.</summary>
-    Private Shared Sub Elenco(ByVal righe As List(Of String))
-        Rispondi("Frmelenco", Sub(f)
-                                  For Each r As ListViewItem In DirectCast(f, Frmelenco).ListView1.Items
-                                      righe.Add(String.Join("|", r.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(x) x.Text)))
-                                  Next
-                                  f.Close()
-                              End Sub)
-    End Sub
-
     <Fact>
     Public Sub CreditiFinanziariSumsTheAccountsOfEveryCompany()
         Esegui(Sub()
@@ -47,7 +28,7 @@ Public Class ReportsBCoPfnTests
                        "(992207, 1, 'AC2020Y22001', 4980737, 250, 'Y22', '2019-02-02'), (992208, 1, 'BD08Y2200001', 4980736, 40, 'Y22', '2019-02-03'), (992209, 1, 'BD08Y2200001', 4980737, 40, 'Y22', '2019-02-04'), " &
                        "(992210, 1, 'AA01Y2200001', 4980736, 60, 'Y22', '2019-02-05')",
                        "Insert into Briririo_Net.MA_JournalEntriesGLDetail (JournalEntryId, Line, Account, DebitCreditSign, Amount, AccRsn, AccrualDate) Values (992211, 1, 'BD08Y2200002', 4980736, 77.5, 'Y22', '2019-03-01')")
-                   Dim F = Apri("")
+                   Dim F = ApriReportsBCo("")
                    Try
                        F.TextBox1.Text = "31/03/2019"
                        Dim Righe As New List(Of String)
@@ -76,7 +57,7 @@ Public Class ReportsBCoPfnTests
                        "Insert into DorbeVan_Net.MA_ChartOfAccountsBalances (Account, BalanceYear, BalanceMonth, BalanceType, Debit, Credit) Values ('AC02Y22IMP01', 2019, 1, 3145728, 10000, 0), ('AC02Y22IMP01', 2018, 1, 3145728, 7000, 0)",
                        "Insert into DorbeVan_Net.MA_JournalEntriesGLDetail (JournalEntryId, Line, Account, DebitCreditSign, Amount, AccRsn, AccrualDate, ValueDate) Values " &
                        "(992221, 1, 'AC02Y22IMP01', 4980736, 2000, 'Y22', '2019-03-10', '2019-03-10'), (992222, 1, 'AC02Y22IMP01', 4980737, 500, 'Y22', '2019-06-15', '2019-06-15'), (992223, 1, 'AC02Y22IMP01', 4980736, 900, 'Y22', '2018-06-15', '2018-06-15')")
-                   Dim F = Apri("Y1 - Ypsilon uno")
+                   Dim F = ApriReportsBCo("Y1 - Ypsilon uno")
                    Try
                        Assert.Equal("AC02Y22IMP01 - Crediti impropri Y22", F.ComboBox3.Text)
                        F.ComboBox4.Text = "2019"
@@ -84,17 +65,17 @@ Public Class ReportsBCoPfnTests
                        Dim Righe As New List(Of String)
                        Elenco(Righe)
                        F.Button24.PerformClick()
-                       Assert.Contains("|31-12-2018|0,00|0,00|10000,00|31|1|25,83", Righe)
-                       Assert.Contains("|28-02-2019|0,00|0,00|10000,00|10|3|8,33", Righe)
-                       Assert.Contains("|10-03-2019|0,00|2000,00|12000,00|21|3|21,00", Righe)
-                       Assert.Contains("|15-06-2019|500,00|0,00|11500,00|15|6|14,38", Righe)
-                       Assert.Contains("|31-12-2019|0,00|0,00|11500,00|0|0|0,00", Righe)
+                       Assert.Contains("31-12-2018|0,00|0,00|10000,00|31|1|25,83", Righe)
+                       Assert.Contains("28-02-2019|0,00|0,00|10000,00|10|3|8,33", Righe)
+                       Assert.Contains("10-03-2019|0,00|2000,00|12000,00|21|3|21,00", Righe)
+                       Assert.Contains("15-06-2019|500,00|0,00|11500,00|15|6|14,38", Righe)
+                       Assert.Contains("31-12-2019|0,00|0,00|11500,00|0|0|0,00", Righe)
                        ' "Calcola Budget": the balance is the previous year's opening only.
                        F.CheckBox1.Checked = True
                        Dim Budget As New List(Of String)
                        Elenco(Budget)
                        F.Button24.PerformClick()
-                       Assert.Contains("|10-03-2019|0,00|2000,00|7000,00|21|3|12,25", Budget)
+                       Assert.Contains("10-03-2019|0,00|2000,00|7000,00|21|3|12,25", Budget)
                    Finally
                        F.Close()
                    End Try
@@ -105,7 +86,7 @@ Public Class ReportsBCoPfnTests
     Public Sub EstrattoContoWithoutCompanyIsRefused()
         Esegui(Sub()
                    Dati()
-                   Dim F = Apri("")
+                   Dim F = ApriReportsBCo("")
                    Try
                        Dim Msg As String = Nothing
                        Rispondi("MessageBoxForm", Sub(m)

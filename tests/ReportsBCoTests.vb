@@ -22,10 +22,7 @@ Public Class ReportsBCoTests
 
     ''' <summary>The window as Frm_BCo's Reports › BCo opens it: the default instance, company R1 chosen.</summary>
     Private Shared Function Apri(Optional ByVal azienda As String = "R1 - Rnove uno") As Frm_ReportsBCo
-        Dim F = Finestre.Frm_ReportsBCo
-        F.Show()
-        Attendi(100)
-        If azienda <> "" Then F.ComboBox1.Text = azienda
+        Dim F = ApriReportsBCo(azienda)
         F.ComboDataTrim.Text = "30/06/2019"
         Return F
     End Function
@@ -116,16 +113,6 @@ Public Class ReportsBCoTests
         Return L
     End Function
 
-    ''' <summary>Reads the rows of the list window (Frmelenco) the job opens, then closes it.</summary>
-    Private Shared Sub Elenco(ByVal righe As List(Of String))
-        Rispondi("Frmelenco", Sub(f)
-                                  For Each r As ListViewItem In DirectCast(f, Frmelenco).ListView1.Items
-                                      righe.Add(String.Join("|", r.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(x) x.Text)))
-                                  Next
-                                  f.Close()
-                              End Sub)
-    End Sub
-
     <Fact>
     Public Sub BilancioCeePrintsTheLinesOfQuery9()
         Esegui(Sub()
@@ -157,8 +144,8 @@ Public Class ReportsBCoTests
                        Elenco(Righe)
                        F.Button16.PerformClick()
                        Assert.Equal(2, Righe.Count)
-                       Assert.Contains(Righe, Function(r) r.EndsWith("|R9COSTI00001|R9JOB1|-900,0000"))
-                       Assert.Contains(Righe, Function(r) r.EndsWith("|R9RICAVI0001||2100,0000"))
+                       Assert.Contains("R9COSTI00001|R9JOB1|-900,0000", Righe)
+                       Assert.Contains("R9RICAVI0001||2100,0000", Righe)
                        Dim Ancora As New List(Of String)
                        Elenco(Ancora)
                        F.Button14.PerformClick()

@@ -145,4 +145,66 @@ Module Ui
         Loop
     End Sub
 
+    ''' <summary>A control and everything inside it.</summary>
+    Function Controlli(ByVal c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(Controlli(x)))
+    End Function
+
+    ''' <summary>Answers the next MsgBox Yes or No, keeping its text in testi; poi runs first.</summary>
+    Sub Msg(Optional ByVal si As Boolean = True, Optional ByVal testi As List(Of String) = Nothing, Optional ByVal poi As Action = Nothing)
+        Rispondi("MessageBoxForm", Sub(m)
+                                       If testi IsNot Nothing Then testi.Add(CStr(m.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(m)))
+                                       If poi IsNot Nothing Then poi()
+                                       m.DialogResult = If(si, DialogResult.Yes, DialogResult.No)
+                                   End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Reads the rows of the next list window (columns from 1, joined by |), then picks the row that
+    ''' starts with scelta (a double click) or closes the window; poi runs before that.
+    ''' </summary>
+    Sub Elenco(ByVal righe As List(Of String), Optional ByVal scelta As String = Nothing, Optional ByVal poi As Action = Nothing)
+        Rispondi("Frmelenco", Sub(f)
+                                  Dim L = DirectCast(f, Frmelenco).ListView1
+                                  For Each i As ListViewItem In L.Items
+                                      righe.Add(String.Join("|", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Skip(1).Select(Function(x) x.Text)))
+                                      If scelta IsNot Nothing AndAlso righe.Last().StartsWith(scelta) Then i.Selected = True
+                                  Next
+                                  If poi IsNot Nothing Then poi()
+                                  If scelta IsNot Nothing Then GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(L, {EventArgs.Empty}) Else f.Close()
+                              End Sub)
+    End Sub
+
+    ''' <summary>Opens Frm_BCo from Frm_Menu's button (a child of a main window), then picks the year and the company.</summary>
+    Function ApriBCo(ByVal azienda As String, ByVal anno As Integer) As Frm_BCo
+        Dim Mdi As New Form With {.IsMdiContainer = True}
+        Mdi.Show()
+        Finestre.Frm_Menu.MdiParent = Mdi
+        Finestre.Frm_Menu.Show()
+        Finestre.Frm_Menu.Button1.PerformClick()
+        Dim F = Finestre.Frm_BCo
+        F.ComboBox3.SelectedItem = anno.ToString
+        For Each a As String In F.ComboBox1.Items
+            If azienda <> "" AndAlso a.StartsWith(azienda) Then F.ComboBox1.SelectedItem = a
+        Next
+        Return F
+    End Function
+
+    ''' <summary>Closes a window that ApriBCo's way opened, the menu and the main window.</summary>
+    Sub Chiudi(ByVal f As Form)
+        Dim Mdi = f.MdiParent
+        f.Close()
+        Finestre.Frm_Menu.Close()
+        If Mdi IsNot Nothing Then Mdi.Close()
+    End Sub
+
+    ''' <summary>Frm_ReportsBCo as Frm_BCo's Reports › BCo opens it: the default instance, the company chosen.</summary>
+    Function ApriReportsBCo(ByVal azienda As String) As Frm_ReportsBCo
+        Dim F = Finestre.Frm_ReportsBCo
+        F.Show()
+        Attendi(100)
+        If azienda <> "" Then F.ComboBox1.Text = azienda
+        Return F
+    End Function
+
 End Module

@@ -100,6 +100,8 @@ Namespace ADODB
             ' Zero dates come back as Date; TINYINT flags stay numbers (the code compares them with 0/1).
             Dest.ConvertZeroDateTime = True
             Dest.TreatTinyAsBoolean = False
+            ' Reports hand their values on as session variables (Set @X = ?) to the query they print.
+            Dest.AllowUserVariables = True
             Db = New MySqlConnection(Dest.ConnectionString)
             Db.Open()
             Comando("SET SESSION sql_mode='MSSQL'", False).ExecuteNonQuery()

@@ -1,5 +1,5 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
-Partial Class Frm_Fidi
+Partial MustInherit Class Frm_Tabella
     Inherits System.Windows.Forms.Form
 
     'Form overrides dispose to clean up the component list.
@@ -50,7 +50,7 @@ Partial Class Frm_Fidi
         Me.CmdFine.Name = "CmdFine"
         Me.CmdFine.TabIndex = 1
         '
-        'Frm_Fidi
+        'Frm_Tabella
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
@@ -58,8 +58,7 @@ Partial Class Frm_Fidi
         Me.Controls.Add(Me.DataGridView1)
         Me.Controls.Add(Me.CmdFine)
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
-        Me.Text = "Gestione fidi"
-        Me.Name = "Frm_Fidi"
+        Me.Name = "Frm_Tabella"
         CType(Me.DataGridView1, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
 
