@@ -1,11 +1,8 @@
 Partial Public Class Frm_ReportsBCo
     Inherits System.Windows.Forms.Form
 
-    ' Buttons whose report is joined here. The other buttons stay without handler: their
-    ' reports (StampaBudget, StampaConfrontoDirezionale, StampaReport_DPZ, StampaConfrontoBilanciCEE,
-    ' StampaMensilizzatoBilanciCEE, StampaActualForecastMensilizzato, StampaActualTrimestrale,
-    ' StampaBudgetVSforecast, StampaConsolidato, StampaRiepilogoCommesse) print the query left in
-    ' QryElenco, and nothing in the program gives that query.
+    ' Buttons whose report is joined here; the reports that print QryElenco get it from
+    ' Frm_ReportsBCo.Budget.vb, .Direzionale.vb and .Mensile.vb.
 
     Private Sub Button34_Click(sender As Object, e As EventArgs) Handles Button34.Click
         ' Builds its own queries from ComboData1/2, the months and RadioButton2.

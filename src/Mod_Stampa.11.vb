@@ -72,7 +72,7 @@ Partial Module Mod_Stampa
         lungColonne = (Dt.Columns.Count - 4) * 60 + 60
 
         Dim River As Integer = 0
-        While River < Dt.Rows.Count - 1
+        While River < Dt.Rows.Count
 
             ' A change of Liv0 closes the previous group. titolo still holds that group's
             ' DescriLivo, and TotCol is cleared as it is printed.

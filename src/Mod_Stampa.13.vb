@@ -344,7 +344,7 @@ Partial Module Mod_Stampa
             End If
         Next I
 
-        For I As Integer = 1 To 12
+        For I As Integer = 1 To 20
             TotaliImprese(I) = TotaliImprese(I) + SubTotaliImprese(I)
             SubTotaliImprese(I) = 0
             ImportiTotali(I) = 0

@@ -93,26 +93,6 @@ Public Class ReportsBCoTests
                End Sub)
     End Sub
 
-    ''' <summary>Answers the InputBoxes (under Mono a plain form captioned with the title) one after another.</summary>
-    Private Shared Sub Titoli(ByVal titolo As String, ByVal ParamArray testi() As String)
-        If testi.Length = 0 Then Return
-        Rispondi(titolo, Sub(f)
-                                  Dim Figli = Discendenti(f)
-                                  Figli.OfType(Of TextBox)().First().Text = testi(0)
-                                  Titoli(titolo, testi.Skip(1).ToArray())
-                                  Figli.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
-                              End Sub)
-    End Sub
-
-    Private Shared Function Discendenti(ByVal c As Control) As List(Of Control)
-        Dim L As New List(Of Control)
-        For Each x As Control In c.Controls
-            L.Add(x)
-            L.AddRange(Discendenti(x))
-        Next
-        Return L
-    End Function
-
     <Fact>
     Public Sub BilancioCeePrintsTheLinesOfQuery9()
         Esegui(Sub()

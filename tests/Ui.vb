@@ -207,4 +207,19 @@ Module Ui
         Return F
     End Function
 
+    ''' <summary>Answers the InputBoxes captioned titolo (under Mono a form with that caption), one text each.</summary>
+    Sub Titoli(ByVal titolo As String, ByVal ParamArray testi() As String)
+        If testi.Length = 0 Then Return
+        Rispondi(titolo, Sub(f)
+                             Controlli(f).OfType(Of TextBox)().First().Text = testi(0)
+                             Titoli(titolo, testi.Skip(1).ToArray())
+                             Controlli(f).OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+                         End Sub)
+    End Sub
+
+    ''' <summary>The lines of a PDF's text that hold the word, blanks squeezed.</summary>
+    Function RighePdf(ByVal testo As String, ByVal parola As String) As List(Of String)
+        Return testo.Split({vbLf}, StringSplitOptions.None).Where(Function(r) r.Contains(parola)).Select(Function(r) System.Text.RegularExpressions.Regex.Replace(r.Trim(), "\s+", " ")).ToList()
+    End Function
+
 End Module
