@@ -12,7 +12,7 @@ Public Class StartTests
     Private Shared Function Avvia(ByVal codice As String, ByVal password As String, Optional ByVal primaPassword As String = Nothing) As FrmMDI
         If primaPassword IsNot Nothing Then
             ' A wrong password first: the dialog says so and stays open for the right one.
-            Rispondi("LoginForm1", Sub(f) Accedi(f, codice, primaPassword))
+            Rispondi("LoginForm1", Sub(f) Accedi(f, codice, primaPassword, False))
             Rispondi("MessageBoxForm", Sub(m)
                                            m.Close()
                                            Rispondi("LoginForm1", Sub(f) Accedi(f, codice, password))
@@ -26,13 +26,13 @@ Public Class StartTests
         Return Mdi
     End Function
 
-    Private Shared Sub Accedi(ByVal f As Form, ByVal codice As String, ByVal password As String)
+    Private Shared Sub Accedi(ByVal f As Form, ByVal codice As String, ByVal password As String, Optional ByVal giusta As Boolean = True)
         Dim L = DirectCast(f, LoginForm1)
         L.UsernameTextBox.Text = codice
         L.PasswordTextBox.Text = password
-        L.OK.PerformClick()
         ' The font check that follows the login tells that the font could not be downloaded.
-        If L.DialogResult = DialogResult.OK Then Rispondi("MessageBoxForm", Sub(m) m.Close())
+        If giusta Then Rispondi("MessageBoxForm", Sub(m) m.Close())
+        L.OK.PerformClick()
     End Sub
 
     <Fact>
