@@ -99,9 +99,9 @@ Module DBase
     ''' <summary>
     ''' Risconto di una riga di primanota (JournalEntryId, SubId) del database ERP dbName: il costo
     ''' della sua analitica è tolto dal mese di competenza e ripartito sui mesi del periodo d'uso
-    ''' (StartingOfUseDate-EndingOfUseDate) in proporzione ai giorni. Le scritture nuove sono una
-    ''' registrazione (MA_JournalEntries) con RefNo = JournalEntryId in esadecimale-SubId e i suoi
-    ''' movimenti analitici (RefNo ...-1, -2, …); la riga è poi segnata 'OK' in BCO_PNotaRGenRisc.
+    ''' (StartingOfUseDate-EndingOfUseDate) in proporzione ai giorni. Le scritture nuove sono, per
+    ''' ogni movimento (RefNo = JournalEntryId in esadecimale-SubId-1, -2, …), una registrazione
+    ''' (MA_JournalEntries) con il suo movimento analitico; la riga è poi segnata 'OK' in BCO_PNotaRGenRisc.
     ''' </summary>
     Public Sub GeneraRisconti(Azienda As String, dbName As String, JournalEntryId As Long, SubId As Integer, Descrizione As String)
         Dim Rs As New ADODB.Recordset
@@ -124,18 +124,15 @@ Module DBase
 
         Db.BeginTrans()
         Try
-            Dim IdPNota As Long = ProssimoId(dbName & ".dbo.MA_JournalEntries", "JournalEntryId")
-            Comando("Insert into " & dbName & ".dbo.MA_JournalEntries (JournalEntryId, RefNo, DocNo, PostingDate, AccrualDate, DocumentDate) values (?, ?, ?, ?, ?, ?)",
-                    IdPNota, Rif, Descrizione, Registrazione, Registrazione, Registrazione).Execute()
             ' Movimento 1 storna il costo nel mese di competenza, i seguenti lo ripartiscono sui mesi d'uso.
-            ScriviRisconto(dbName, Righe, IdPNota, Rif & "-1", Descrizione, Nothing, -1)
+            ScriviRisconto(dbName, Righe, Registrazione, Rif & "-1", Descrizione, Nothing, -1)
             Dim Movimento As Integer = 1
             Dim Mese As Date = New Date(Inizio.Year, Inizio.Month, 1)
             Do While Mese <= Fine
                 Dim Dal As Date = If(Mese < Inizio, Inizio, Mese)
                 Dim Al As Date = If(Mese.AddMonths(1).AddDays(-1) > Fine, Fine, Mese.AddMonths(1).AddDays(-1))
                 Movimento += 1
-                ScriviRisconto(dbName, Righe, IdPNota, Rif & "-" & Movimento, Descrizione, Al, ((Al - Dal).Days + 1) / Giorni)
+                ScriviRisconto(dbName, Righe, Registrazione, Rif & "-" & Movimento, Descrizione, Al, ((Al - Dal).Days + 1) / Giorni)
                 Mese = Mese.AddMonths(1)
             Loop
             Comando("Delete from BCO_PNotaRGenRisc where Azienda = ? and IdPNota = ? and Riga = ?", Azienda, JournalEntryId, SubId).Execute()
@@ -147,9 +144,13 @@ Module DBase
         End Try
     End Sub
 
-    ' Un movimento analitico (testata e righe) con gli importi delle righe di origine per Quota;
-    ' Competenza Nothing lascia la data di competenza di ciascuna riga.
-    Private Sub ScriviRisconto(dbName As String, Righe As DataTable, IdPNota As Long, RefNo As String, Descrizione As String, Competenza As Object, Quota As Double)
+    ' Una registrazione con il suo movimento analitico (testata e righe), RefNo uguale, con gli
+    ' importi delle righe di origine per Quota: "Cancellazione risconti errati" toglie per RefNo
+    ' ogni registrazione con il suo movimento. Competenza Nothing lascia quella di ciascuna riga.
+    Private Sub ScriviRisconto(dbName As String, Righe As DataTable, Registrazione As Date, RefNo As String, Descrizione As String, Competenza As Object, Quota As Double)
+        Dim IdPNota As Long = ProssimoId(dbName & ".dbo.MA_JournalEntries", "JournalEntryId")
+        Comando("Insert into " & dbName & ".dbo.MA_JournalEntries (JournalEntryId, RefNo, DocNo, PostingDate, AccrualDate, DocumentDate) values (?, ?, ?, ?, ?, ?)",
+                IdPNota, RefNo, Descrizione, Registrazione, Registrazione, Registrazione).Execute()
         Dim EntryId As Long = ProssimoId(dbName & ".dbo.MA_CostAccEntries", "EntryId")
         Dim Totale As Decimal = 0
         Dim Riga As Integer = 0

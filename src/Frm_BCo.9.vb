@@ -270,8 +270,8 @@ Partial Public Class Frm_BCo
         If BC = False Then
             quer = quer & "FROM " & nDataBase & ".dbo.MA_CostAccEntriesDetail as TblA LEFT JOIN " & nDataBase & ".dbo.MA_CostAccEntries as TblB on TblA.EntryId = TblB.EntryId "
         Else
-            quer = quer & "FROM (Select *, Id as EntryId, 0 as Line, '" & TestoSql(Me.ComboBox2.Text) & "' as Job, 0 as CodeType, '' as CostCenter, ValueDate as AccrualDate, Id as RefNo, 0 as Perc, '' as Notes from BC_MovimentiIndustriale where Azienda = '" & Azienda & "') as TblA "
-            quer = quer & "Left Join (Select Id, '' as Notes from BC_MovimentiIndustriale where Azienda = '" & Azienda & "') as TblB on TblA.Id = TblB.Id "
+            quer = quer & "FROM (Select *, Id as EntryId, 0 as Line, '" & TestoSql(Me.ComboBox2.Text) & "' as Job, 0 as CodeType, '' as CostCenter, ValueDate as AccrualDate, ValueDate as PostingDate, Id as RefNo, 0 as Perc, '' as Notes from BC_MovimentiIndustriale where Azienda = '" & Azienda & "') as TblA "
+            quer = quer & "Left Join (Select Id, '' as Notes, Account from BC_MovimentiIndustriale where Azienda = '" & Azienda & "') as TblB on TblA.Id = TblB.Id "
         End If
 
         If BC = False Then
@@ -281,7 +281,7 @@ Partial Public Class Frm_BCo
         End If
         ' Combined with TblC.IdMovAna is Null below, this left join keeps only movements with no
         ' budget link for this company and year.
-        quer = quer & "LEFT JOIN BCO_MovBudgetRDVociMovAnaR as TblC on TblA.EntryId = TblC.IdMovAna and TblA.Line = TblC.Riga and Azienda = '" & Azienda & "' and Anno = " & Anno.ToString()
+        quer = quer & "LEFT JOIN BCO_MovBudgetRDVociMovAnaR as TblC on TblA.EntryId = TblC.IdMovAna and TblA.Line = TblC.Riga and TblC.Azienda = '" & Azienda & "' and Anno = " & Anno.ToString()
         quer = quer & " where Year(TblA.PostingDate) = " & Anno.ToString() & " and TblC.IdMovAna is Null and TblA.CodeType <> 7995392 and TblA.Account > 'CA' Order By TblB.Account "
 
         QryElenco = quer

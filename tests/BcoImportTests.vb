@@ -53,17 +53,6 @@ Public Class BcoImportTests
                          End Sub)
     End Sub
 
-    Private Shared Function Righe(ByVal testo As String) As String
-        Dim Rs As New ADODB.Recordset, L As New List(Of String)
-        Rs.Open(testo, Db, 3, 1)
-        Do While Not Rs.EOF
-            L.Add(String.Join("|", Enumerable.Range(0, Rs.Fields.Count).Select(Function(k) CStr(If(IsDBNull(Rs.Fields(k).Value), "", Rs.Fields(k).Value)))))
-            Rs.MoveNext()
-        Loop
-        Rs.Close()
-        Return String.Join(";", L)
-    End Function
-
     ''' <summary>BCO-12: rows with empty column B make months of a voce closed by its month-12 row; every row adds to the budget total.</summary>
     <Fact>
     Public Sub ImportaBudgetWritesVociMonthsAndTotals()

@@ -35,11 +35,6 @@ Public Class BcoTests
         Return F
     End Function
 
-    ''' <summary>A user's click on a control that has no PerformClick (a list).</summary>
-    Private Shared Sub Clic(ByVal c As Control)
-        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
-    End Sub
-
     ''' <summary>Answers the next InputBox with the text (then the action registers what follows).</summary>
     Private Shared Sub Scrivi(ByVal testo As String, Optional ByVal poi As Action = Nothing)
         Rispondi("InputBoxForm", Sub(f)

@@ -222,4 +222,21 @@ Module Ui
         Return testo.Split({vbLf}, StringSplitOptions.None).Where(Function(r) r.Contains(parola)).Select(Function(r) System.Text.RegularExpressions.Regex.Replace(r.Trim(), "\s+", " ")).ToList()
     End Function
 
+    ''' <summary>The rows of a query on the program's connection: fields joined by |, rows by ;.</summary>
+    Function Righe(ByVal testo As String) As String
+        Dim Rs As New ADODB.Recordset, L As New List(Of String)
+        Rs.Open(testo, Db, 3, 1)
+        Do While Not Rs.EOF
+            L.Add(String.Join("|", Enumerable.Range(0, Rs.Fields.Count).Select(Function(k) CStr(If(IsDBNull(Rs.Fields(k).Value), "", Rs.Fields(k).Value)))))
+            Rs.MoveNext()
+        Loop
+        Rs.Close()
+        Return String.Join(";", L)
+    End Function
+
+    ''' <summary>A user's click on a control that has no PerformClick (a list).</summary>
+    Sub Clic(ByVal c As Control)
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
+    End Sub
+
 End Module

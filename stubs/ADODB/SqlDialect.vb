@@ -45,6 +45,11 @@ Namespace ADODB
                                   Return m.Groups(1).Value & L
                               End Function)
             T = T.Replace(Data, "")
+            ' The closing ORDER BY of a UNION names "alias.column" of the first branch: T-SQL takes it, MariaDB wants the column.
+            Dim Unione As Match = Regex.Match(T, "\bunion\b", Opz Or RegexOptions.RightToLeft)
+            If Unione.Success AndAlso T.Substring(Unione.Index).Count(Function(c) c = ")"c) <= T.Substring(Unione.Index).Count(Function(c) c = "("c) Then
+                T = Regex.Replace(T, "(\border\s+by\s)([^()]*)$", Function(m) m.Groups(1).Value & Regex.Replace(m.Groups(2).Value, "\b\w+\.(?=\w)", ""), Opz)
+            End If
             T = Top(T)
             ' 'a' + col + 'b' (string concatenation with +)
             T = Regex.Replace(T, "(" & Lit & "\d+" & Lit & ")\s*\+\s*([\w.`]+)\s*\+\s*(" & Lit & "\d+" & Lit & ")", "CONCAT($1, $2, $3)")
