@@ -685,7 +685,7 @@ GROUP BY
 	Saldo,
 	NGiorni,
 	Mese,
-	Interessi, Tipo 
+	Interessi 
 ORDER BY
 	ValueDate"
         End If

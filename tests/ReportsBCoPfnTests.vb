@@ -104,4 +104,45 @@ Public Class ReportsBCoPfnTests
                End Sub)
     End Sub
 
+    ''' <summary>
+    ''' BC company AB: the movements of AC02AB8IMP01 come from BC_MovimentiCoGe (opening entry 10000 on 01/01/2019,
+    ''' +2000 on 10/03, -500 on 15/06; 900 of 2018 stays out); the ERP opening balance (7000) counts 0.
+    ''' </summary>
+    <Fact>
+    Public Sub EstrattoContoOfABReadsTheBcMovements()
+        Esegui(Sub()
+                   Dati()
+                   Sql("Delete from AA_Aziende where Codice = 'AB'",
+                       "Delete from BC_MovimentiCoGe where Azienda = 'AB'",
+                       "Delete from Briririo_Net.MA_ChartOfAccounts where Account = 'AC02AB8IMP01'",
+                       "Delete from Briririo_Net.MA_ChartOfAccountsBalances where Account = 'AC02AB8IMP01'",
+                       "Insert into AA_Aziende (Codice, Descrizione, DatabaseName, BC, SequenzaReport) Values ('AB', 'AB R8', 'Briririo_Net', 1, 0)",
+                       "Insert into Briririo_Net.MA_ChartOfAccounts (Account, Description) Values ('AC02AB8IMP01', 'Crediti impropri AB8')",
+                       "Insert into Briririo_Net.MA_ChartOfAccountsBalances (Account, BalanceYear, BalanceMonth, BalanceType, Debit, Credit) Values ('AC02AB8IMP01', 2019, 1, 3145728, 7000, 0)",
+                       "Insert into BC_MovimentiCoGe (Azienda, Id, Account, ValueDate, DebitCreditSign, Amount, Debit, Credit) Values " &
+                       "('AB', 1, 'AC02AB8IMP01', '2019-01-01', 4980736, 10000, 10000, 0), ('AB', 2, 'AC02AB8IMP01', '2019-03-10', 4980736, 2000, 2000, 0), " &
+                       "('AB', 3, 'AC02AB8IMP01', '2019-06-15', 4980737, 500, 0, 500), ('AB', 4, 'AC02AB8IMP01', '2018-06-15', 4980736, 900, 900, 0)")
+                   Dim F = ApriReportsBCo("AB - AB R8")
+                   Try
+                       Assert.Equal("AC02AB8IMP01 - Crediti impropri AB8", F.ComboBox3.Text)
+                       F.ComboBox4.Text = "2019"
+                       F.TextBox2.Text = "3"
+                       Dim Righe As New List(Of String)
+                       Elenco(Righe)
+                       F.Button24.PerformClick()
+                       ' Debits show under Entrata here; the 1 January row counts one day more (31).
+                       Assert.Contains("31-12-2018|0,00|0,00|0,00|1|1|0,00", Righe)
+                       Assert.Contains("01-01-2019|10000,00|0,00|10000,00|31|1|25,83", Righe)
+                       Assert.Contains("28-02-2019|0,00|0,00|10000,00|10|3|8,33", Righe)
+                       Assert.Contains("10-03-2019|2000,00|0,00|12000,00|21|3|21,00", Righe)
+                       Assert.Contains("15-06-2019|0,00|500,00|11500,00|15|6|14,38", Righe)
+                       Assert.Contains("31-12-2019|0,00|0,00|11500,00|0|0|0,00", Righe)
+                       ' 31/12/2018, 12 month ends, 3 movement dates: nothing of 2018 nor of the ERP journal.
+                       Assert.Equal(16, Righe.Count)
+                   Finally
+                       F.Close()
+                   End Try
+               End Sub)
+    End Sub
+
 End Class
