@@ -6,8 +6,7 @@ Public Class GraficiTests
     ''' <summary>
     ''' Company G1 (ERP DorbeVan_Net) archived on 30/09/2047: manager "G19 Rossi" (jobs G19J1, G19J2) has
     ''' revenue 1000 + 500 and cost -600 plus an account reclassified ZZ; "G19 Bianchi" (G19J3) has cost
-    ''' -300 and company G2's revenue, which is not counted. Frm_ReportsBCo's Load selects the first
-    ''' budget archive, so one stands (01/01/2047).
+    ''' -300 and company G2's revenue, which is not counted.
     ''' </summary>
     Private Shared Sub Dati()
         Sql("Delete from AA_Aziende where Codice in ('G1', 'G2')",
@@ -15,8 +14,6 @@ Public Class GraficiTests
             "Insert into AA_Parametri (Id, Valore) Select 16, '2.5' from DUAL where not exists (Select * from AA_Parametri where Id = 16)",
             "Delete from DorbeVan_Net.MA_Jobs where Job like 'G19%'",
             "Insert into DorbeVan_Net.MA_Jobs (Job, Description, ContactPerson) Values ('G19J1', 'Cantiere G19 uno', 'G19 Rossi'), ('G19J2', 'Cantiere G19 due', 'G19 Rossi'), ('G19J3', 'Cantiere G19 tre', 'G19 Bianchi')",
-            "Delete from BCO_ArchivioBudget where Azienda in ('G1', 'G2')",
-            "Insert into BCO_ArchivioBudget (Azienda, Commessa, Pdc, DataArchiviazione, MeseComp, ImportoBudget) Values ('G1', 'G19J1', 'G19RICAVI', '2047-01-01', 1, 0)",
             "Delete from BCO_ArchivioBudgetDinamico where Azienda in ('G1', 'G2')",
             "Insert into BCO_ArchivioBudgetDinamico (Azienda, Commessa, Pdc, Descri, DataArchiviazione, AnnoComp, MeseComp, ImportoBudget) Values " &
             "('G1', 'G19J1', 'G19RICAVI', 'Ricavi', '2047-09-30', 2047, 3, 1000), ('G1', 'G19J2', 'G19RICAVI', 'Ricavi', '2047-09-30', 2047, 7, 500), " &

@@ -3,14 +3,11 @@ Public Class ReportsBCoPfnTests
 
     ''' <summary>
     ''' Companies Y1 (DorbeVan_Net) and Y2 (Briririo_Net). Button21 joins the journals of every
-    ''' company, so a company row without a database name (another test's) is dropped. The window's
-    ''' Load selects the first budget archive, so one stands.
+    ''' company, so a company row without a database name (another test's) is dropped.
     ''' </summary>
     Private Shared Sub Dati()
         Sql("Delete from AA_Aziende where Codice in ('Y1', 'Y2') or (SequenzaReport >= 0 and IFNULL(DatabaseName, '') = '')",
-            "Insert into AA_Aziende (Codice, Descrizione, DatabaseName, RagSociale, SequenzaReport) Values ('Y1', 'Ypsilon uno', 'DorbeVan_Net', 'Y1 Costruzioni Spa', 0), ('Y2', 'Ypsilon due', 'Briririo_Net', 'Y2 Immobiliare Srl', 0)",
-            "Delete from BCO_ArchivioBudget where Azienda = 'Y1'",
-            "Insert into BCO_ArchivioBudget (Azienda, Commessa, Pdc, DataArchiviazione, MeseComp, ImportoBudget) Values ('Y1', '', 'Y22', '2019-01-01', 1, 0)")
+            "Insert into AA_Aziende (Codice, Descrizione, DatabaseName, RagSociale, SequenzaReport) Values ('Y1', 'Ypsilon uno', 'DorbeVan_Net', 'Y1 Costruzioni Spa', 0), ('Y2', 'Ypsilon due', 'Briririo_Net', 'Y2 Immobiliare Srl', 0)")
         For Each d In {"DorbeVan_Net", "Briririo_Net"}
             Sql("Delete from " & d & ".MA_JournalEntriesGLDetail where Account like '%Y22%'",
                 "Delete from " & d & ".MA_ChartOfAccounts where Account like '%Y22%'",
