@@ -13,7 +13,6 @@ Public Class ReportsBCoPfnTests
                 "Delete from " & d & ".MA_ChartOfAccounts where Account like '%Y22%'",
                 "Delete from " & d & ".MA_ChartOfAccountsBalances where Account like '%Y22%'")
         Next
-        If NomeUtente Is Nothing Then NomeUtente = "h22"
     End Sub
 
     <Fact>

@@ -15,7 +15,6 @@ Public Class ReportsBCoTests
             "('R1', '', 'R9RICAVI0001', 'Ricavi vendite R9', '2019-06-30', 2019, 2, 1300), ('R1', '', 'R9RICAVI0001', 'Ricavi vendite R9', '2019-06-30', 2019, 5, 2100), ('R1', 'R9JOB1', 'R9COSTI00001', 'Costi cantiere R9', '2019-06-30', 2019, 4, -900)",
             "Insert into BCO_ZRiclassifica_PDC_DB (ID_Az, Conto, Descri, Riclassifica, RiclAgg, Riclassifica_GS_C) Values " &
             "('R1', 'R9RICAVI0001', 'Ricavi vendite R9', 'A1', 'RICAVI', 'RICAVI'), ('R1', 'R9COSTI00001', 'Costi cantiere R9', 'B7', 'COSTI', 'COSTI')")
-        If NomeUtente Is Nothing Then NomeUtente = "h9a"
         ' CreaPDF retries until it can save: its folder (below the runner's working folder) must exist.
         IO.Directory.CreateDirectory("C:/windows/temp")
     End Sub

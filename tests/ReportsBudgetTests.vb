@@ -33,7 +33,6 @@ Public Class ReportsBudgetTests
             "Insert into BCO_ZAggregaCosti (Liv0, Liv2, DescriLivo) Values ('U9A', 'U9R', 'RICAVI'), ('U9B', 'U9C', 'COSTI VARIABILI')",
             "Insert into DorbeVan_Net.MA_ChartOfAccounts (Account, Description) Values ('U9COS0000001', 'Conto costi U9 ERP')",
             "Insert into DorbeVan_Net.MA_Jobs (Job, Description, Disabled) Values ('U9JOB1', 'Cantiere U9 uno', 0)")
-        If NomeUtente Is Nothing Then NomeUtente = "h9a"
     End Sub
 
     Private Shared Function Apri() As Frm_ReportsBCo

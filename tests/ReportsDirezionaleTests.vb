@@ -23,7 +23,6 @@ Public Class ReportsDirezionaleTests
             "('V2', 'V9RIC0000001', 'Ricavi V9 vendite', 'V9R', 'V9RICAVI', 'V9RICAVI')",
             "Insert into BCO_ZAggregaCosti (Liv0, Liv2, DescriLivo) Values ('V9A', 'V9R', 'RICAVI'), ('V9B', 'V9C', 'COSTI VARIABILI')",
             "Insert into BCO_ZAggregaCosti_Commesse (Ordine, Liv0, Liv1, Liv2, Descri, Scratch) Values (9101, 'A01', 'V9RICAVI', '', 'Ricavi V9 generali', 1), (9102, 'A2', 'V9COSTI', 'C', 'Costi V9 di commessa', 1)")
-        If NomeUtente Is Nothing Then NomeUtente = "h9b"
         IO.Directory.CreateDirectory("C:/windows/temp")
     End Sub
 

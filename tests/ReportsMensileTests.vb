@@ -28,7 +28,6 @@ Public Class ReportsMensileTests
             "Insert into BCO_ZAggregaCosti (Liv0, Liv2, DescriLivo) Values ('W91', 'W9A1', 'RICAVI W9'), ('W92', 'W9B7', 'COSTI W9')",
             "Insert into DorbeVan_Net.MA_ChartOfAccounts (Account, Description) Values ('W9RICAVI0001', 'Conto ricavi W9'), ('W9COSTI00001', 'Conto costi W9')",
             "Insert into DorbeVan_Net.MA_Jobs (Job, Description, Disabled) Values ('W9JOB1', 'Cantiere W9 uno', 0), ('W9JOB2', 'Cantiere W9 due', 0)")
-        If NomeUtente Is Nothing Then NomeUtente = "h9c"
     End Sub
 
     Private Shared Function Apri() As Frm_ReportsBCo

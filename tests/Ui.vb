@@ -94,6 +94,8 @@ Module Ui
         PasswordXXX = LeggiINI(fileini, "DATABASE", "PassWord")
         DriverXXX = LeggiINI(fileini, "DATABASE", "Driver")
         Connettidb()
+        ' The user the login sets; the windows read it (StartTests log in for themselves).
+        NomeUtente = "TEST"
         ' Frm_ReportsBCo's Load selects the first budget archive: an installation has one, a fresh
         ' database not (company Z0, 01/01/2000).
         Sql("Insert into BCO_ArchivioBudget (Azienda, Commessa, Pdc, DataArchiviazione, MeseComp, ImportoBudget) Select 'Z0', '', '', '2000-01-01', 1, 0 from DUAL where not exists (Select * from BCO_ArchivioBudget)")
