@@ -1,5 +1,3 @@
-Imports ADODB
-
 Partial Public Class Frm_AssociaScritture
 
     ''' <summary>

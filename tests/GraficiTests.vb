@@ -11,7 +11,6 @@ Public Class GraficiTests
     Private Shared Sub Dati()
         Sql("Delete from AA_Aziende where Codice in ('G1', 'G2')",
             "Insert into AA_Aziende (Codice, Descrizione, DatabaseName, RagSociale, SequenzaReport) Values ('G1', 'Gdiciannove uno', 'DorbeVan_Net', 'G1 Costruzioni Spa', 1), ('G2', 'Gdiciannove due', 'DorbeVan_Net', 'G2 Srl', 2)",
-            "Insert into AA_Parametri (Id, Valore) Select 16, '2.5' from DUAL where not exists (Select * from AA_Parametri where Id = 16)",
             "Delete from DorbeVan_Net.MA_Jobs where Job like 'G19%'",
             "Insert into DorbeVan_Net.MA_Jobs (Job, Description, ContactPerson) Values ('G19J1', 'Cantiere G19 uno', 'G19 Rossi'), ('G19J2', 'Cantiere G19 due', 'G19 Rossi'), ('G19J3', 'Cantiere G19 tre', 'G19 Bianchi')",
             "Delete from BCO_ArchivioBudgetDinamico where Azienda in ('G1', 'G2')",

@@ -5,7 +5,7 @@ Public Class ReportsBCoTests
     Private Shared Sub Dati()
         Sql("Delete from AA_Aziende where Codice in ('R1', 'R2')",
             "Insert into AA_Aziende (Codice, Descrizione, DatabaseName, RagSociale, SequenzaReport) Values ('R1', 'Rnove uno', 'DorbeVan_Net', 'R1 Costruzioni Spa', 1), ('R2', 'Rnove due', 'DorbeVan_Net', 'R2 Immobiliare Srl', 2)",
-            "Insert into AA_Parametri (Id, Valore) Select 16, '2.5' from DUAL where not exists (Select * from AA_Parametri where Id = 16)",
+            "Update AA_Parametri set Valore = '2.5' where Id = 16",
             "Delete from BCO_ArchivioBudget where Azienda in ('R1', 'R2')",
             "Delete from BCO_ArchivioBudgetDinamico where Azienda in ('R1', 'R2')",
             "Delete from BCO_ZRiclassifica_PDC_DB where ID_Az in ('R1', 'R2')",

@@ -11,7 +11,6 @@ Public Class ReportsMensileTests
     Private Shared Sub Dati()
         Sql("Delete from AA_Aziende where Codice in ('W1', 'W2')",
             "Insert into AA_Aziende (Codice, Descrizione, DatabaseName, RagSociale, SequenzaReport) Values ('W1', 'Wnove uno', 'DorbeVan_Net', 'W1 Costruzioni Spa', 1)",
-            "Insert into AA_Parametri (Id, Valore) Select 16, '2.5' from DUAL where not exists (Select * from AA_Parametri where Id = 16)",
             "Delete from BCO_ArchivioBudget where Azienda in ('W1', 'W2')",
             "Delete from BCO_ArchivioBudgetDinamico where Azienda in ('W1', 'W2')",
             "Delete from BCO_ZRiclassifica_PDC_DB where ID_Az in ('W1', 'W2')",
