@@ -100,6 +100,7 @@ Partial Public Class FrmMDI
             If rr - r > 1 Then Exit Do
         Loop
         I.Close()
+        I.Dispose() ' Mono leaves an MDI child open when it is closed during its parent's Load
         Application.DoEvents()
 
         Me.StatusBar1.Panels.Item(1).Text = Versione

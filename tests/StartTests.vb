@@ -49,6 +49,10 @@ Public Class StartTests
                        Assert.False(Mdi.MenuItem13.Available)
                        Assert.False(Mdi.MenuItem19.Available)
                        Assert.Equal(Versione, Mdi.StatusBar1.Panels.Item(1).Text)
+                       ' The main window keeps at least its designer's client area (it shrank to its content under Mono),
+                       ' and the splash is gone after the start.
+                       Assert.True(Mdi.ClientSize.Width >= 1329 And Mdi.ClientSize.Height >= 610, Mdi.ClientSize.ToString())
+                       Assert.DoesNotContain(Mdi.MdiChildren, Function(f) TypeOf f Is FrmSplash)
                    Finally
                        Mdi.Close()
                    End Try
