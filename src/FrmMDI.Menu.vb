@@ -50,4 +50,20 @@ Partial Public Class FrmMDI
         StampaReportCommesseOperative()
     End Sub
 
+    ''' <summary>
+    ''' Cashflow › Crea budget anno successivo (da BCO ricalcolato): il budget dell'anno chiesto per
+    ''' le aziende di XX_BCORettificato_New, una voce per conto con i suoi mesi (descrizione e % IVA
+    ''' del conto da AA_PdC, come l'interrogazione IVA), scritto come l'importazione del budget da
+    ''' Excel (Frm_BCo.ScriviBudget).
+    ''' </summary>
+    Private Sub MenuItem31_Click(sender As Object, e As EventArgs) Handles MenuItem31.Click
+        Dim Anno As Integer = CInt(Val(InputBox("Anno del nuovo budget", "Crea budget anno successivo", Year(Now) + 1)))
+        If Anno = 0 Then Exit Sub
+        Dim Sorgente As String = "Select X.Azienda, X.Commessa, X.Pdc as PdC, 0 as Voce, 0 as TipoCliFor, '' as CliFor, Coalesce(P.DescrizioneConto, '') as Descri, '' as TipoManFin, 0 as SpostaMesi, " &
+            "0 as ImportoVoce, Coalesce(P.PercIVA, 0) as PercIVA, ? as AnnoComp, X.MeseComp, ? as AnnoFin, X.MeseComp as MeseFin, Sum(X.Importo) as Importo from XX_BCORettificato_New as X " &
+            "Left Join (Select Pdc, Max(DescrizioneConto) as DescrizioneConto, Max(PercIVA) as PercIVA from AA_PdC Group By Pdc) as P on X.Pdc = P.Pdc " &
+            "Group By X.Azienda, X.Commessa, X.Pdc, P.DescrizioneConto, P.PercIVA, X.MeseComp Order By X.Azienda, X.Commessa, X.Pdc, X.MeseComp"
+        If Frm_BCo.ScriviBudget("Azienda in (Select Azienda from XX_BCORettificato_New) and Anno = ?", {Anno}, Sorgente, {Anno, Anno}, Anno) Then MsgBox("Elaborazione terminata")
+    End Sub
+
 End Class

@@ -444,4 +444,29 @@ Partial Public Class Frm_BCoStorico
         RSElenco.Close()
     End Sub
 
+    ''' <summary>
+    ''' "Aggiorna lo storico": l'archivio scelto (ComboBox5) di azienda, commessa e anno riscritto dal
+    ''' budget attuale (come Crea archivio di Frm_BCo), se confermato.
+    ''' </summary>
+    Private Sub Button15_Click(sender As Object, e As EventArgs) Handles Button15.Click
+        If ComboBox1.Text = "" Or ComboBox2.Text = "" Or ComboBox5.Text = "" Then
+            MsgBox("Indicare azienda, commessa e archiviazione", MsgBoxStyle.Information, "A T T E N Z I O N E !!!")
+            Exit Sub
+        End If
+        If MsgBox("L'archivio del " & ComboBox5.Text & " della commessa " & ComboBox2.Text & " sarà sostituito dal budget attuale: procedo?", MsgBoxStyle.YesNo Or MsgBoxStyle.DefaultButton2 Or MsgBoxStyle.Question, "Aggiorna lo storico") <> MsgBoxResult.Yes Then Exit Sub
+
+        Db.BeginTrans()
+        Try
+            Dim Valori As New List(Of Object)
+            Comando("Delete from " & Tabella() & " " & Archiviate(Valori, Conto:=False), Valori.ToArray()).Execute()
+            Frm_BCo.Archivia(ComboBox5.Text, "Azienda = ? and Commessa = ? and Anno = ?", ComboBox1.Text.Substring(0, 2), ComboBox2.Text, CInt(ComboBox3.Text))
+            Db.CommitTrans()
+        Catch ex As Exception
+            Db.RollbackTrans()
+            MsgBox(ErrorToString())
+            Exit Sub
+        End Try
+        CaricaLista(TextBox2.Text)
+    End Sub
+
 End Class
