@@ -50,4 +50,48 @@ Partial Public Class FrmMDI
         StampaReportCommesseOperative()
     End Sub
 
+    ' Cantieri › Reports: the building-site reports window, a child of the main window as Frm_Menu
+    ' opens it.
+    Private Sub MenuItem51_Click(sender As Object, e As EventArgs) Handles MenuItem51.Click
+        Frm_Operativo.MdiParent = Me
+        Frm_Operativo.Show()
+    End Sub
+
+    ' Cantieri › Test: the print-preview test window, as its sibling "Test grafico" opens Frm_Grafici.
+    Private Sub TestToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles TestToolStripMenuItem.Click
+        Form1.ShowDialog()
+    End Sub
+
+    ''' <summary>
+    ''' Import/Export › Importa tabella commesse: AA_Commesse (Azienda, Commessa), which the checks
+    ''' of the cash flow read, rebuilt from the jobs (MA_Jobs) of each company's ERP database, all
+    ''' companies in one transaction.
+    ''' </summary>
+    Private Sub MenuItem35_Click(sender As Object, e As EventArgs) Handles MenuItem35.Click
+        Dim RsAz As New Recordset
+        RsAz.Open("Select * from AA_Aziende where BC = 0", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
+        Db.BeginTrans()
+        Try
+            Comando("Delete from AA_Commesse").Execute()
+            Do While Not RsAz.EOF
+                Comando("Insert into AA_Commesse (Azienda, Commessa) Select ?, Job from " & RsAz.Fields("DatabaseName").Value & ".dbo.MA_Jobs", RsAz.Fields("Codice").Value).Execute()
+                RsAz.MoveNext()
+            Loop
+            Db.CommitTrans()
+        Catch ex As Exception
+            Db.RollbackTrans()
+            MsgBox(ex.Message, MsgBoxStyle.Information, "A T T E N Z I O N E !!!")
+            Exit Sub
+        Finally
+            RsAz.Close()
+        End Try
+        MsgBox("Fine importazione", vbInformation, "Importa tabella commesse")
+    End Sub
+
+    ' Import/Export › Gestione pagamenti extra (cantieri): the cash-flow table of the extra payments
+    ' in the table editor, as the other tables of this menu.
+    Private Sub ToolStripMenuItem2_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem2.Click
+        riempio_TabellaEdit("Select * from XX_PrevisionaliExtra order by Azienda", "XX_PrevisionaliExtra", False)
+    End Sub
+
 End Class

@@ -1,0 +1,100 @@
+''' <summary>FrmMDI's Cantieri › Reports and Test, Import/Export › "Importa tabella commesse" and "Gestione pagamenti extra" (issue 18).</summary>
+Public Class MdiMenuTests
+
+    ''' <summary>The main window as the program starts it, logged in as a TipoUtente 0 user.</summary>
+    Private Shared Function Avvia() As FrmMDI
+        Sql("Delete from AA_Utenti where Codice = 'N8ADMIN'",
+            "Insert into AA_Utenti (Codice, Nome, Password, TipoUtente) Values ('N8ADMIN', 'Amministratore N8', 'pw8', 0)")
+        Rispondi("LoginForm1", Sub(f)
+                                   Dim L = DirectCast(f, LoginForm1)
+                                   L.UsernameTextBox.Text = "N8ADMIN"
+                                   L.PasswordTextBox.Text = "pw8"
+                                   L.OK.PerformClick()
+                                   Rispondi("MessageBoxForm", Sub(m) m.Close())
+                               End Sub)
+        Dim Mdi = Finestre.FrmMDI
+        Mdi.Show()
+        Attendi()
+        Return Mdi
+    End Function
+
+    <Fact>
+    Public Sub CantieriReportsAndTestOpenTheirWindows()
+        Esegui(Sub()
+                   Dim Mdi = Avvia()
+                   Try
+                       Mdi.MenuItem51.PerformClick()
+                       Assert.True(Finestre.Frm_Operativo.Visible)
+                       Assert.Same(Mdi, Finestre.Frm_Operativo.MdiParent)
+                       Dim Aperta As Form = Nothing
+                       Rispondi("Form1", Sub(f)
+                                             Aperta = f
+                                             f.Close()
+                                         End Sub)
+                       Mdi.TestToolStripMenuItem.PerformClick()
+                       Assert.IsType(Of Form1)(Aperta)
+                   Finally
+                       Mdi.Close()
+                   End Try
+               End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' AA_Commesse holds the stale job N8OLD of N1. With company N3 on a database that does not exist
+    ''' nothing changes; without it N1 (Briririo_Net) and N2 (DorbeVan_Net) get their ERP jobs.
+    ''' </summary>
+    <Fact>
+    Public Sub ImportaTabellaCommesseRebuildsItFromEachCompanysJobs()
+        Esegui(Sub()
+                   Sql("Delete from AA_Aziende where Codice in ('N1', 'N2', 'N3')",
+                       "Insert into AA_Aziende (Codice, Descrizione, DatabaseName, BC) Values ('N1', 'Notto uno', 'Briririo_Net', 0), ('N2', 'Notto due', 'DorbeVan_Net', 0), ('N3', 'Notto tre', 'N8Manca_Net', 0)",
+                       "Delete from AA_Commesse where Azienda in ('N1', 'N2')",
+                       "Insert into AA_Commesse (Azienda, Commessa) Values ('N1', 'N8OLD')",
+                       "Delete from Briririo_Net.MA_Jobs where Job like 'N8%'", "Delete from DorbeVan_Net.MA_Jobs where Job like 'N8%'",
+                       "Insert into Briririo_Net.MA_Jobs (Job, Description) Values ('N8JOB1', 'Commessa N8 uno')",
+                       "Insert into DorbeVan_Net.MA_Jobs (Job, Description) Values ('N8JOB2', 'Commessa N8 due')")
+                   Dim Nostre = Function() Righe("Select Azienda, Commessa from AA_Commesse where Azienda in ('N1', 'N2') and Commessa like 'N8%' Order By Azienda, Commessa")
+                   Dim Mdi = Avvia()
+                   Try
+                       Dim Testi As New List(Of String)
+                       Msg(True, Testi)
+                       Mdi.MenuItem35.PerformClick()
+                       Assert.Contains("n8manca_net", Testi.Single().ToLower())
+                       Assert.Equal("N1|N8OLD", Nostre())
+                       Sql("Delete from AA_Aziende where Codice = 'N3'")
+                       Msg(True, Testi)
+                       Mdi.MenuItem35.PerformClick()
+                       Assert.Equal("Fine importazione", Testi.Last())
+                       Assert.Equal("N1|N8JOB1;N2|N8JOB2", Nostre())
+                   Finally
+                       Sql("Delete from AA_Aziende where Codice = 'N3'")
+                       Mdi.Close()
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub PagamentiExtraAreEditedInTheGrid()
+        Esegui(Sub()
+                   Sql("Delete from XX_PrevisionaliExtra where Azienda like 'N8%'",
+                       "Insert into XX_PrevisionaliExtra (Azienda, Importo) Values ('N8A', 100)")
+                   Dim Mdi = Avvia()
+                   Try
+                       Mdi.ToolStripMenuItem2.PerformClick()
+                       Attendi(100)
+                       Dim F = Mdi.MdiChildren.OfType(Of Frm_TabellaEdit)().Single(Function(x) x.Text = "XX_PrevisionaliExtra")
+                       Dim T = DirectCast(F.DataGridView1.DataSource, DataTable)
+                       Dim Riga = T.Select("Azienda = 'N8A'").Single()
+                       Assert.Equal(100D, CDec(Riga("Importo")))
+                       Riga("Importo") = 250
+                       T.Rows.Add("N8B", 40)
+                       F.CmdRegistra.PerformClick()
+                       F.CmdFine.PerformClick()
+                       Assert.Equal("N8A|250,0000;N8B|40,0000", Righe("Select Azienda, Importo from XX_PrevisionaliExtra where Azienda like 'N8%' Order By Azienda"))
+                   Finally
+                       Mdi.Close()
+                   End Try
+               End Sub)
+    End Sub
+
+End Class
