@@ -26,11 +26,26 @@ Partial Public Class Frm_BCo
             Exit Sub
         End If
 
+        Dim Qry As String = SaldiPerConto(ComboBox1.Text.Substring(0, 2), anno, mese, SoloEffettive)
+        QryElenco = Qry
+        RSElenco.Open(Qry, Db, 3, 1)
+        riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "", 0, 0, False, Nothing, 0, False)
+        RSElenco.Close()
+        Cursor.Current = Cursors.Default
+        Frmelenco.ShowDialog()
+    End Sub
+
+    ''' <summary>
+    ''' The balance per account of the company (opening, Dare, Avere, Saldo) over months 1 to mese
+    ''' of anno, from its ERP journal or, for a BC company, from BC_MovimentiCoGe. SoloEffettive is
+    ''' the filter on forecast entries. Also Frm_ReportsBCo's "Saldi conti contabili".
+    ''' </summary>
+    Friend Shared Function SaldiPerConto(Azienda As String, anno As Integer, mese As Integer, SoloEffettive As String) As String
         Dim Database As String = ""
         Dim rs As New ADODB.Recordset
 
         ' Doubling single quotes keeps the company code a single SQL string literal.
-        rs.Open("Select * from AA_Aziende where Codice = '" & Replace(ComboBox1.Text.Substring(0, 2), "'", "''") & "'", Db, 3, 1)
+        rs.Open("Select * from AA_Aziende where Codice = '" & Replace(Azienda, "'", "''") & "'", Db, 3, 1)
         Database = rs.Fields("DatabaseName").Value
         Dim BordoColonnaC As Integer = rs.Fields("BC").Value
         rs.Close()
@@ -83,20 +98,15 @@ Cast(Sum(Case when DebitCreditSign = 4980737 and AC = 'A' then Amount else 0 End
 Cast(Sum(Case when DebitCreditSign = 4980736 and AC <> 'A'  then Amount else 0 End) as Decimal(15,2)) as Dare, 
 Cast(Sum(Case when DebitCreditSign = 4980737 and AC <> 'A'   then Amount else 0 End) as Decimal(15,2)) as Avere  
 
-from BC_MovimentiCoGe as A where Year(ValueDate) = " & anno & " and Month(ValueDate) <= " & mese & " and AC <> 'C' and Azienda = '" & Replace(ComboBox1.Text.Substring(0, 2), "'", "''") & "' Group By A.Account) as A Left Join BC_PianoDeiConti as B on A.Account = B.Conto and B.Azienda = '" & Replace(ComboBox1.Text.Substring(0, 2), "'", "''") & "'
+from BC_MovimentiCoGe as A where Year(ValueDate) = " & anno & " and Month(ValueDate) <= " & mese & " and AC <> 'C' and Azienda = '" & Replace(Azienda, "'", "''") & "' Group By A.Account) as A Left Join BC_PianoDeiConti as B on A.Account = B.Conto and B.Azienda = '" & Replace(Azienda, "'", "''") & "'
 Order By A.Account"
         End If
         ' The SQL literal relies on its line breaks to separate words, so they are turned into
         ' spaces rather than removed.
         Qry = Qry.Replace(vbTab, " ")
         Qry = Qry.Replace(vbCrLf, " ")
-        QryElenco = Qry
-        RSElenco.Open(Qry, Db, 3, 1)
-        riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "", 0, 0, False, Nothing, 0, False)
-        RSElenco.Close()
-        Cursor.Current = Cursors.Default
-        Frmelenco.ShowDialog()
-    End Sub
+        Return Qry
+    End Function
 
     Private Sub ToolStripMenuItem4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem4.Click
         Dim CmdP As New ADODB.Command

@@ -38,8 +38,12 @@ Partial Public Class Frm_ReportsBCo
 
     StampaForecastYTD()
 
+  End Sub
+
+  ' The query of "Analisi dati per commessa" (Button26), on its sample date and company.
+  Private Function QryAnalisiPerCommessa() As String
     'Elenco Report----------------------------------------------------
-    MyQry = "SELECT
+    Return "SELECT
 	
 		Ordine,
 		Liv0,
@@ -73,7 +77,7 @@ Partial Public Class Frm_ReportsBCo
 		
 		Order By Ordine"
 
-  End Sub
+  End Function
 
   Private Sub Button5_Click(sender As Object, e As EventArgs) Handles Button5.Click
     If ControllaAzienda() = False Then Exit Sub

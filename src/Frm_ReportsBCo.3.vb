@@ -3,17 +3,30 @@ Partial Public Class Frm_ReportsBCo
 
 #Region "SUB"
 
+    Private Sub Button24_Click(sender As Object, e As EventArgs) Handles Button24.Click
+        Dim Qry As String = QryEstrattoConto()
+        If Qry = "" Then Exit Sub
+        QryElenco = Qry
+        ' Static, read-only cursor. RSElenco is closed only after ShowDialog returns, so it stays
+        ' open while Frmelenco is shown.
+        RSElenco.Open(QryElenco, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly, -1)
+        riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "Estratto conto movimenti intragruppo", 1000, 1000, False, Nothing, 0, False)
+        Frmelenco.ShowDialog()
+        RSElenco.Close()
+    End Sub
+
     ''' <summary>
     ''' Builds the statement SQL from text templates, then replaces fixed literals (2021,
     ''' AC0202020012, 0.03, 'AB', DorbeVan_Net) with the user's choices. Each replacement acts on
     ''' the text the earlier ones produced, so the placeholders must stay distinct from each other
     ''' and from any real value inserted before them.
+    ''' Button24 lists it, Button23 totals its interest per month; "" when no company is chosen.
     ''' </summary>
-    Private Sub Button24_Click(sender As Object, e As EventArgs) Handles Button24.Click
+    Private Function QryEstrattoConto() As String
         ' Only the company is checked here; year, account and rate are read later without checks.
         If ComboBox1.Text = "" Then
             MsgBox("Scegliere azienda......", MsgBoxStyle.Information, "A T T E N Z I O N E !!!")
-            Exit Sub
+            Return ""
         End If
         ' The company code is the first two characters; text shorter than that throws
         ' ArgumentOutOfRangeException. Only AB and SL switch to the BC_MovimentiCoGe query.
@@ -722,14 +735,8 @@ ORDER BY
         ' query keeps its meaning.
         Qry = Replace(Qry, Chr(9), " ")
         Qry = Replace(Qry, Chr(13) & Chr(10), " ")
-        QryElenco = Qry
-        ' Static, read-only cursor. RSElenco is closed only after ShowDialog returns, so it stays
-        ' open while Frmelenco is shown.
-        RSElenco.Open(QryElenco, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly, -1)
-        riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "Estratto conto movimenti intragruppo", 1000, 1000, False, Nothing, 0, False)
-        Frmelenco.ShowDialog()
-        RSElenco.Close()
-    End Sub
+        Return Qry
+    End Function
 
 #End Region
 
