@@ -6,12 +6,15 @@ Imports System.Math
 Partial Public Class Frm_BCo
     Inherits System.Windows.Forms.Form
 
+    ''' <summary>The rows the automatic link takes: a single/unique item found, amount under 100,000.</summary>
+    Private Const Associabili As String = "( C.Azienda IS NOT NULL AND Dare + Avere < 100000 )"
+
     ''' <summary>
-    ''' Links this year's unlinked cost-accounting entries of every reported company to budget
-    ''' items. It builds one UNION ALL query over all companies, creates the monthly period rows
-    ''' each item lacks, and inserts the links in a single transaction.
+    ''' The UNION ALL query over all reported companies of this year's (parameter 19) unlinked
+    ''' cost-accounting entries whose row fits Condizione (Associabili: the ones the automatic
+    ''' link takes), each with the budget item (IdMov) of its account and job.
     ''' </summary>
-    Private Sub AssociazioneScrittureAnaliticaAToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AssociazioneScrittureAnaliticaAToolStripMenuItem.Click
+    Private Function QueryAssociazione(Condizione As String) As String
         Dim SQLOpzionale As String = ""
 
         Dim rs As ADODB.Recordset = New ADODB.Recordset
@@ -126,7 +129,7 @@ FROM
 					AND C.Anno = " & Anno & " 
 				WHERE
 					( C.CliFor <> '' OR Account = 'CB0710010040' OR Account LIKE 'CB14%' ) 
-					AND ( C.Azienda IS NOT NULL AND Dare + Avere < 100000 ) 
+					AND " & Condizione & " 
 				) AS T
 				LEFT JOIN BCO_MovBudgetRDVoci AS X ON T.Azienda = X.Azienda 
 				AND T.Pdc = X.Pdc 
@@ -214,7 +217,7 @@ FROM
 					AND TblGenA.Job = C.Commessa
 					AND C.Anno = " & Anno & " 
 				WHERE
-					 ( C.Azienda IS NOT NULL AND Dare + Avere < 100000 ) 
+					 " & Condizione & " 
 				) AS T
 				LEFT JOIN BCO_MovBudgetRDVoci AS X ON T.Azienda = X.Azienda 
 				AND T.Pdc = X.Pdc 
@@ -300,7 +303,7 @@ SELECT
 					AND TblGenA.Job = C.Commessa 
 						AND C.Anno = " & Anno & "  
 				WHERE
-					 ( C.Azienda IS NOT NULL AND Dare + Avere < 100000 ) 
+					 " & Condizione & " 
 					 
 				) AS T
 				
@@ -318,6 +321,17 @@ SELECT
         ' The same recordset is reused, so the company list has to be closed before the combined
         ' query opens.
         rs.Close()
+        Return SQLOpzionale
+    End Function
+
+    ''' <summary>
+    ''' Links this year's unlinked cost-accounting entries of every reported company to budget
+    ''' items. It builds one UNION ALL query over all companies, creates the monthly period rows
+    ''' each item lacks, and inserts the links in a single transaction.
+    ''' </summary>
+    Private Sub AssociazioneScrittureAnaliticaAToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AssociazioneScrittureAnaliticaAToolStripMenuItem.Click
+        Dim SQLOpzionale As String = QueryAssociazione(Associabili)
+        Dim rs As New ADODB.Recordset
         ' The ORDER BY is appended once, after the loop, so it sorts the whole union and not only
         ' the last company's block.
         SQLOpzionale = SQLOpzionale & " ORDER BY AziendaXX, Account, DtaComp"

@@ -196,9 +196,11 @@ Partial Public Class Frm_BCo
         RS1.Close()
 
         ' One UNION ALL branch is built per company with BC = 0 and SequenzaReport >= 0, and each
-        ' branch reads that company's own DatabaseName.
-        StrSql = "Select * from AA_Aziende where BC = 0 and SequenzaReport >= 0 order By Codice"
-        RS1.Open(StrSql, Db, 3, 1)
+        ' branch reads that company's own DatabaseName. "Genera risconti provvisori" (the sender)
+        ' takes only the company chosen in ComboBox1.
+        Dim Scelta As String = If(sender Is GeneraRiscontiProvvisoriToolStripMenuItem, ComboBox1.Text.Substring(0, 2), "")
+        StrSql = "Select * from AA_Aziende where BC = 0 and SequenzaReport >= 0 and (Codice = ? or ? = '') order By Codice"
+        RS1.Open(ComandoSql(StrSql, Scelta, Scelta), , 3, 1)
 
         StrSql = ""
         While Not RS1.EOF

@@ -24,8 +24,8 @@ Partial Public Class Frm_BCo
         Close()
     End Sub
 
-    ''' <summary>Commessa scelta, icona accanto alla commessa, filtro dei conti: ricaricano ListView1.</summary>
-    Private Sub ComboBox2_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBox2.SelectedIndexChanged, Button3.Click, Button20.Click
+    ''' <summary>Commessa scelta, icona accanto alla commessa, filtro dei conti, "Tutte le commesse": ricaricano ListView1.</summary>
+    Private Sub ComboBox2_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBox2.SelectedIndexChanged, Button3.Click, Button20.Click, CheckBox2.Click
         CaricaLista(TextBox2.Text)
     End Sub
 
@@ -194,26 +194,17 @@ Partial Public Class Frm_BCo
         ListView4.Focus()
     End Sub
 
-    ''' <summary>
-    ''' Associa le righe selezionate di ListView4 (EntryId SubItems(9), Line SubItems(10)) alla
-    ''' voce scelta, come l'associazione di Frm_AssociaScritture.
-    ''' </summary>
+    ''' <summary>Associa le righe selezionate di ListView4 (EntryId SubItems(9), Line SubItems(10)) alla voce scelta.</summary>
     Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button4.Click
         If ListView2.SelectedItems.Count = 0 Or ListView4.SelectedItems.Count = 0 Then
             MsgBox("Selezionare la voce e le righe da associare.....", MsgBoxStyle.Information, "A T T E N Z I O N E !!!")
             Exit Sub
         End If
         UltimoIdMovCreato = CLng(ListView2.SelectedItems(0).SubItems(1).Text)
-        Dim Fonte As String = If(BC, "(Select Id as EntryId, 0 as Line, Account, ? as Job, ValueDate as AccrualDate, DebitCreditSign, Amount from BC_MovimentiIndustriale where Azienda = ?)",
-                                 nDataBase & ".dbo.MA_CostAccEntriesDetail")
         Db.BeginTrans()
         Try
             For Each Riga As ListViewItem In ListView4.SelectedItems
-                Dim Valori As New List(Of Object)({ComboBox1.Text.Substring(0, 2), UltimoIdMovCreato, CInt(ComboBox3.Text)})
-                If BC Then Valori.AddRange({ComboBox2.Text, ComboBox1.Text.Substring(0, 2)})
-                Valori.AddRange({CLng(Riga.SubItems(9).Text), CInt(Riga.SubItems(10).Text)})
-                ComandoSql("Insert into BCO_MovBudgetRDVociMovAnaR (Azienda, IdMovAna, Riga, IdMov, Pdc, Commessa, DtaComp, DebitCreditSign, Importo, Anno, Stato) " &
-                           "Select ?, A.EntryId, A.Line, ?, A.Account, A.Job, A.AccrualDate, A.DebitCreditSign, A.Amount, ?, 'OK' from " & Fonte & " as A where A.EntryId = ? and A.Line = ?", Valori.ToArray()).Execute()
+                AssociaRighe(CLng(Riga.SubItems(9).Text), CInt(Riga.SubItems(10).Text))
             Next
             Db.CommitTrans()
         Catch ex As Exception
@@ -223,6 +214,26 @@ Partial Public Class Frm_BCo
         End Try
         SelezionaConto()
         SelezionaVoce()
+    End Sub
+
+    ''' <summary>
+    ''' Associa alla voce UltimoIdMovCreato le righe del movimento analitico EntryId (la sola riga
+    ''' Line, se data) non ancora associate nell'anno, come l'associazione di Frm_AssociaScritture.
+    ''' </summary>
+    Private Sub AssociaRighe(EntryId As Long, Optional Line As Integer = -1)
+        Dim Fonte As String = If(BC, "(Select Id as EntryId, 0 as Line, Account, ? as Job, ValueDate as AccrualDate, DebitCreditSign, Amount from BC_MovimentiIndustriale where Azienda = ?)",
+                                 nDataBase & ".dbo.MA_CostAccEntriesDetail")
+        Dim Valori As New List(Of Object)({ComboBox1.Text.Substring(0, 2), UltimoIdMovCreato, CInt(ComboBox3.Text)})
+        If BC Then Valori.AddRange({ComboBox2.Text, ComboBox1.Text.Substring(0, 2)})
+        Valori.AddRange({EntryId, ComboBox1.Text.Substring(0, 2), CInt(ComboBox3.Text)})
+        Dim Sql As String = "Insert into BCO_MovBudgetRDVociMovAnaR (Azienda, IdMovAna, Riga, IdMov, Pdc, Commessa, DtaComp, DebitCreditSign, Importo, Anno, Stato) " &
+                            "Select ?, A.EntryId, A.Line, ?, A.Account, A.Job, A.AccrualDate, A.DebitCreditSign, A.Amount, ?, 'OK' from " & Fonte & " as A where A.EntryId = ? " &
+                            "and not exists (Select * from BCO_MovBudgetRDVociMovAnaR as L where L.Azienda = ? and L.IdMovAna = A.EntryId and L.Riga = A.Line and L.Anno = ?)"
+        If Line >= 0 Then
+            Sql &= " and A.Line = ?"
+            Valori.Add(Line)
+        End If
+        ComandoSql(Sql, Valori.ToArray()).Execute()
     End Sub
 
     ''' <summary>Sgancia dalla voce scelta le righe selezionate di ListView5 (Button5) o tutte (Button6).</summary>
@@ -240,7 +251,8 @@ Partial Public Class Frm_BCo
         SelezionaVoce()
     End Sub
 
-    Private Sub Button23_Click(sender As Object, e As EventArgs) Handles Button23.Click
+    ''' <summary>Refresh lista movimenti, e il filtro di ListView4 (Button18, TextBox1).</summary>
+    Private Sub Button23_Click(sender As Object, e As EventArgs) Handles Button23.Click, Button18.Click
         If ListView2.SelectedItems.Count > 0 Then UltimoIdMovCreato = CLng(ListView2.SelectedItems(0).SubItems(1).Text)
         SelezionaConto()
         SelezionaVoce()

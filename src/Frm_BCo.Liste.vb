@@ -33,6 +33,7 @@ Partial Public Class Frm_BCo
             ComboBoxModificaMF.Items.Add(Mese.ToString)
             ComboBoxMeseInizio.Items.Add(Mese.ToString)
             ComboBoxMeseFine.Items.Add(Mese.ToString)
+            ComboBoxConsuntiva.Items.Add(Mese.ToString)
         Next
         ComboBox3.Text = Year(Now).ToString
         Inizio = False
@@ -69,8 +70,9 @@ Partial Public Class Frm_BCo
     End Sub
 
     ''' <summary>
-    ''' ListView1, conti a budget di azienda, commessa e anno il cui codice o descrizione contiene
-    ''' Filtro: 1 Conto, 2 Descrizione, 3 BudgetIniziale, 4 Budget (somma dei mesi delle voci).
+    ''' ListView1, conti a budget di azienda, commessa (di tutte con "Tutte le commesse", CheckBox2)
+    ''' e anno il cui codice o descrizione contiene Filtro: 1 Conto, 2 Descrizione, 3 BudgetIniziale,
+    ''' 4 Budget (somma dei mesi delle voci).
     ''' </summary>
     Private Sub CaricaLista(Filtro As String)
         Dim Valori As New List(Of Object)
@@ -81,17 +83,17 @@ Partial Public Class Frm_BCo
         Next
         If ComboBox1.Text = "" OrElse Val(ComboBox3.Text) = 0 Then Exit Sub
 
-        Sql = "Select A.PdC as Conto, P.Description as Descrizione, Cast(A.ImportoBGTInizio as Decimal(15,2)) as BudgetIniziale, " &
-              "Cast(Coalesce((Select Sum(T.ImportoBudget) from BCO_MovBudgetRDVoci as V inner join BCO_MovBudgetRDVociTempi as T on V.IdMov = T.IdMov " &
-              "where V.Azienda = A.Azienda and V.Commessa = A.Commessa and V.Anno = A.Anno and V.PdC = A.PdC), 0) as Decimal(15,2)) as Budget from BCO_MovBudgetRD as A "
+        Sql = "Select A.PdC as Conto, Max(P.Description) as Descrizione, Cast(Sum(A.ImportoBGTInizio) as Decimal(15,2)) as BudgetIniziale, " &
+              "Cast(Sum(Coalesce((Select Sum(T.ImportoBudget) from BCO_MovBudgetRDVoci as V inner join BCO_MovBudgetRDVociTempi as T on V.IdMov = T.IdMov " &
+              "where V.Azienda = A.Azienda and V.Commessa = A.Commessa and V.Anno = A.Anno and V.PdC = A.PdC), 0)) as Decimal(15,2)) as Budget from BCO_MovBudgetRD as A "
         If BC = False Then
             Sql &= "Left Join " & nDataBase & ".dbo.MA_ChartOfAccounts as P on A.PdC = P.Account "
         Else
             Sql &= "Left Join (Select Conto as Account, Max(Descri) as Description from BCO_ZRiclassifica_PDC_DB where Id_AZ = ? Group By Conto) as P on A.PdC = P.Account "
             Valori.Add(ComboBox1.Text.Substring(0, 2))
         End If
-        Sql &= "where A.Azienda = ? and A.Commessa = ? and A.Anno = ? and (A.PdC like ? or P.Description like ?) Order By A.PdC"
-        Valori.AddRange(New Object() {ComboBox1.Text.Substring(0, 2), ComboBox2.Text, CInt(ComboBox3.Text), "%" & Filtro & "%", "%" & Filtro & "%"})
+        Sql &= "where A.Azienda = ? and (A.Commessa = ? or ? = 1) and A.Anno = ? and (A.PdC like ? or P.Description like ?) Group By A.PdC Order By A.PdC"
+        Valori.AddRange(New Object() {ComboBox1.Text.Substring(0, 2), ComboBox2.Text, If(CheckBox2.Checked, 1, 0), CInt(ComboBox3.Text), "%" & Filtro & "%", "%" & Filtro & "%"})
 
         RSElenco.Open(ComandoSql(Sql, Valori.ToArray()), , 3, 1)
         riempio_elenco_Fisso(Me, "", ListView1, "")
@@ -101,7 +103,8 @@ Partial Public Class Frm_BCo
     ''' <summary>
     ''' ListView2, voci del conto scelto in ListView1: 1 IdMov, 2 CliFor, 3 Descri, 4 TipoManFin,
     ''' 5 SpostaMesi, 6 PercIVA, 7 Budget (somma dei mesi). Torna selezionata la voce
-    ''' UltimoIdMovCreato. Ricarica anche ListView4, i movimenti del conto da associare.
+    ''' UltimoIdMovCreato. Ricarica anche ListView4, i movimenti del conto da associare la cui
+    ''' nota (RadioButton1) o riferimento (RadioButton2) contiene TextBox1.
     ''' </summary>
     Private Sub SelezionaConto()
         Dim Valori As New List(Of Object)
@@ -128,8 +131,9 @@ Partial Public Class Frm_BCo
         Sql = "Select Case when TblA.CodeType = 7995394 then 'P' else 'C' End as TP, TblB.CustSupp, TblA.AccrualDate as DtaComp, RefNo as NrRif, Perc, " & DareAvere &
               "Case when TblA.Notes <> '' then TblA.Notes else TblB.Notes End as NoteSTD, TblA.EntryId, TblA.Line " & Fonte(Valori) &
               "LEFT JOIN BCO_MovBudgetRDVociMovAnaR as TblC on TblA.EntryId = TblC.IdMovAna And TblA.Line = TblC.Riga and TblC.Azienda = ? and Anno = ? " &
-              "where TblA.Account = ? and TblA.Job = ? and Year(TblA.AccrualDate) = ? and IdMovAna is Null and TblA.CodeType <> 7995392 order by TblA.AccrualDate"
-        Valori.AddRange(New Object() {Azienda, CInt(ComboBox3.Text), Conto, ComboBox2.Text, CInt(ComboBox3.Text)})
+              "where TblA.Account = ? and TblA.Job = ? and Year(TblA.AccrualDate) = ? and IdMovAna is Null and TblA.CodeType <> 7995392 " &
+              "and Coalesce(" & If(RadioButton2.Checked, "RefNo", "Case when TblA.Notes <> '' then TblA.Notes else TblB.Notes End") & ", '') like ? order by TblA.AccrualDate"
+        Valori.AddRange(New Object() {Azienda, CInt(ComboBox3.Text), Conto, ComboBox2.Text, CInt(ComboBox3.Text), "%" & TextBox1.Text & "%"})
         RSElenco.Open(ComandoSql(Sql, Valori.ToArray()), , 3, 1)
         riempio_elenco_Fisso(Me, "", ListView4, "")
         RSElenco.Close()

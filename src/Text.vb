@@ -39,9 +39,34 @@ Module Text
         e.Handled = True
     End Sub
 
+    ''' <summary>
+    ''' Il campo dove l'Invio premuto (KeyD) ha lasciato il fuoco: il rilascio dello stesso tasto vi
+    ''' arriva e KeyU non deve spostare ancora.
+    ''' </summary>
+    Private Arrivo As Control
+
+    ''' <summary>
+    ''' Invio premuto passa al campo successivo, nei campi che non lo fanno al rilascio; dove un
+    ''' pulsante accanto registra il valore, Invio lo preme e il fuoco resta nel campo.
+    ''' </summary>
+    Public Sub KeyD(sender As Object, e As KeyEventArgs, Optional Pulsante As Button = Nothing)
+        If e.KeyCode <> Keys.Enter OrElse Not TypeOf sender Is Control Then Exit Sub
+        Dim Campo As Control = CType(sender, Control)
+        e.SuppressKeyPress = True
+        If Pulsante IsNot Nothing Then
+            Pulsante.PerformClick()
+            Arrivo = Campo
+        ElseIf Campo.FindForm IsNot Nothing Then
+            Campo.FindForm.SelectNextControl(Campo, True, True, True, True)
+            Arrivo = Campo.FindForm.ActiveControl
+        End If
+    End Sub
+
     ''' <summary>Invio passa al campo successivo.</summary>
     Public Sub KeyU(sender As Object, e As KeyEventArgs, Oggetto As Object)
-        If e.KeyCode = Keys.Enter AndAlso TypeOf sender Is Control Then
+        If e.KeyCode = Keys.Enter AndAlso sender Is Arrivo Then
+            Arrivo = Nothing
+        ElseIf e.KeyCode = Keys.Enter AndAlso TypeOf sender Is Control Then
             Dim Campo As Control = CType(sender, Control)
             If Campo.FindForm IsNot Nothing Then Campo.FindForm.SelectNextControl(Campo, True, True, True, True)
         End If
