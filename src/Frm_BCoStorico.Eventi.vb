@@ -37,16 +37,31 @@ Partial Public Class Frm_BCoStorico
         Next
         ComboBox3.Text = Year(Now).ToString
 
-        ' Le date delle archiviazioni delle due tabelle, dalla più recente, una volta per giorno.
+        CaricaDate()
+        If ComboBox5.Items.Count > 0 Then ComboBox5.SelectedIndex = 0
+        Inizio = False
+    End Sub
+
+    ''' <summary>
+    ''' ComboBox5, le date delle archiviazioni delle due tabelle, dalla più recente, una volta per
+    ''' giorno; all'entrata nella lista torna a leggerle (un archivio fatto o tolto nel frattempo),
+    ''' tenendo la data scelta se c'è ancora.
+    ''' </summary>
+    Private Sub CaricaDate() Handles ComboBox5.Enter
+        Dim Rs As New Recordset
+        Dim Date5 As New List(Of String)
         Rs.Open("Select DataArchiviazione from BCO_ArchivioBudgetDinamico Group By DataArchiviazione Union " &
                 "Select DataArchiviazione from BCO_ArchivioBudget Group By DataArchiviazione order by DataArchiviazione Desc", Db, 3, 1)
         Do While Not Rs.EOF
-            If Not ComboBox5.Items.Contains(Format(Rs.Fields("DataArchiviazione").Value, "dd/MM/yyyy")) Then ComboBox5.Items.Add(Format(Rs.Fields("DataArchiviazione").Value, "dd/MM/yyyy"))
+            If Not Date5.Contains(Format(Rs.Fields("DataArchiviazione").Value, "dd/MM/yyyy")) Then Date5.Add(Format(Rs.Fields("DataArchiviazione").Value, "dd/MM/yyyy"))
             Rs.MoveNext()
         Loop
         Rs.Close()
-        If ComboBox5.Items.Count > 0 Then ComboBox5.SelectedIndex = 0
-        Inizio = False
+        If Date5.SequenceEqual(ComboBox5.Items.Cast(Of String)) Then Exit Sub
+        Dim Scelta As String = ComboBox5.Text
+        ComboBox5.Items.Clear()
+        ComboBox5.Items.AddRange(Date5.ToArray())
+        If Date5.Contains(Scelta) Then ComboBox5.SelectedItem = Scelta
     End Sub
 
     Private Sub Frm_BCoStorico_Resize(sender As Object, e As EventArgs) Handles Me.Resize
@@ -80,12 +95,22 @@ Partial Public Class Frm_BCoStorico
         ListView1.Focus()
     End Sub
 
-    Private Sub ListView2_Click(sender As Object, e As EventArgs) Handles ListView2.Click
+    ''' <summary>Invio sul conto lo sceglie, come il clic.</summary>
+    Private Sub ListView1_KeyDown(sender As Object, e As KeyEventArgs) Handles ListView1.KeyDown
+        If e.KeyCode = Keys.Enter AndAlso ListView1.SelectedItems.Count > 0 Then ListView1_Click(sender, e)
+    End Sub
+
+    Private Sub ListView1_LostFocus(sender As Object, e As EventArgs) Handles ListView1.LostFocus
+
+    End Sub
+
+    ''' <summary>La voce scelta, col clic o coi tasti.</summary>
+    Private Sub ListView2_Click(sender As Object, e As EventArgs) Handles ListView2.Click, ListView2.SelectedIndexChanged
         SelezionaVoce()
     End Sub
 
-    ''' <summary>Il mese scelto passa nel campo "Importo" di GroupBox2, che Button9 registra.</summary>
-    Private Sub ListView3_Click(sender As Object, e As EventArgs) Handles ListView3.Click
+    ''' <summary>Il mese scelto (col clic o coi tasti) passa nel campo "Importo" di GroupBox2, che Button9 registra.</summary>
+    Private Sub ListView3_Click(sender As Object, e As EventArgs) Handles ListView3.Click, ListView3.KeyUp
         If ListView3.SelectedItems.Count = 0 Then Exit Sub
         TextBoxImportoTempi.Text = ListView3.SelectedItems(0).SubItems(3).Text
     End Sub
@@ -117,6 +142,71 @@ Partial Public Class Frm_BCoStorico
             UltimoMese += 1
             ListView3.Items(UltimoMese - 1).Selected = True
         End If
+    End Sub
+
+    ''' <summary>
+    ''' AC: l'anno di competenza del mese scelto della voce, nell'archivio (il budget del 01/01 non
+    ''' ha anno di competenza: è quello dell'archiviazione).
+    ''' </summary>
+    Private Sub Button14_Click(sender As Object, e As EventArgs) Handles Button14.Click
+        If ListView3.SelectedItems.Count = 0 Then
+            MsgBox("Selezionare la riga da modificare", MsgBoxStyle.Information, "A T T E N Z I O N E !!!")
+            Exit Sub
+        End If
+        If Tabella() <> "BCO_ArchivioBudgetDinamico" Then
+            MsgBox("Il budget d'inizio anno non ha l'anno di competenza......", MsgBoxStyle.Information, "A T T E N Z I O N E !!!")
+            Exit Sub
+        End If
+        UltimaVoce = ListView2.SelectedItems(0).SubItems(1).Text
+        Dim Valori As New List(Of Object) From {CInt(ComboBoxModificaAC.Text)}
+        Dim Sql As String = "Update BCO_ArchivioBudgetDinamico set AnnoComp = ? " & Archiviate(Valori, True) & " and MeseComp = ?"
+        Valori.Add(ListView3.SelectedItems(0).SubItems(2).Text)
+        Comando(Sql, Valori.ToArray()).Execute()
+        SelezionaVoce()
+    End Sub
+
+    ''' <summary>Nuovo conto (TextBoxPdCNew) nell'archivio scelto, per azienda, commessa e anno: dodici mesi a zero, senza voce.</summary>
+    Private Sub CmdPdcNew_Click(sender As Object, e As EventArgs) Handles CmdPdcNew.Click
+        If ComboBox1.Text = "" Or ComboBox2.Text = "" Or TextBoxPdCNew.Text.Trim = "" Then
+            MsgBox("Indicare azienda, commessa e conto", MsgBoxStyle.Information, "A T T E N Z I O N E !!!")
+            Exit Sub
+        End If
+        UltimoConto = TextBoxPdCNew.Text.Trim
+        UltimaVoce = ""
+        Dim Valori As New List(Of Object)
+        Dim Rs As Recordset = Comando("Select Count(*) as N from " & Tabella() & " " & Archiviate(Valori), Valori.ToArray()).Execute()
+        Dim Esiste As Boolean = Rs("N").Value <> 0
+        Rs.Close()
+        If Not Esiste Then
+            For Mese As Integer = 1 To 12
+                ScriviMese(CInt(ComboBox3.Text), Mese, 0)
+            Next
+        End If
+        CaricaLista(TextBox2.Text)
+    End Sub
+
+    ''' <summary>Seleziona / deseleziona tutte le righe dei movimenti (l'archivio non ne ha).</summary>
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click, Button2.Click
+        For Each Riga As ListViewItem In ListView4.Items
+            Riga.Selected = (sender Is Button1)
+        Next
+        ListView4.Focus()
+    End Sub
+
+    ''' <summary>
+    ''' I lavori su movimenti associati e manifestazioni finanziarie, che un archivio non ha: lo
+    ''' dicono e basta.
+    ''' </summary>
+    Private Sub NonNelloStorico_Click(sender As Object, e As EventArgs) Handles Button4.Click, Button5.Click, Button6.Click, Button10.Click, Button18.Click, Button11.Click, Button13.Click, CmdManFin.Click
+        If sender Is Button11 Or sender Is Button13 Or sender Is CmdManFin Then
+            MsgBox("L'archivio non ha le manifestazioni finanziarie......", MsgBoxStyle.Information, "A T T E N Z I O N E !!!")
+        Else
+            MsgBox("L'archivio non ha movimenti contabili......", MsgBoxStyle.Information, "A T T E N Z I O N E !!!")
+        End If
+    End Sub
+
+    Private Sub ComboBoxModificaMF_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBoxModificaMF.SelectedIndexChanged
+
     End Sub
 
     Private Sub CmdCancella_Click(sender As Object, e As EventArgs) Handles CmdCancella.Click
@@ -299,14 +389,7 @@ Partial Public Class Frm_BCoStorico
             End If
             UltimaVoce = If(Dinamico, TextBoxDescrizione.Text, "")
             For Mese As Integer = 1 To 12
-                Dim Quota As Double = If(Mese >= Dal And Mese <= Al, Math.Round(Importo / (Al - Dal + 1), 2), 0)
-                If Dinamico Then
-                    Comando("Insert into BCO_ArchivioBudgetDinamico (Azienda, Commessa, Pdc, Descri, DataArchiviazione, AnnoComp, MeseComp, ImportoBudget) values (?, ?, ?, ?, ?, ?, ?, ?)",
-                            ComboBox1.Text.Substring(0, 2), ComboBox2.Text, UltimoConto, UltimaVoce, CDate(ComboBox5.Text), Anno, Mese, Str(Quota).Trim).Execute()
-                Else
-                    Comando("Insert into BCO_ArchivioBudget (Azienda, Commessa, Pdc, DataArchiviazione, MeseComp, ImportoBudget) values (?, ?, ?, ?, ?, ?)",
-                            ComboBox1.Text.Substring(0, 2), ComboBox2.Text, UltimoConto, CDate(ComboBox5.Text), Mese, Str(Quota).Trim).Execute()
-                End If
+                ScriviMese(Anno, Mese, If(Mese >= Dal And Mese <= Al, Math.Round(Importo / (Al - Dal + 1), 2), 0))
             Next
             Db.CommitTrans()
         Catch ex As Exception
@@ -317,6 +400,17 @@ Partial Public Class Frm_BCoStorico
         CmdRinuncia_Click(sender, e)
         SelezionaConto()
         SelezionaVoce()
+    End Sub
+
+    ''' <summary>Un mese archiviato del conto UltimoConto e della voce UltimaVoce (il 01/01 non ha voce né anno di competenza).</summary>
+    Private Sub ScriviMese(Anno As Integer, Mese As Integer, Importo As Double)
+        If Tabella() = "BCO_ArchivioBudgetDinamico" Then
+            Comando("Insert into BCO_ArchivioBudgetDinamico (Azienda, Commessa, Pdc, Descri, DataArchiviazione, AnnoComp, MeseComp, ImportoBudget) values (?, ?, ?, ?, ?, ?, ?, ?)",
+                    ComboBox1.Text.Substring(0, 2), ComboBox2.Text, UltimoConto, UltimaVoce, CDate(ComboBox5.Text), Anno, Mese, Str(Importo).Trim).Execute()
+        Else
+            Comando("Insert into BCO_ArchivioBudget (Azienda, Commessa, Pdc, DataArchiviazione, MeseComp, ImportoBudget) values (?, ?, ?, ?, ?, ?)",
+                    ComboBox1.Text.Substring(0, 2), ComboBox2.Text, UltimoConto, CDate(ComboBox5.Text), Mese, Str(Importo).Trim).Execute()
+        End If
     End Sub
 
     Private Sub Campi_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TextBoxCliFor.KeyPress, TextBoxDataFine.KeyPress, TextBoxDataInizio.KeyPress, TextBoxDescrizione.KeyPress, TextBoxImporto.KeyPress, TextBoxImportoTempi.KeyPress, TextBoxSpostaMesi.KeyPress
@@ -333,6 +427,14 @@ Partial Public Class Frm_BCoStorico
 
     Private Sub Campi_Click(sender As Object, e As EventArgs) Handles TextBoxCliFor.Click, TextBoxDataFine.Click, TextBoxDataInizio.Click, TextBoxDescrizione.Click, TextBoxImporto.Click, TextBoxImportoTempi.Click, TextBoxSpostaMesi.Click
         WindowsApplication1.Text.GotF(sender, Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' Invio passa al campo successivo (modulo Text, come il KeyUp dei campi di testo), MF e AF
+    ''' compresi, che l'archivio non ha; nell'importo del mese preme Button9, che lo registra.
+    ''' </summary>
+    Private Sub Campi_KeyDown(sender As Object, e As KeyEventArgs) Handles ComboBox1.KeyDown, ComboBox2.KeyDown, ComboBox3.KeyDown, ComboBox5.KeyDown, ComboBoxManFin.KeyDown, ComboBoxMeseInizio.KeyDown, ComboBoxMeseFine.KeyDown, ComboBoxPercIVA.KeyDown, ComboBoxModificaMF.KeyDown, ComboBoxModificaAF.KeyDown, TextBoxImporto.KeyDown, Label26.KeyDown, TextBoxImportoTempi.KeyDown
+        WindowsApplication1.Text.KeyD(sender, e, If(sender Is TextBoxImportoTempi, Button9, Nothing))
     End Sub
 
     ''' <summary>L'archiviazione del 01/01 è il budget d'inizio anno (BCO_ArchivioBudget).</summary>

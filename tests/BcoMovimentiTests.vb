@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports ClosedXML.Excel
 
 ''' <summary>
-''' Frm_BCo's jobs on movements, lists and keys (issue 17):
+''' Frm_BCo's jobs on movements, lists and keys, and Frm_BCoStorico's remaining events (issue 17):
 ''' deferral and competence of a movement, links by ID, months aligned to the actuals, financial
 ''' months, filters, the Check(s) and BC lists, BC budget rows, the home-banking import, notes
 ''' under the mouse and the keys of lists and fields.
@@ -416,6 +416,72 @@ Public Class BcoMovimentiTests
                    Finally
                        Chiudi(F)
                    End Try
+               End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Frm_BCoStorico on a dynamic archive of M1: a voce chosen by the keys, its month to the amount
+    ''' field by the keys and saved with Enter, AC moves a month to another year, a new account gets
+    ''' twelve zero months, the archive dates are read again on entering their list, and a job on
+    ''' movements says the archive has none.
+    ''' </summary>
+    <Fact>
+    Public Sub StoricoEditsTheArchiveAndRefusesMovements()
+        Esegui(Sub()
+                   Sql("Delete from AA_Aziende where Codice = 'M1'",
+                       "Insert into AA_Aziende (Codice, Descrizione, DatabaseName, BC, Attiva, SequenzaReport, AnnoBco) values ('M1','Prova M1','Briririo_Net',0,1,0," & Anno & ")",
+                       "Delete from BCO_ArchivioBudgetDinamico where Azienda = 'M1'")
+                   For m = 1 To 12
+                       Sql("Insert into BCO_ArchivioBudgetDinamico (Azienda, Commessa, Pdc, Descri, DataArchiviazione, AnnoComp, MeseComp, ImportoBudget) values ('M1','M7C1','CM7CONTO1','Voce S7','" & Anno & "-06-30'," & Anno & "," & m & ",10)")
+                   Next
+                   Dim Testi As New List(Of String)
+                   Dim Errore As Exception = Nothing
+                   Rispondi("Frm_BCoStorico", Sub(w)
+                                                  Dim S = DirectCast(w, Frm_BCoStorico)
+                                                  Try
+                                                      S.ComboBox3.SelectedItem = Anno.ToString
+                                                      S.ComboBox5.SelectedItem = "30/06/" & Anno
+                                                      S.ComboBox1.SelectedItem = S.ComboBox1.Items.Cast(Of String)().First(Function(a) a.StartsWith("M1"))
+                                                      Scegli(S.ListView1, "CM7CONTO1")
+                                                      S.ListView2.Items(0).Selected = True
+                                                      Assert.Equal(12, S.ListView3.Items.Count)
+                                                      Seleziona(S.ListView3, "1", 2)
+                                                      Evento(S.ListView3, "OnKeyUp", New KeyEventArgs(Keys.Up))
+                                                      Assert.Equal("10,00", S.TextBoxImportoTempi.Text)
+                                                      S.TextBoxImportoTempi.Text = "12,5"
+                                                      Evento(S.TextBoxImportoTempi, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+                                                      Seleziona(S.ListView3, "12", 2)
+                                                      S.ComboBoxModificaAC.Text = (Anno + 1).ToString
+                                                      S.Button14.PerformClick()
+                                                      Assert.Equal(11, S.ListView3.Items.Count)
+                                                      S.TextBoxPdCNew.Text = "CM7NUOVO"
+                                                      S.CmdPdcNew.PerformClick()
+                                                      Assert.Equal({"CM7CONTO1", "CM7NUOVO"}, S.ListView1.Items.Cast(Of ListViewItem)().Select(Function(i) i.SubItems(1).Text))
+                                                      Sql("Insert into BCO_ArchivioBudgetDinamico (Azienda, Commessa, Pdc, Descri, DataArchiviazione, AnnoComp, MeseComp, ImportoBudget) values ('M1','M7C1','CM7CONTO1','','" & Anno & "-07-15'," & Anno & ",1,0)")
+                                                      Evento(S.ComboBox5, "OnEnter", EventArgs.Empty)
+                                                      Assert.Contains("15/07/" & Anno, S.ComboBox5.Items.Cast(Of String))
+                                                      Assert.Equal("30/06/" & Anno, S.ComboBox5.Text)
+                                                      Msg(testi:=Testi)
+                                                      S.Button10.PerformClick()
+                                                  Catch ex As Exception
+                                                      Errore = ex
+                                                  Finally
+                                                      S.CmdFine.PerformClick()
+                                                  End Try
+                                              End Sub)
+                   Dim F = ApriBCo("", Anno)
+                   Try
+                       F.BCoStoricoToolStripMenuItem.PerformClick()
+                   Finally
+                       Chiudi(F)
+                   End Try
+                   Dim Scritte = Righe("Select MeseComp, Cast(ImportoBudget * 10 as Signed), AnnoComp from BCO_ArchivioBudgetDinamico where Azienda = 'M1' and Pdc = 'CM7CONTO1' and Descri = 'Voce S7' and MeseComp in (1, 12) Order By MeseComp") & ";" &
+                                 Righe("Select Cast(Sum(ImportoBudget) as Signed), Count(*), Sum(AnnoComp <> " & Anno & ") from BCO_ArchivioBudgetDinamico where Azienda = 'M1' and Pdc = 'CM7NUOVO' and DataArchiviazione = '" & Anno & "-06-30'")
+                   ' The archives of this test are not left to the windows that open the first archive.
+                   Sql("Delete from BCO_ArchivioBudgetDinamico where Azienda = 'M1'")
+                   If Errore IsNot Nothing Then Throw New Exception(Errore.Message, Errore)
+                   Assert.Equal({"L'archivio non ha movimenti contabili......"}, Testi.ToArray())
+                   Assert.Equal("1|125|" & Anno & ";12|100|" & Anno + 1 & ";0|12|0", Scritte)
                End Sub)
     End Sub
 
