@@ -236,20 +236,9 @@ Public Class BcoArchivioTests
                    Sql("Delete from XX_BCORettificato_New where Azienda = 'E7'", "Delete from AA_PdC where Pdc like 'CE7%'",
                        "Insert into XX_BCORettificato_New (Azienda, Commessa, Pdc, Riga, MeseComp, Importo) values ('E7','E7C1','CE7CONTO1',1,1,100), ('E7','E7C1','CE7CONTO1',2,1,50), ('E7','E7C1','CE7CONTO1',1,2,200), ('E7','','CE7CONTO2',0,3,300)",
                        "Insert into AA_PdC (Pdc, DescrizioneConto, PercIVA) values ('CE7CONTO1','Conto E7',22)",
-                       "Insert into BCO_MovBudgetRD (Azienda, Commessa, PdC, Anno, ImportoBGTInizio, ImportoBGT) values ('E7','E7C1','CE7VECCHIO',2038,5,5)",
-                       "Delete from AA_Utenti where Codice = 'E6ADMIN'",
-                       "Insert into AA_Utenti (Codice, Nome, Password, TipoUtente) values ('E6ADMIN', 'Amministratore E6', 'pw6', 0)")
-                   Rispondi("LoginForm1", Sub(f)
-                                              Dim L = DirectCast(f, LoginForm1)
-                                              L.UsernameTextBox.Text = "E6ADMIN"
-                                              L.PasswordTextBox.Text = "pw6"
-                                              L.OK.PerformClick()
-                                              Rispondi("MessageBoxForm", Sub(m) m.Close())
-                                          End Sub)
-                   Dim Mdi = Finestre.FrmMDI
+                       "Insert into BCO_MovBudgetRD (Azienda, Commessa, PdC, Anno, ImportoBGTInizio, ImportoBGT) values ('E7','E7C1','CE7VECCHIO',2038,5,5)")
+                   Dim Mdi = AvviaMdi("E6ADMIN")
                    Dim Testi As New List(Of String)
-                   Mdi.Show()
-                   Attendi()
                    Try
                        Titoli("Crea budget anno successivo", "2038")
                        Risposte(Testi, True, True)

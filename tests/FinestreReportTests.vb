@@ -166,19 +166,8 @@ Public Class FinestreReportTests
     Public Sub CashFlowClosedCanBeOpenedAgainFromTheMenu()
         Esegui(Sub()
                    Aziende()
-                   Sql("Delete from AA_Utenti where Codice = 'W9ADMIN'",
-                       "Insert into AA_Utenti (Codice, Nome, Password, TipoUtente) Values ('W9ADMIN', 'Amministratore W9', 'pw9', 0)")
                    frm_CashFlow_attivo = False
-                   Rispondi("LoginForm1", Sub(f)
-                                              Dim L = DirectCast(f, LoginForm1)
-                                              L.UsernameTextBox.Text = "W9ADMIN"
-                                              L.PasswordTextBox.Text = "pw9"
-                                              L.OK.PerformClick()
-                                              Rispondi("MessageBoxForm", Sub(m) m.Close())
-                                          End Sub)
-                   Dim Mdi = Finestre.FrmMDI
-                   Mdi.Show()
-                   Attendi()
+                   Dim Mdi = AvviaMdi("W9ADMIN")
                    Try
                        Mdi.ToolStripMenuItem4.PerformClick()
                        Assert.True(Finestre.FrmCashFlow.Visible)

@@ -1,27 +1,10 @@
 ''' <summary>FrmMDI's Cantieri › Reports and Test, Import/Export › "Importa tabella commesse" and "Gestione pagamenti extra" (issue 18).</summary>
 Public Class MdiMenuTests
 
-    ''' <summary>The main window as the program starts it, logged in as a TipoUtente 0 user.</summary>
-    Private Shared Function Avvia() As FrmMDI
-        Sql("Delete from AA_Utenti where Codice = 'N8ADMIN'",
-            "Insert into AA_Utenti (Codice, Nome, Password, TipoUtente) Values ('N8ADMIN', 'Amministratore N8', 'pw8', 0)")
-        Rispondi("LoginForm1", Sub(f)
-                                   Dim L = DirectCast(f, LoginForm1)
-                                   L.UsernameTextBox.Text = "N8ADMIN"
-                                   L.PasswordTextBox.Text = "pw8"
-                                   L.OK.PerformClick()
-                                   Rispondi("MessageBoxForm", Sub(m) m.Close())
-                               End Sub)
-        Dim Mdi = Finestre.FrmMDI
-        Mdi.Show()
-        Attendi()
-        Return Mdi
-    End Function
-
     <Fact>
     Public Sub CantieriReportsAndTestOpenTheirWindows()
         Esegui(Sub()
-                   Dim Mdi = Avvia()
+                   Dim Mdi = AvviaMdi("N8ADMIN")
                    Try
                        Mdi.MenuItem51.PerformClick()
                        Assert.True(Finestre.Frm_Operativo.Visible)
@@ -54,7 +37,7 @@ Public Class MdiMenuTests
                        "Insert into Briririo_Net.MA_Jobs (Job, Description) Values ('N8JOB1', 'Commessa N8 uno')",
                        "Insert into DorbeVan_Net.MA_Jobs (Job, Description) Values ('N8JOB2', 'Commessa N8 due')")
                    Dim Nostre = Function() Righe("Select Azienda, Commessa from AA_Commesse where Azienda in ('N1', 'N2') and Commessa like 'N8%' Order By Azienda, Commessa")
-                   Dim Mdi = Avvia()
+                   Dim Mdi = AvviaMdi("N8ADMIN")
                    Try
                        Dim Testi As New List(Of String)
                        Msg(True, Testi)
@@ -78,7 +61,7 @@ Public Class MdiMenuTests
         Esegui(Sub()
                    Sql("Delete from XX_PrevisionaliExtra where Azienda like 'N8%'",
                        "Insert into XX_PrevisionaliExtra (Azienda, Importo) Values ('N8A', 100)")
-                   Dim Mdi = Avvia()
+                   Dim Mdi = AvviaMdi("N8ADMIN")
                    Try
                        Mdi.ToolStripMenuItem2.PerformClick()
                        Attendi(100)

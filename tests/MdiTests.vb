@@ -5,22 +5,10 @@ Public Class MdiTests
 
     ''' <summary>Starts My.Forms' FrmMDI (as the program does), logged in as a TipoUtente 0 user.</summary>
     Private Shared Function Avvia() As FrmMDI
-        Sql("Delete from AA_Utenti where Codice = 'M7ADMIN'",
-            "Insert into AA_Utenti (Codice, Nome, Password, TipoUtente) Values ('M7ADMIN', 'Amministratore M7', 'pw7', 0)")
         ' A fresh start: no single-instance window is open.
         frm_CheckScritture_attivo = False : frm_Acconti_attivo = False : frm_RegFineMese_attivo = False
         frm_CashFlow_attivo = False : frm_AssociaConti_attivo = False
-        Rispondi("LoginForm1", Sub(f)
-                            Dim L = DirectCast(f, LoginForm1)
-                            L.UsernameTextBox.Text = "M7ADMIN"
-                            L.PasswordTextBox.Text = "pw7"
-                            L.OK.PerformClick()
-                            Rispondi("MessageBoxForm", Sub(m) m.Close())
-                        End Sub)
-        Dim Mdi = Finestre.FrmMDI
-        Mdi.Show()
-        Attendi()
-        Return Mdi
+        Return AvviaMdi("M7ADMIN")
     End Function
 
     ''' <summary>Answers the InputBox with this caption with the text, as a user types it and presses OK.</summary>

@@ -203,6 +203,24 @@ Module Ui
         If Mdi IsNot Nothing Then Mdi.Close()
     End Sub
 
+    ''' <summary>Starts My.Forms' FrmMDI (as the program does), logged in as a TipoUtente 0 user of this code.</summary>
+    Function AvviaMdi(ByVal codice As String) As FrmMDI
+        Sql("Delete from AA_Utenti where Codice = '" & codice & "'",
+            "Insert into AA_Utenti (Codice, Nome, Password, TipoUtente) Values ('" & codice & "', 'Amministratore', 'pw', 0)")
+        Rispondi("LoginForm1", Sub(f)
+                                   Dim L = DirectCast(f, LoginForm1)
+                                   L.UsernameTextBox.Text = codice
+                                   L.PasswordTextBox.Text = "pw"
+                                   L.OK.PerformClick()
+                                   ' The font check that follows the login says the font could not be downloaded.
+                                   Rispondi("MessageBoxForm", Sub(m) m.Close())
+                               End Sub)
+        Dim Mdi = Finestre.FrmMDI
+        Mdi.Show()
+        Attendi()
+        Return Mdi
+    End Function
+
     ''' <summary>Frm_ReportsBCo as Frm_BCo's Reports › BCo opens it: the default instance, the company chosen.</summary>
     Function ApriReportsBCo(ByVal azienda As String) As Frm_ReportsBCo
         Dim F = Finestre.Frm_ReportsBCo
