@@ -144,9 +144,8 @@ Partial Public Class Frm_BCo
                 Rs.Open("Select Coalesce(Max(IdMov), 0) as IdMov from BCO_MovBudgetRDVoci", Db, 3, 1)
                 UltimoIdMovCreato = Rs("IdMov").Value + 1
                 Rs.Close()
-                ComandoSql("Insert into BCO_MovBudgetRDVoci (IdMov, Azienda, Commessa, PdC, Anno, TipoCliFor, CliFor, Descri, TipoManFin, SpostaMesi, Importo, PercIVA, DataAgg, Utente) values (?, ?, ?, ?, ?, 0, ?, ?, ?, ?, ?, ?, Now(), ?)",
-                           UltimoIdMovCreato, ComboBox1.Text.Substring(0, 2), ComboBox2.Text, ListView1.SelectedItems(0).SubItems(1).Text, Anno, TextBoxCliFor.Text, TextBoxDescrizione.Text,
-                           ComboBoxManFin.Text, Sposta, Str(Importo), Str(Val(Replace(ComboBoxPercIVA.Text, ",", "."))), NomeUtente & "").Execute()
+                InserisciVoce(UltimoIdMovCreato, ComboBox1.Text.Substring(0, 2), ComboBox2.Text, ListView1.SelectedItems(0).SubItems(1).Text, Anno, 0, TextBoxCliFor.Text, TextBoxDescrizione.Text,
+                              ComboBoxManFin.Text, Sposta, Importo, Val(Replace(ComboBoxPercIVA.Text, ",", ".")))
             Else
                 UltimoIdMovCreato = CLng(ListView2.SelectedItems(0).SubItems(1).Text)
                 ComandoSql("Update BCO_MovBudgetRDVoci set CliFor = ?, Descri = ?, TipoManFin = ?, SpostaMesi = ?, Importo = ?, PercIVA = ?, DataAgg = Now(), Utente = ? where IdMov = ?",
@@ -159,8 +158,7 @@ Partial Public Class Frm_BCo
             For Mese As Integer = 1 To 12
                 Dim Fin As Date = New Date(Anno, Mese, 1).AddMonths(Sposta)
                 Dim Quota As Double = If(Mese >= Dal And Mese <= Al, Math.Round(Importo / (Al - Dal + 1), 2), 0)
-                ComandoSql("Insert into BCO_MovBudgetRDVociTempi (IdMovTempi, IdMov, AnnoComp, MeseComp, AnnoFin, MeseFin, ImportoBudget, ImportoCons, ImportoBudgetStorico) values (?, ?, ?, ?, ?, ?, ?, 0, ?)",
-                           IdTempi + Mese, UltimoIdMovCreato, Anno, Mese, Fin.Year, Fin.Month, Str(Quota), Str(Quota)).Execute()
+                InserisciMese(IdTempi + Mese, UltimoIdMovCreato, Anno, Mese, Fin.Year, Fin.Month, Quota)
             Next
             Db.CommitTrans()
         Catch ex As Exception
