@@ -85,6 +85,12 @@ Public Class EsportaInExcel
             ReleaseObject(excelApp)
 
         Catch ex As Exception
+            ' With alerts off, Quit closes the unsaved workbook without prompting.
+            If excelApp IsNot Nothing Then
+                excelApp.Quit()
+                ReleaseObject(workbook)
+                ReleaseObject(excelApp)
+            End If
             ' Gestione della gestione degli errori e rilancio per mostrare il messaggio all'utente
             Throw New Exception("Errore durante l'esportazione in Excel: " & ex.Message)
         Finally
@@ -102,6 +108,7 @@ Public Class EsportaInExcel
     ''' </summary>
     Public Sub ExportDataTableToExcel(ByVal connectionString As String, ByVal Query As String, Optional excelFilePath As String = "")
         Dim conn As New SqlClient.SqlConnection(connectionString)
+        Dim excelApp As Microsoft.Office.Interop.Excel.Application = Nothing
         Try
             Dim command As New SqlCommand(Query, conn)
             conn.Open()
@@ -112,7 +119,7 @@ Public Class EsportaInExcel
             adapter.Fill(dt)
 
             ' Create new instance of Microsoft.Office.Interop.Excel.Application
-            Dim excelApp As Microsoft.Office.Interop.Excel.Application = New Microsoft.Office.Interop.Excel.Application()
+            excelApp = New Microsoft.Office.Interop.Excel.Application()
             Dim excelWorkbook As Microsoft.Office.Interop.Excel.Workbook = excelApp.Workbooks.Add()
             ' This adds one more sheet to the new workbook's default sheets.
             Dim excelWorksheet As Microsoft.Office.Interop.Excel.Worksheet = excelWorkbook.Sheets.Add()
@@ -132,7 +139,9 @@ Public Class EsportaInExcel
                 Next
             Next
 
-            excelWorksheet.Cells(2, 1).Resize(dt.Rows.Count, dt.Columns.Count).Value2 = dataArray
+            If dt.Rows.Count > 0 Then
+                excelWorksheet.Cells(2, 1).Resize(dt.Rows.Count, dt.Columns.Count).Value2 = dataArray
+            End If
 
             ' Adjust column widths based on content
             excelWorksheet.Columns.AutoFit()
@@ -158,6 +167,11 @@ Public Class EsportaInExcel
             ReleaseObject(excelApp)
 
         Catch ex As Exception
+            If excelApp IsNot Nothing Then
+                excelApp.DisplayAlerts = False
+                excelApp.Quit()
+                ReleaseObject(excelApp)
+            End If
             ' Handle any errors and display a message to the user
             MessageBox.Show("Si è verificato un errore durante l'esportazione: " & ex.Message)
         Finally
@@ -259,6 +273,10 @@ Public Class EsportaInExcel
             excelApp.Visible = True
         Catch ex As Exception
             MessageBox.Show("Si è verificato un errore: " & ex.Message, "Errore", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            If excelApp IsNot Nothing Then
+                excelApp.DisplayAlerts = False
+                excelApp.Quit()
+            End If
             ' Release the resorces
             ReleaseObject(workbook)
             ReleaseObject(worksheet)
