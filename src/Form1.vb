@@ -69,7 +69,7 @@ Public Class Form1
             ' the mouse handlers rely on that index pairing.
             clickableWords.Clear()
             ' Sfondo bianco
-            e.Graphics.FillRectangle(New SolidBrush(Color.White), 50, 50, e.PageBounds.Width - 100, e.PageBounds.Height - 100)
+            e.Graphics.FillRectangle(Brushes.White, 50, 50, e.PageBounds.Width - 100, e.PageBounds.Height - 100)
 
             ' Disegna parole in formato testo
             If words IsNot Nothing Then
@@ -83,7 +83,7 @@ Public Class Form1
                     ' The highlight is painted before the text so the word stays drawn on top of
                     ' it.
                     If selectedWords.Contains(word) Then
-                        e.Graphics.FillRectangle(New SolidBrush(Color.LightBlue), clickArea)
+                        e.Graphics.FillRectangle(Brushes.LightBlue, clickArea)
                     End If
 
                     e.Graphics.DrawString(word, underlineFont, brush, x, y)
@@ -101,6 +101,10 @@ Public Class Form1
 
             ' Testo stampabile ma non cliccabile
             e.Graphics.DrawString("Nel mezzo del cammin di nostra vita........", normalFont, brushNormal, 10, 10)
+            underlineFont.Dispose()
+            brush.Dispose()
+            normalFont.Dispose()
+            brushNormal.Dispose()
 
         Catch ex As Exception
             MessageBox.Show("Errore durante la stampa: " & ex.Message)
