@@ -360,7 +360,7 @@ Partial Public Class FrmMDI
             If VoceElenco(0) = "" Then Exit Do
             ' The default 0 means no document. Continue Do then shows the list again with the same
             ' dates.
-            Dim DaQuale As Long = InputBox("Inserire il numero documento relativo al pagamento", "Pagamenti", 0)
+            Dim DaQuale As Long = CLng(Val(InputBox("Inserire il numero documento relativo al pagamento", "Pagamenti", 0)))
             If DaQuale = 0 Then Continue Do
 
             If MsgBox("Si è sicuri di voler inserire il documento " & DaQuale & " sulla scrittura selezionata?", vbQuestion + vbYesNo + vbDefaultButton2, "A T T E N Z I O N E !!!") <> vbYes Then Continue Do

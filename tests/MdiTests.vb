@@ -140,6 +140,26 @@ Public Class MdiTests
         End Sub)
     End Sub
 
+    ' MDI-02: an empty document number (Cancel) shows the list again and writes nothing.
+    <Fact>
+    Public Sub InvoicesWithoutPaymentReferenceTakeAnEmptyDocumentNumber()
+        Esegui(Sub()
+            Sql("Delete from DW_Documenti where Id = 7100001",
+                "Insert into DW_Documenti (Id, CodDocumento, Barcode, DataProtocollo, RIF_PAGAMENTO) Values (7100001, 'FTA', 'M7BAR1', '2031-03-15', '')")
+            Dim Mdi = Avvia()
+            Try
+                Dim Liste As New List(Of List(Of String()))
+                Scrivi("Data", "01/03/2031", Sub() Scrivi("Data", "31/03/2031"))
+                Elenco(Sub(t, r) Liste.Add(r), "7100001", Sub() Scrivi("Pagamenti", "", Sub() Elenco(Sub(t, r) Liste.Add(r))))
+                Mdi.ElencoFattureSenzaRiferimentiPagamentoToolStripMenuItem.PerformClick()
+                Assert.Equal(2, Liste.Count)
+                Assert.Equal("", Valore("Select RIF_PAGAMENTO from DW_Documenti where Id = 7100001"))
+            Finally
+                Mdi.Close()
+            End Try
+        End Sub)
+    End Sub
+
     ''' <summary>Clicks the item and returns the caption and rows of the list window it opens.</summary>
     Private Shared Function Lista(ByVal voce As ToolStripMenuItem, Optional ByVal prima As Action = Nothing) As Tuple(Of String, List(Of String()))
         Dim Letto As Tuple(Of String, List(Of String())) = Nothing
