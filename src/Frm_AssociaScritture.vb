@@ -105,6 +105,7 @@ Public Class Frm_AssociaScritture
             Exit Sub
 
         End If
+        rs.Close()
         Query = "Select * from BCO_MovBudgetRDVoci where Azienda = '" & ComboBox1.Text.Substring(0, 2).Replace("'", "''") & "' and Anno = " & Anno & " and Pdc = '" & XConto.Replace("'", "''") & "' and Commessa = '" & XCommessa.Replace("'", "''") & "'"
         QryElenco = Query
         ' RSElenco is closed right after the fill, so the fill must read it before then.
