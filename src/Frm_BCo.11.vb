@@ -352,6 +352,7 @@ SELECT
         ' Period rows and links are committed together only after every result row has been
         ' handled.
         Db.BeginTrans()
+        Try
 
         rs.Open(SQLOpzionale, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
 
@@ -366,7 +367,7 @@ SELECT
                 rsTempi.Open("Select Max(IdMovTempi) as IdMovTempi from BCO_MovBudgetRDVociTempi", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
                 ' New period ids continue from the current maximum. For example, with a maximum of
                 ' 500 the twelve rows get 501 to 512.
-                T = rsTempi.Fields("IdMovTempi").Value
+                T = If(IsDBNull(rsTempi.Fields("IdMovTempi").Value), 0, rsTempi.Fields("IdMovTempi").Value)
                 J = 1
                 Do
                     ' Values are positional, so they must follow the table's column order: id,
@@ -407,6 +408,13 @@ SELECT
         Loop
         rs.Close()
         Db.CommitTrans()
+        Catch
+            If rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
+            If rsTempi.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTempi.Close()
+            If RSElenco.State <> ADODB.ObjectStateEnum.adStateClosed Then RSElenco.Close()
+            Db.RollbackTrans()
+            Throw
+        End Try
 
         ' The count covers only links actually inserted, not entries that were already linked or
         ' that failed.

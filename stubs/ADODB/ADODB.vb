@@ -66,6 +66,17 @@ Namespace ADODB
         adModeShareDenyNone = 16
     End Enum
 
+    Public Enum ObjectStateEnum
+        adStateClosed = 0
+        adStateOpen = 1
+    End Enum
+
+    Public Enum EditModeEnum
+        adEditNone = 0
+        adEditInProgress = 1
+        adEditAdd = 2
+    End Enum
+
     Public Class Connection
         Public Property CursorLocation As CursorLocationEnum
         Public Property Provider As String
@@ -186,6 +197,29 @@ Namespace ADODB
         Public Sub Close()
             If Righe Is Nothing Then Throw New InvalidOperationException("Operation is not allowed when the object is closed.")
             Righe = Nothing
+        End Sub
+
+        Public ReadOnly Property State As ObjectStateEnum
+            Get
+                Return If(Righe Is Nothing, ObjectStateEnum.adStateClosed, ObjectStateEnum.adStateOpen)
+            End Get
+        End Property
+
+        Public ReadOnly Property EditMode As EditModeEnum
+            Get
+                Return If(Nuova, EditModeEnum.adEditAdd, If(Cambiati.Count > 0, EditModeEnum.adEditInProgress, EditModeEnum.adEditNone))
+            End Get
+        End Property
+
+        ' Puts back the values of the current row as they were before the edit, or drops the new row.
+        Public Sub CancelUpdate()
+            If Nuova Then
+                Righe.RemoveAt(Posizione)
+                Posizione = Righe.Count
+            ElseIf Originale IsNot Nothing Then
+                Righe(Posizione) = Originale
+            End If
+            Cambiati.Clear() : Originale = Nothing : Nuova = False
         End Sub
 
         Public ReadOnly Property EOF As Boolean
@@ -612,6 +646,18 @@ Namespace ADODB
         Public Sub Open()
             Dati = New MemoryStream()
         End Sub
+
+        Public ReadOnly Property State As ObjectStateEnum
+            Get
+                Return If(Dati Is Nothing, ObjectStateEnum.adStateClosed, ObjectStateEnum.adStateOpen)
+            End Get
+        End Property
+
+        Public ReadOnly Property Size As Integer
+            Get
+                Return CInt(Dati.Length)
+            End Get
+        End Property
 
         Public Sub Write(Buffer As Object)
             Dim B As Byte() = CType(If(TypeOf Buffer Is Field, DirectCast(Buffer, Field).Value, Buffer), Byte())
