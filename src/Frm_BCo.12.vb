@@ -62,7 +62,9 @@ where A.Anno = " & AnnoBCo
         RSVar.Close()
         ' The prompt is prefilled with the year from parameter 19, and the answer is converted to
         ' Integer.
-        AnnoBCo = InputBox("Anno da analizzare.....", "Controllo COGE su Centri di Costo", AnnoBCo)
+        Dim AnnoTesto As String = InputBox("Anno da analizzare.....", "Controllo COGE su Centri di Costo", AnnoBCo)
+        If AnnoTesto = "" Then Exit Sub
+        AnnoBCo = AnnoTesto
         WRec = "SELECT
 					
 					Conto,
@@ -172,10 +174,11 @@ mpp:
         ' Each document number gets its own transaction, committed before the next number is asked
         ' for.
         db.BeginTrans()
+        Try
 
-        ' RefNo is matched as a prefix, so entering R12 also deletes R120 and R12/A. Any % or _
-        ' typed in the input acts as a wildcard.
-        WRec = "Select * from " & nDataBase & ".dbo.MA_JournalEntries where RefNo like '" & NrDocumento.Replace("'", "''") & "%'"
+        ' RefNo is the number itself or its movements: entering FF-3 deletes FF-3-1, FF-3-2...,
+        ' not FF-30-1. Any % or _ typed in the input acts as a wildcard.
+        WRec = "Select * from " & nDataBase & ".dbo.MA_JournalEntries where (RefNo = '" & NrDocumento.Replace("'", "''") & "' or RefNo like '" & NrDocumento.Replace("'", "''") & "-%')"
         ' The forward-only, optimistic cursor lets RSVar.Delete remove the current journal entry
         ' before moving on.
         RSVar.Open(WRec, db, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
@@ -188,8 +191,10 @@ mpp:
             db.Execute("Delete from " & nDataBase & ".dbo.MA_JournalEntriesGLDetail where JournalEntryId = " & RSVar.Fields("JournalEntryId").Value)
             WRec = "Select * from " & nDataBase & ".dbo.MA_CostAccEntries where JournalEntryId = " & RSVar.Fields("JournalEntryId").Value
             RSCosto.Open(WRec, db, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
-            db.Execute("Delete from " & nDataBase & ".dbo.MA_CostAccEntriesDetail where EntryId = " & RSCosto.Fields("EntryId").Value)
-            RSCosto.Delete()
+            If Not RSCosto.EOF Then
+                db.Execute("Delete from " & nDataBase & ".dbo.MA_CostAccEntriesDetail where EntryId = " & RSCosto.Fields("EntryId").Value)
+                RSCosto.Delete()
+            End If
             RSCosto.Close()
             RSVar.Delete()
             RSVar.MoveNext()
@@ -197,6 +202,12 @@ mpp:
         RSVar.Close()
 
         db.CommitTrans()
+        Catch
+            If RSCosto.State <> ADODB.ObjectStateEnum.adStateClosed Then RSCosto.Close()
+            If RSVar.State <> ADODB.ObjectStateEnum.adStateClosed Then RSVar.Close()
+            db.RollbackTrans()
+            Throw
+        End Try
         ' The prompt repeats until the input is left blank or cancelled, since InputBox returns an
         ' empty string in both cases.
         GoTo mpp
@@ -213,7 +224,9 @@ mpp:
         RSVar.Open(WRec, db, 3, 1)
         AnnoBCo = RSVar.Fields("Valore").Value
         RSVar.Close()
-        AnnoBCo = InputBox("Anno da analizzare:", "Verifica scritture per analitica", AnnoBCo)
+        Dim AnnoTesto As String = InputBox("Anno da analizzare:", "Verifica scritture per analitica", AnnoBCo)
+        If AnnoTesto = "" Then Exit Sub
+        AnnoBCo = AnnoTesto
 
         WRec = "Select * from AA_Aziende where BC = 0 and Attiva = 1 and SequenzaReport >= 0 order By Codice"
         RSVar.Open(WRec, db, 3, 1)
@@ -332,10 +345,10 @@ where Year(A.PostingDate) = " & AnnoBCo & " And Year(B.StartingOfUseDate) > 1899
         ' The procedure runs before the combined query is opened, so the query reads
         ' Scr_MA_CostAccEntriesDetail_AD as the procedure leaves it.
         RSElenco = rscomm.Execute()
-        ' This part adds allocation lines with no matching detail line, or whose job differs from
-        ' Commessa.
-        WRec = WRec & " Union all Select AA.* from BCO_MovBudgetRDVociMovAnaR as AA inner join (select A.*, B.Job from BCO_MovBudgetRDVociMovAnaR as A Left Join Scr_MA_CostAccEntriesDetail_AD as B on A.IdMovAna = B.EntryId and A.Riga = B.Line
-        where A.Anno = " & AnnoBCo & " and A.Azienda = B.Azienda and (B.EntryId IS NULL or A.Commessa <> B.Job)) as BB on AA.IdMovAna = BB.IdMovAna and AA.Riga = BB.Riga and AA.Azienda = BB.Azienda and AA.IdMov = BB.IdMov"
+        ' This part adds the allocation lines of the ERP companies (BC = 0, the ones the procedure
+        ' reads) with no matching detail line, or whose job differs from Commessa.
+        WRec = WRec & " Union all Select AA.* from BCO_MovBudgetRDVociMovAnaR as AA inner join (select A.*, B.Job from BCO_MovBudgetRDVociMovAnaR as A Left Join Scr_MA_CostAccEntriesDetail_AD as B on A.IdMovAna = B.EntryId and A.Riga = B.Line and A.Azienda = B.Azienda
+        where A.Anno = " & AnnoBCo & " and A.Azienda in (Select Codice from AA_Aziende where BC = 0) and (B.EntryId IS NULL or A.Commessa <> B.Job)) as BB on AA.IdMovAna = BB.IdMovAna and AA.Riga = BB.Riga and AA.Azienda = BB.Azienda and AA.IdMov = BB.IdMov"
         ' Line breaks and tabs become spaces before the text is stored in QryElenco.
         WRec = WRec.Replace(vbCrLf, " ")
         WRec = WRec.Replace(vbTab, " ")
