@@ -104,7 +104,7 @@ FROM
 	FROM
 			Scr_MA_CostAccEntriesDetail_AD 
 		 AS TblA
-		LEFT JOIN BCO_MovBudgetRDVociMovAnaR AS TblC ON TblA.Azienda = TblC.Azienda
+		LEFT JOIN BCO_MovBudgetRDVociMovAnaR AS TblC ON TblA.Azienda = TblC.Azienda AND TblC.Anno = " & Anno & "
         AND TblA.EntryId = TblC.IdMovAna 
 		AND TblA.Line = TblC.Riga 
 	WHERE
@@ -119,7 +119,8 @@ FROM
 	AND TblA.MeseComp = TblB.Mese
 	LEFT JOIN BCO_MovBudgetRDVoci AS TblC ON TblA.IdMov = TblC.IdMov
 WHERE
-	TblB.Importo IS NOT NULL 
+	TblA.AnnoComp = " & Anno & " 
+	AND TblB.Importo IS NOT NULL 
 	AND ImportoBudget <> TblB.Importo order by Azienda, Pdc, IdMov"
         ' The query is flattened to one line, and QryElenco keeps the same text.
         Sql = Sql.Replace(vbCrLf, " ")
@@ -174,8 +175,8 @@ where EntryId = " & Id & " and C.Stato = 'OK'"
         IdPNota = RsRisc("JournalEntryId").Value
         Line = RsRisc("Line").Value
         ' Commessa is the JournalEntryId in hex, a dash and the line, for example 255 and 3 give
-        ' "FF-3". The LIKE at 187 treats it as a prefix, so every RefNo that starts with this text
-        ' is matched.
+        ' "FF-3". The query at 187 matches a RefNo equal to this text or followed by "-", as
+        ' the deferral entries "FF-3-1", "FF-3-2"... (not those of line 30, "FF-30-1").
         Commessa = Hex(RsRisc("JournalEntryId").Value).ToString & "-" & RsRisc("Line").Value.ToString
 
         RsRisc.Close()
@@ -188,10 +189,10 @@ where EntryId = " & Id & " and C.Stato = 'OK'"
                 Db.BeginTrans()
                 'estraggo tutte le righe del conto e della commessa con dare e avere
                 ComandoSql("Delete FROM BCO_MovBudgetRDVociMovAnaR where Azienda = ? and IdMovAna = " & Id & " and Anno = ?", ComboBox1.Text.Substring(0, 2), CInt(ComboBox3.Text)).Execute()
-                Sql = "Select * from " & nDataBase & ".dbo.MA_CostAccEntries as A where RefNo like '" & Commessa & "%'"
+                Sql = "Select * from " & nDataBase & ".dbo.MA_CostAccEntries as A where (RefNo = '" & Commessa & "' or RefNo like '" & Commessa & "-%')"
                 RsRisc.Open(Sql, Db, 3, 1)
                 While Not RsRisc.EOF
-                    ' Also removes the links of every entry whose RefNo matched the prefix.
+                    ' Also removes the links of every deferral entry of the line.
                     ComandoSql("Delete FROM BCO_MovBudgetRDVociMovAnaR where Azienda = ? and IdMovAna = " & RsRisc("EntryId").Value & " and Anno = ?", ComboBox1.Text.Substring(0, 2), CInt(ComboBox3.Text)).Execute()
                     RsRisc.MoveNext()
                 End While
@@ -204,6 +205,7 @@ where EntryId = " & Id & " and C.Stato = 'OK'"
                 Exit Sub
             End Try
 
+            Try
             CancellaRisconto(ComboBox1.Text.Substring(0, 2), nDataBase, IdPNota, Line)
 
             ' With no ListView2 selection, ListView5 and the monthly totals in ListView3 are not
@@ -278,6 +280,7 @@ where EntryId = " & Id & " and C.Stato = 'OK'"
                 ' ListView3 must hold at least 12 items.
                 For cnt = 1 To 12
                     ListView3.Items(cnt - 1).SubItems(6).Text = "0,00"
+                    ListView3.Items(cnt - 1).SubItems(7).Text = Format((ListView3.Items(cnt - 1).SubItems(5).Text) - (ListView3.Items(cnt - 1).SubItems(6).Text), "#,##0.00")
                 Next
 
                 If BC = False Then
@@ -358,6 +361,13 @@ where EntryId = " & Id & " and C.Stato = 'OK'"
 
             ListView4.Columns(6).TextAlign = HorizontalAlignment.Right
             ListView4.Columns(7).TextAlign = HorizontalAlignment.Right
+            Catch ex As Exception
+                If RSElenco.State <> ADODB.ObjectStateEnum.adStateClosed Then RSElenco.Close()
+                If RsRisc.State <> ADODB.ObjectStateEnum.adStateClosed Then RsRisc.Close()
+                Db.RollbackTrans()
+                MsgBox(ErrorToString())
+                Exit Sub
+            End Try
 
 
             Try
