@@ -36,7 +36,12 @@ Partial Public Class Frm_BCo
         LibBDC = PathFile
         Debug.Print(LibBDC)
         Xls_App = CreateObject("Excel.Application")
-        Xls_App.Workbooks.Open(LibBDC)
+        Try
+            Xls_App.Workbooks.Open(LibBDC)
+        Catch
+            Xls_App.Quit()
+            Throw
+        End Try
         Xls_Wb = Xls_App.ActiveWorkbook
         i = 1
         RS1 = New ADODB.Recordset
@@ -64,10 +69,10 @@ Partial Public Class Frm_BCo
                 RS1.Open("Select Max(IdMov) as IdMov from BCO_MovBudgetRDVoci", Db, 3, 1)
                 ' New ids come from the current maximum plus one, read inside the import
                 ' transaction.
-                Dim IdNext As Long = RS1.Fields("IdMov").Value
+                Dim IdNext As Long = If(IsDBNull(RS1.Fields("IdMov").Value), 0L, CLng(RS1.Fields("IdMov").Value))
                 RS1.Close()
                 RS1.Open("Select Max(IdMovTempi) as IdMovTempi from BCO_MovBudgetRDVociTempi", Db, 3, 1)
-                Dim IdNextT As Long = RS1.Fields("IdMovTempi").Value
+                Dim IdNextT As Long = If(IsDBNull(RS1.Fields("IdMovTempi").Value), 0L, CLng(RS1.Fields("IdMovTempi").Value))
                 RS1.Close()
                 IdNext = IdNext + 1
                 ' The filter on id 0 opens an updatable recordset used only to append rows.
@@ -188,8 +193,18 @@ Partial Public Class Frm_BCo
 
             Catch ex As Exception
                 Cursor.Current = Cursors.Default
+                ChiudiRecordset(RS)
+                ChiudiRecordset(RS1)
+                ChiudiRecordset(RS2)
 
                 Db.RollbackTrans()
+                If Xls_App IsNot Nothing Then
+                    Xls_App.DisplayAlerts = False
+                    Xls_App.Workbooks.Close()
+                    Xls_App.Quit()
+                    Xls_App = Nothing
+                End If
+                Frm_Attesa.Close()
                 MsgBox(ErrorToString())
                 Exit Sub
             End Try
@@ -197,10 +212,19 @@ Partial Public Class Frm_BCo
             MsgBox("Fine elaborazione")
 
         Else
+            Xls_App.DisplayAlerts = False
+            Xls_App.Workbooks.Close()
+            Xls_App.Quit()
+            Xls_App = Nothing
 
             Exit Sub
         End If
 
+    End Sub
+    Private Sub ChiudiRecordset(R As ADODB.Recordset)
+        If R.State = ADODB.ObjectStateEnum.adStateClosed Then Exit Sub
+        If R.EditMode <> ADODB.EditModeEnum.adEditNone Then R.CancelUpdate()
+        R.Close()
     End Sub
     Private Sub ComboBox3_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBox3.SelectedIndexChanged
         CaricaCommesse()
@@ -220,7 +244,7 @@ Partial Public Class Frm_BCo
         Dim Anno As Integer
 
         Azienda = InputBox("Azienda", "Cancellazione budget").ToUpper
-        Anno = Convert.ToInt32(InputBox("Anno", "Cancellazione budget"))
+        If Not Integer.TryParse(InputBox("Anno", "Cancellazione budget"), Anno) Then Exit Sub
 
         Try
             Db.BeginTrans()
