@@ -69,7 +69,12 @@ Partial Public Class Frm_BCo
 
         FileXls = NomeFile
         oExcel = CreateObject("Excel.Application")
-        oExcel.Workbooks.Open(FileXls)
+        Try
+            oExcel.Workbooks.Open(FileXls)
+        Catch
+            oExcel.Quit()
+            Throw
+        End Try
         Excel_Book = oExcel.ActiveWorkbook
         Row = 1
         NewRec = New ADODB.Recordset
@@ -178,10 +183,22 @@ Partial Public Class Frm_BCo
             Catch ex As Exception
                 Cursor.Current = Cursors.Default
                 Db.RollbackTrans()
+                If oExcel IsNot Nothing Then
+                    oExcel.DisplayAlerts = False
+                    oExcel.Workbooks.Close()
+                    oExcel.Quit()
+                    oExcel = Nothing
+                End If
+                Frm_Attesa.Close()
                 MsgBox(ErrorToString())
                 Exit Sub
             End Try
             MsgBox("Fine elaborazione")
+        Else
+            oExcel.DisplayAlerts = False
+            oExcel.Workbooks.Close()
+            oExcel.Quit()
+            oExcel = Nothing
         End If
 
     End Sub
@@ -243,7 +260,12 @@ Partial Public Class Frm_BCo
 
         FileXls = NomeFile
         oExcel = CreateObject("Excel.Application")
-        oExcel.Workbooks.Open(FileXls)
+        Try
+            oExcel.Workbooks.Open(FileXls)
+        Catch
+            oExcel.Quit()
+            Throw
+        End Try
         Excel_Book = oExcel.ActiveWorkbook
         Row = 1
         NewRec = New ADODB.Recordset
@@ -262,6 +284,7 @@ Partial Public Class Frm_BCo
             System.Windows.Forms.Application.DoEvents()
 
             Db.BeginTrans()
+            Try
 
             Cursor.Current = Cursors.WaitCursor
 
@@ -364,23 +387,30 @@ Partial Public Class Frm_BCo
 
             Db.CommitTrans()
 
-            Try
             Catch ex As Exception
                 rangecheck = Nothing
                 Scrittura = Nothing
                 Excel_Sheets = Nothing
                 Excel_Book = Nothing
 
-                oExcel.DisplayAlerts = False
-                oExcel.Workbooks.Close()
-                oExcel.Quit()
-                oExcel = Nothing
+                If oExcel IsNot Nothing Then
+                    oExcel.DisplayAlerts = False
+                    oExcel.Workbooks.Close()
+                    oExcel.Quit()
+                    oExcel = Nothing
+                End If
+                Frm_Attesa.Close()
                 Cursor.Current = Cursors.Default
                 Db.RollbackTrans()
                 MsgBox(ErrorToString())
                 Exit Sub
             End Try
             MsgBox("Fine elaborazione")
+        Else
+            oExcel.DisplayAlerts = False
+            oExcel.Workbooks.Close()
+            oExcel.Quit()
+            oExcel = Nothing
         End If
 
     End Sub
