@@ -39,7 +39,13 @@ Partial Public Class Frm_BCo
         Dim xlApp As Object
         'Apertura file Excel e scelta foglio di lavoro
         xlApp = CreateObject("Excel.Application")
-        xlApp.Workbooks.Open(FileExcel) '(Sorgente)
+        Try
+            xlApp.Workbooks.Open(FileExcel) '(Sorgente)
+        Catch
+            xlApp.Quit()
+            xlApp = Nothing
+            Throw
+        End Try
         Dim ExcelSheet As Microsoft.Office.Interop.Excel.Workbook = xlApp.ActiveWorkbook
         Dim xRiga As Integer = 1
         Dim Sql As String
@@ -152,6 +158,10 @@ Partial Public Class Frm_BCo
             Db.CommitTrans()
         Catch ex As Exception 'Si è verificato un errore , che sarà gestito qui
             Cursor.Current = Cursors.Default
+            If XO.State = ADODB.ObjectStateEnum.adStateOpen Then
+                If XO.EditMode <> ADODB.EditModeEnum.adEditNone Then XO.CancelUpdate()
+                XO.Close()
+            End If
             ' The rollback discards every row added before the error.
             Db.RollbackTrans()
             MsgBox(ErrorToString())
@@ -213,6 +223,7 @@ Partial Public Class Frm_BCo
         ConnectionExcel.Open()
         Dim TRA As System.Data.SqlClient.SqlTransaction = Nothing
         TRA = ConnectionExcel.BeginTransaction()
+        Dim ConnectionDati As OleDb.OleDbConnection = Nothing
         Try
             Frm_Attesa.Show()
             Frm_Attesa.Label1.Text = "Apro file Excel"
@@ -221,10 +232,10 @@ Partial Public Class Frm_BCo
             ' previous contents.
             Dim Comando = New SqlClient.SqlCommand("Delete from Scr_BC_MovimentiIndustriale_Excel", ConnectionExcel, TRA)
             Comando.ExecuteNonQuery()
-            Dim ConnectionDati = New OleDb.OleDbConnection
+            ConnectionDati = New OleDb.OleDbConnection
             ' HDR=YES makes the first row supply the column names used in the insert below. The
             ' sheet must be named "Movimenti di Costi".
-            ConnectionDati.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Path & ";Extended Properties='Excel 8.0;HDR=YES;'"
+            ConnectionDati.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Path & ";Extended Properties='" & If(Path.ToLower().EndsWith(".xlsx"), "Excel 12.0 Xml", "Excel 8.0") & ";HDR=YES;'"
             ConnectionDati.Open()
             Dim sSql As String = "Select * from [Movimenti di Costi$]"
             sSql = sSql.Replace(vbNewLine, " ")
@@ -291,6 +302,8 @@ Partial Public Class Frm_BCo
             TRA.Rollback()
             ConnectionExcel.Close()
             Exit Sub
+        Finally
+            If ConnectionDati IsNot Nothing Then ConnectionDati.Dispose()
         End Try
     End Sub
 
