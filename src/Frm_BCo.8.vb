@@ -70,7 +70,12 @@ Partial Public Class Frm_BCo
 
         ''''apro file excel collegato
         applic = CreateObject("Excel.Application")
-        applic.Workbooks.Open(XlsFile)
+        Try
+            applic.Workbooks.Open(XlsFile)
+        Catch
+            applic.Quit()
+            Throw
+        End Try
 
         ''''imposto file excel attivo
         WkBk = applic.ActiveWorkbook
@@ -88,6 +93,8 @@ Partial Public Class Frm_BCo
         If Risposta = vbYes Then
             ' The table is emptied before any insert, so each import replaces the whole scheme
             ' instead of adding to it.
+            Db.BeginTrans()
+            Try
             Db.Execute("Delete from [BC_Riclassifiche_P&L]")
 
             Cursor.Current = Cursors.WaitCursor
@@ -141,8 +148,8 @@ Partial Public Class Frm_BCo
                         ' UbM = 0 means column P holds a single item.
                         If UbM = 0 Then
                             ' A 4-character code is stored as a range with both ends equal. Any
-                            ' other value is split on "..", and a value without ".." leaves
-                            ' Mat_ContiBco(1) out of range.
+                            ' other value is split on "..", and a value without ".." is also
+                            ' stored with both ends equal.
                             If RModPar_Bco.Length = 4 Then
                                 Dim mat_Array_Conti() As String = Split(Array_Conti, "|")
                                 UbM = UBound(mat_Array_Conti)
@@ -163,6 +170,7 @@ Partial Public Class Frm_BCo
                                 Dim mat_Array_Conti() As String = Split(Array_Conti, "|")
                                 UbM = UBound(mat_Array_Conti)
                                 Dim Mat_ContiBco() As String = Split(mat_ParModBco(0), "..")
+                                If UBound(Mat_ContiBco) = 0 Then Mat_ContiBco = {Mat_ContiBco(0), Mat_ContiBco(0)}
                                 For i As Integer = 0 To UbM
                                     If mat_Array_Conti(i).IndexOf("..") <> -1 Then
                                         Dim mat_Conti() As String = Split(mat_Array_Conti(i), "..")
@@ -203,6 +211,7 @@ Partial Public Class Frm_BCo
                                     Dim mat_Array_Conti() As String = Split(Array_Conti, "|")
                                     UbM = UBound(mat_Array_Conti)
                                     Dim Mat_ContiBco() As String = Split(mat_ParModBco(j), "..")
+                                    If UBound(Mat_ContiBco) = 0 Then Mat_ContiBco = {Mat_ContiBco(0), Mat_ContiBco(0)}
                                     For i As Integer = 0 To UbM
                                         If mat_Array_Conti(i).IndexOf("..") <> -1 Then
                                             Dim mat_Conti() As String = Split(mat_Array_Conti(i), "..")
@@ -224,25 +233,28 @@ Partial Public Class Frm_BCo
 prossimo:
             Loop
 
+            Db.CommitTrans()
             applic.Workbooks.Close()
+            applic.Quit()
 
             Cursor.Current = Cursors.Default
 
             MsgBox("Fine importazione")
-        Else
-            Exit Sub
-        End If
-
-
-        Try
-        Catch ex As Exception
+            Catch ex As Exception
+            Db.RollbackTrans()
             applic.Workbooks.Close()
+            applic.Quit()
 
             Cursor.Current = Cursors.Default
             MsgBox(ErrorToString())
 
             Exit Sub
-        End Try
+            End Try
+        Else
+            applic.Workbooks.Close()
+            applic.Quit()
+            Exit Sub
+        End If
 
 
         Cursor.Current = Cursors.Default
