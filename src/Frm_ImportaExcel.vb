@@ -17,6 +17,7 @@ Public Class Frm_ImportaExcel
         Dim SS As Recordset
 
         App_Excel = CreateObject("Excel.Application")
+        Try
         ' ============ Identifica Workbook
         App_Excel.Workbooks.Open(Connessione)
 
@@ -27,6 +28,12 @@ Public Class Frm_ImportaExcel
         SS = New Recordset
 
         Work_Sheet = App_Excel.Worksheets(ComboBox1.Text)
+        Catch
+            App_Excel.Workbooks.Close()
+            App_Excel.Quit()
+            ReleaseObject(App_Excel)
+            Throw
+        End Try
         Dim c As Integer = 0
 
         Dim aws As Object
@@ -56,6 +63,7 @@ Public Class Frm_ImportaExcel
             Cursor.Current = Cursors.WaitCursor
             ' The delete and all inserts share one transaction, committed only after the loop.
             Db.BeginTrans()
+            Try
             ' This recordset is used only to append new rows.
             Rs.Open("Select * from CC_Immobili where Commessa = ''", Db, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic)
             If (Check1.Checked = True) Then
@@ -70,7 +78,7 @@ Public Class Frm_ImportaExcel
                 ' Rows with an empty first column and the header row reading "COMMESSA" are
                 ' skipped but still counted.
                 If rng.Cells(Prg1, 1).Value <> Nothing Then
-                    If rng.Cells(Prg1, 1).Value <> "COMMESSA" Then
+                    If CStr(rng.Cells(Prg1, 1).Value) <> "COMMESSA" Then
                         Rs.AddNew()
 
                         Rs.Fields("Commessa").Value = rng.Cells(Prg1, 1).Value
@@ -106,11 +114,22 @@ Public Class Frm_ImportaExcel
                 c = c + 1
                 Prg1 = Prg1 + 1
                 Application.DoEvents()
-                ' c counts rows scanned, not rows imported, so at most 301 rows of the used range
-                ' are read.
-                If c > 300 Then Exit Do
+                ' c counts rows scanned, not rows imported; every row of the used range
+                ' is read.
+                If Prg1 > rng.Rows.Count Then Exit Do
 
             Loop
+            Catch
+                If Rs.State = ADODB.ObjectStateEnum.adStateOpen Then
+                    If Rs.EditMode <> ADODB.EditModeEnum.adEditNone Then Rs.CancelUpdate()
+                    Rs.Close()
+                End If
+                Db.RollbackTrans()
+                App_Excel.Workbooks.Close()
+                App_Excel.Quit()
+                ReleaseObject(App_Excel)
+                Throw
+            End Try
 
             Rs.Close()
             Db.CommitTrans()
@@ -162,7 +181,8 @@ Public Class Frm_ImportaExcel
             .CursorLocation = ADODB.CursorLocationEnum.adUseClient
             .Provider = "Excel 8.0"
             .Mode = ADODB.ConnectModeEnum.adModeShareDenyNone
-            .Open("Provider=Microsoft.ACE.OLEDB.12.0;Extended Properties='Excel 8.0;HDR=Yes;IMEX=1';Data Source=" & NomeFile & ";Persist Security Info=False")
+            .Open("Provider=Microsoft.ACE.OLEDB.12.0;Extended Properties='" & If(NomeFile.ToLower().EndsWith(".xls"), "Excel 8.0", "Excel 12.0") & ";HDR=Yes;IMEX=1';Data Source=" & NomeFile & ";Persist Security Info=False")
+            .Close()
         End With
 
         Dim ExcelObj As Excel.Application

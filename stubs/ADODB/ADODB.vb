@@ -118,6 +118,10 @@ Namespace ADODB
             Comando("SET SESSION sql_mode='MSSQL'", False).ExecuteNonQuery()
         End Sub
 
+        Public Sub Close()
+            If Db IsNot Nothing Then Db.Close()
+        End Sub
+
         Public Sub Execute(CommandText As String, Optional ByRef RecordsAffected As Object = Nothing)
             RecordsAffected = Comando(CommandText).ExecuteNonQuery()
         End Sub

@@ -267,6 +267,13 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
+        ' Only Rows.Count is read: the number of rows of the block.
+        Public ReadOnly Property Rows As RangeRows
+            Get
+                Return New RangeRows With {.Count = R2 - R1 + 1}
+            End Get
+        End Property
+
         Public Function Resize(RowSize As Object, ColumnSize As Object) As Range
             Return New Range(Sheet, R1, C1, R1 + CInt(RowSize) - 1, C1 + CInt(ColumnSize) - 1)
         End Function
@@ -469,5 +476,9 @@ Namespace Microsoft.Office.Interop.Excel
     Public Enum XlChartType
         xl3DPieExploded = 70
     End Enum
+
+    Public Class RangeRows
+        Public Property Count As Integer
+    End Class
 
 End Namespace
