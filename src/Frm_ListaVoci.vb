@@ -25,7 +25,10 @@ Public Class Frm_ListaVoci
         Dim primoavvio As Boolean = CBool(LeggiINI(fileini, "opzioni", "primoAvvio"))
 
         cerca_NRecords = 1000
-        cerca_NRecords = CInt(LeggiINI(fileini, "DATABASE", "maxrecord"))
+        Dim maxrecord As String = LeggiINI(fileini, "DATABASE", "maxrecord")
+        If IsNumeric(maxrecord) Then
+            cerca_NRecords = CInt(maxrecord)
+        End If
 
 
         DataBaseXXX = ""
@@ -103,6 +106,7 @@ Public Class Frm_ListaVoci
     End Function
 
     Private Sub Button11_Click(sender As Object, e As EventArgs) Handles Button11.Click
+        If nomeDatabase = "" Then Exit Sub
 
         QryElenco = "Select Account as Conto, Description as Descrizione " & vbCrLf &
                    "from " & nomeDatabase & ".dbo.MA_ChartOfAccounts" & vbCrLf &
@@ -229,6 +233,9 @@ Public Class Frm_ListaVoci
     End Sub
 
     Private Sub TextBox1_LostFocus(sender As Object, e As EventArgs) Handles TextBox1.LostFocus
+        If ComboBox1.Text.Length < 2 OrElse nomeDatabase = "" Then
+            Exit Sub
+        End If
         Label8.Text = DecodificaCampo(nomeDatabase & ".dbo.MA_ChartOfAccounts", "Account", TextBox1.Text, 1, "")
 
         ListView2.Items.Clear()
