@@ -374,6 +374,10 @@ Partial Public Class Frm_Operativo
                 PrimaPassata = False
                 Rs1.MoveNext()
             Loop
+            ' A group with no jobs still needs one branch that yields no rows.
+            If PrimaPassata Then
+                Testo = Testo & "Select '' as CostCenter, 0 as Importo, '' as Tipo where 1 = 0 "
+            End If
             Rs1.Close()
         End If
         ' These two closings pair with the "FROM (" that opens the union and the "Left Join ("
