@@ -151,6 +151,8 @@ Partial Public Class Frm_ReportsBCo
   End Sub
 
   Private Sub Button19_Click(sender As Object, e As EventArgs) Handles Button19.Click
+    If ControllaAzienda() = False Then Exit Sub
+
     Dim myQ As String
     Dim Anno As Integer
 
@@ -232,6 +234,7 @@ WHERE
       Pr = False
       Rs.MoveNext()
     Loop
+    Rs.Close()
     ' Drops accounts whose yearly total nets to about zero. For example, 0.0004 is excluded and
     ' 0.002 is kept.
     MSQL += ") as Tbl where Amount > 0.001 or Amount < -0.001"
