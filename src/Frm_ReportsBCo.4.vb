@@ -47,8 +47,8 @@ Partial Public Class Frm_ReportsBCo
             Dim AnnoSupp As Boolean = True
             Dim Commessa As String = ""
             Dim rigainizio As Integer = 6
-            ' Indices 1 to 100 hold group subtotals and 1 to 10 hold category totals; one more
-            ' throws.
+            ' Indices from 1 hold group subtotal rows and category total rows; both arrays grow
+            ' as needed.
             Dim RigheTotali(100) As Integer
             Dim RigheSubTotali(10) As Integer
             Dim RigheTotaliIndice As Integer = 0
@@ -115,6 +115,7 @@ Partial Public Class Frm_ReportsBCo
                         RigheTotaliIndice = RigheTotaliIndice + 1
                         If TotaloneMin = 0 Then TotaloneMin = RigheTotaliIndice
                         ' Stores the row after the subtotal; the formulas below subtract 1 for it.
+                        If RigheTotaliIndice > UBound(RigheTotali) Then ReDim Preserve RigheTotali(RigheTotaliIndice)
                         RigheTotali(RigheTotaliIndice) = Riga
                         'scrive sotto totale
 
@@ -133,6 +134,7 @@ Partial Public Class Frm_ReportsBCo
                                 oExcel.Range(oExcel.cells(Riga, K), oExcel.cells(Riga, K)).Borders(OkBordoSopra).LineStyle = okBordoDoppio
                             Next
                             RigheSubTotaliIndice = RigheSubTotaliIndice + 1
+                            If RigheSubTotaliIndice > UBound(RigheSubTotali) Then ReDim Preserve RigheSubTotali(RigheSubTotaliIndice)
                             RigheSubTotali(RigheSubTotaliIndice) = Riga
                             ' Zero lets the next group's index start the next category's range.
                             TotaloneMin = 0
@@ -248,6 +250,7 @@ Partial Public Class Frm_ReportsBCo
             rigainizio = Riga + 1
             RigheTotaliIndice = RigheTotaliIndice + 1
             If TotaloneMin = 0 Then TotaloneMin = RigheTotaliIndice
+            If RigheTotaliIndice > UBound(RigheTotali) Then ReDim Preserve RigheTotali(RigheTotaliIndice)
             RigheTotali(RigheTotaliIndice) = Riga
             Riga = Riga + 1
             oExcel.cells(Riga, 5).Formula = "'TOTALE " & Commessa
@@ -262,6 +265,7 @@ Partial Public Class Frm_ReportsBCo
             Next
 
             RigheSubTotaliIndice = RigheSubTotaliIndice + 1
+            If RigheSubTotaliIndice > UBound(RigheSubTotali) Then ReDim Preserve RigheSubTotali(RigheSubTotaliIndice)
             RigheSubTotali(RigheSubTotaliIndice) = Riga
             Riga = Riga + 1
             oExcel.Cells(Riga + 1, 5).FormulaLocal = "'NET INCOME"
@@ -293,6 +297,7 @@ Partial Public Class Frm_ReportsBCo
             ' Only columns H to Z up to row 1000 get the amount format.
             oSheeta.Range("H1:Z1000").NumberFormat = "#,##0.00"
             oSheeta.Range("A5:Z5").Font.Bold = True
+            Db.Close()
 
         ' When 0, Excel stays open for the user and only the references are released.
         If SalvaExcel = 0 Then
@@ -302,12 +307,15 @@ Partial Public Class Frm_ReportsBCo
             ReleaseObject(oSheeta)
         Else
 
-            oSheeta.SaveAs("C:\vbexcel.xlsx")
-            oBooka.Close()
-            oExcel.Quit()
-            ReleaseObject(oExcel)
-            ReleaseObject(oBooka)
-            ReleaseObject(oSheeta)
+            Try
+                oSheeta.SaveAs("C:\vbexcel.xlsx")
+            Finally
+                oBooka.Close()
+                oExcel.Quit()
+                ReleaseObject(oExcel)
+                ReleaseObject(oBooka)
+                ReleaseObject(oSheeta)
+            End Try
 
             MsgBox("Excel file created , you can find the file c:\vbexcel.xlsx")
         End If
