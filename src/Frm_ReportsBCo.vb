@@ -146,7 +146,9 @@ Partial Public Class Frm_ReportsBCo
             RsAux.MoveNext()
         Loop
         RsAux.Close()
-        ComboDataBudget.SelectedIndex = 0
+        If ComboDataBudget.Items.Count > 0 Then
+            ComboDataBudget.SelectedIndex = 0
+        End If
 
         '------------ Combo DataTrimestre
         StringaSql = "Select DataArchiviazione from BCO_ArchivioBudgetDinamico Group By DataArchiviazione" & vbCrLf & _
@@ -171,7 +173,9 @@ Partial Public Class Frm_ReportsBCo
             RsAux.MoveNext()
         Loop
         RsAux.Close()
-        ComboDataTrim.SelectedIndex = 0
+        If ComboDataTrim.Items.Count > 0 Then
+            ComboDataTrim.SelectedIndex = 0
+        End If
         TextBox1.Tag = "2,0,0,S,DtaDa,true"
         TextBox2.Tag = "0,5,3,S,Tasso,true"
 
