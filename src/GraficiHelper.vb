@@ -48,6 +48,11 @@ Public Class GraficiHelper
 
         ' Mostra la finestra di dialogo e avvia la stampa
         If printDlg.ShowDialog() = DialogResult.OK Then
+            If printDoc.PrinterSettings.PrintRange = PrintRange.SomePages AndAlso Not allOnOnePage Then
+                Dim primo = Math.Min(Math.Max(printDoc.PrinterSettings.FromPage, 1) - 1, charts.Count)
+                Dim ultimo = Math.Min(printDoc.PrinterSettings.ToPage, charts.Count)
+                chartsToPrint = charts.GetRange(primo, Math.Max(ultimo - primo, 0))
+            End If
             printDoc.Print()
         End If
     End Sub
@@ -83,6 +88,8 @@ Public Class GraficiHelper
         printPreview.Width = 800
         printPreview.Height = 600
         printPreview.ShowDialog(owner)
+        printPreview.Dispose()
+        printDoc.Dispose()
     End Sub
 
     ''' <summary>
@@ -122,6 +129,7 @@ Public Class GraficiHelper
                 StampaSingoloGrafico(chartsToPrint(currentChartIndex), e.Graphics, New Rectangle(marginsLeft, marginsTop, availableWidth, availableHeight))
                 currentChartIndex += 1
                 e.HasMorePages = (currentChartIndex < chartsToPrint.Count)
+                If Not e.HasMorePages Then currentChartIndex = 0
             Else
                 e.HasMorePages = False
             End If
