@@ -69,6 +69,7 @@ Partial Module Mod_Stampa
         Primo = True
 
         Rs.Open(QryElenco, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
+        Try
 
         While Not Rs.EOF
             If Tipo = 21 Or Tipo = 22 Then
@@ -464,7 +465,11 @@ Partial Module Mod_Stampa
         ScriviStringa(QGrDett, Pag, "Pagina " & NumPag, Font7, XBrushes.DarkBlue, 722, Val(Pag.Height.ToString) - 10, 100, "D", False, False, 0, 1, False)
 
         CreaPDF(myDoc)
-        Cursor.Current = System.Windows.Forms.Cursors.Default
+        Finally
+            If Rs.State <> ADODB.ObjectStateEnum.adStateClosed Then Rs.Close()
+            If rs1.State <> ADODB.ObjectStateEnum.adStateClosed Then rs1.Close()
+            Cursor.Current = System.Windows.Forms.Cursors.Default
+        End Try
 
     End Sub
 
