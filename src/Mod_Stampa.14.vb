@@ -86,12 +86,13 @@ Partial Module Mod_Stampa
         ' The loop makes one extra pass after the last record so the final group's totals get
         ' printed. That pass leaves through Exit Do. An empty recordset never enters the loop.
         Do Until Inizio And rs.EOF
-            ' Starts a new page when the next row would come within 50 points of the bottom.
+            ' Starts a new page when this pass, which can advance up to about 95 points with a
+            ' group total and a section line, would come within 50 points of the bottom.
             ' Stampato then redraws the header.
-            If Rga + 50 > PdfPage.Height Then
+            If Rga + 95 + 50 > PdfPage.Height Then
                 Rga = 30
                 PdfPage = pdfDocument.AddPage
-                PdfPage.Orientation = PageOrientation.Landscape
+                PdfPage.Orientation = PageOrientation.Portrait
                 PdfPage.Size = PageSize.A4
                 gfx = PdfSharp.Drawing.XGraphics.FromPdfPage(PdfPage)
                 Stampato = True
