@@ -243,7 +243,7 @@ Partial Module Mod_Stampa
                             End If
                             'Ammontare % scostemento
                             If Not TotaleTipoRett(CorrH) = 0 Then
-                                Fatt1 = (TotaleTipoRett(CorrH + 1) - TotaleTipoRett(CorrH)) / TotaleTipoRett(CorrH)
+                                Fatt1 = (TotaleTipoRett(CorrH) - TotaleTipoRett(CorrH + 1)) / TotaleTipoRett(CorrH)
                             Else
                                 Fatt1 = 0
                             End If
@@ -350,15 +350,19 @@ Partial Module Mod_Stampa
         Else
             ScriviStringa(gfx, Page, Format(-TotRicavi(17), "(#,##0)"), fontBold, XBrushes.Red, 170 + ((CorrV - 1) * 110), YStart, CorrPrec, "D", False, False, 0, 1, False)
         End If
-        TotaleTipoRett(1) = TotaleTipoRett(1) + TotRicavi(17)
+        TotaleTipoRett(17) = TotaleTipoRett(17) + TotRicavi(17)
         TotRicavi(17) = 0
         If TotRicavi(18) >= 0 Then
             ScriviStringa(gfx, Page, Format(TotRicavi(18), "#,##0"), fontBold, XBrushes.Black, 170 + ((CorrV - 1) * 110) + CorrPrec, YStart, CorrPrec, "D", False, False, 0, 1, False)
         Else
             ScriviStringa(gfx, Page, Format(-TotRicavi(18), "(#,##0)"), fontBold, XBrushes.Red, 170 + ((CorrV - 1) * 110) + CorrPrec, YStart, CorrPrec, "D", False, False, 0, 1, False)
         End If
-        TotaleTipoRett(2) = TotaleTipoRett(2) + TotRicavi(18)
+        TotaleTipoRett(18) = TotaleTipoRett(18) + TotRicavi(18)
         TotRicavi(18) = 0
+        For CorrH = 1 To NumTitRicavi * 2
+            TotaleTipoRett(CorrH) = TotaleTipoRett(CorrH) + TotRicavi(CorrH)
+            TotRicavi(CorrH) = 0
+        Next
         'fine totale
         Dim CorrH1 As Integer
         '*************************************************************************************************************************************************************
@@ -398,7 +402,7 @@ Partial Module Mod_Stampa
             End If
             'Ammontare % scostemento
             If Not TotaleTipoRett(CorrH) = 0 Then
-                Fatt1 = (TotaleTipoRett(CorrH + 1) - TotaleTipoRett(CorrH)) / TotaleTipoRett(CorrH)
+                Fatt1 = (TotaleTipoRett(CorrH) - TotaleTipoRett(CorrH + 1)) / TotaleTipoRett(CorrH)
             Else
                 Fatt1 = 0
             End If
