@@ -196,7 +196,9 @@ Partial Module Mod_Stampa
                             ScriviStringa(gfx, pdfPage, Format(-Totali(Da), "(#,##0)"), DimensioneFontAziende, XBrushes.Red, posizionix(Da + 1), TopMargin, 40, "D")
                         End If
                     Next
-                    If Totali(3) >= 0 Then
+                    If Totali(2) = 0 Then
+                        ScriviStringa(gfx, pdfPage, Format(0, "#,##0.0"), DimensioneFont, XBrushes.Black, posizionix(5), TopMargin, 40, "D")
+                    ElseIf Totali(3) >= 0 Then
                         ScriviStringa(gfx, pdfPage, Format(Math.Abs(Totali(3) / Totali(2) * 100), "#,##0.0"), DimensioneFont, XBrushes.Black, posizionix(5), TopMargin, 40, "D")
                     Else
                         ScriviStringa(gfx, pdfPage, "-" & Format(Math.Abs(Totali(3) / Totali(2) * 100), "#,##0.0"), DimensioneFont, XBrushes.Red, posizionix(5), TopMargin, 40, "D")
@@ -219,7 +221,7 @@ Partial Module Mod_Stampa
                 ScriviStringa(gfx, pdfPage, "Ufficio controllo gestione " & Format(Now, "dd/MM/yyyy HH:mm:ss"), DimensioneFont, XBrushes.DarkBlue, 20, Val(pdfPage.Height.ToString) - 10, 200, "S")
                 ' g was raised when this page's header was drawn, so it is the number of the page
                 ' being closed.
-                ScriviStringa(gfx, pdfPage, "Pagina " & g, DimensioneFont, XBrushes.DarkBlue, 722, Val(pdfPage.Height.ToString) - 10, 100, "D")
+                ScriviStringa(gfx, pdfPage, "Pagina " & g, DimensioneFont, XBrushes.DarkBlue, pdfPage.Width.Point - 120, Val(pdfPage.Height.ToString) - 10, 100, "D")
 
                 ' Later pages start at 30 rather than the 20 used on the first page.
                 TopMargin = 30
@@ -257,9 +259,9 @@ Partial Module Mod_Stampa
                         Case 2 'febbraio
                             GG = 28
                     End Select
-                    ' February gets 29 when AnnoDefault is divisible by 4. The year tested is
-                    ' AnnoDefault, while the year written comes from ComboData2.
-                    If AnnoDefault Mod 4 = 0 And MeseFine = 2 Then
+                    ' February gets 29 when the ComboData2 year, the one written below, is divisible
+                    ' by 4.
+                    If Val(DataAFCalcolo.Substring(6, 4)) Mod 4 = 0 And MeseFine = 2 Then
                         GG = 29
                     End If
 
@@ -402,6 +404,18 @@ Partial Module Mod_Stampa
 
         Loop
 
+        ' The closing lines below take up to 64 points, and 40 more are kept clear for the footer.
+        If TopMargin + 64 + 40 > pdfPage.Height Then
+            ScriviStringa(gfx, pdfPage, "Ufficio controllo gestione " & Format(Now, "dd/MM/yyyy HH:mm:ss"), DimensioneFont, XBrushes.DarkBlue, 20, Val(pdfPage.Height.ToString) - 10, 200, "S")
+            ScriviStringa(gfx, pdfPage, "Pagina " & g, DimensioneFont, XBrushes.DarkBlue, pdfPage.Width.Point - 120, Val(pdfPage.Height.ToString) - 10, 100, "D")
+            TopMargin = 30
+            pdfPage = pdf.AddPage()
+            pdfPage.Orientation = PageOrientation.Portrait
+            pdfPage.Size = PageSize.A4
+            gfx = XGraphics.FromPdfPage(pdfPage)
+            g = g + 1
+        End If
+
         ' Totals are printed only when the next row starts another block, so the last Ordine block
         ' and the last Liv0 group are closed here after the loop.
         TopMargin = TopMargin + 12
@@ -463,8 +477,6 @@ Partial Module Mod_Stampa
         Next
         ' % sul totale ricavi (per ogni livello)
 
-        ScriviStringa(gfx, pdfPage, Format(0, "#,##0.0"), DimensioneFont, XBrushes.Black, posizionix(5), TopMargin, 40, "D")
-
         If TotAree(2) <> 0 Then
             If TotAree(3) >= 0 Then
                 ScriviStringa(gfx, pdfPage, Format(Math.Abs(TotAree(3) / TotAree(2) * 100), "#,##0.0"), DimensioneFont, XBrushes.Black, posizionix(5), TopMargin, 40, "D")
@@ -505,6 +517,7 @@ Partial Module Mod_Stampa
 
         ' NET INCOME is the sum of every row read, including the last group, which Totali never
         ' receives.
+        TopMargin = TopMargin + 12
         gfx.DrawString("NET INCOME", DimensioneFontAziende, XBrushes.Black, posizionix(1), TopMargin)
 
         For Da = 1 To 3
@@ -532,7 +545,7 @@ Partial Module Mod_Stampa
         ' Stampo in fondo alla pagina data, ora e numero di pagina
 
         ScriviStringa(gfx, pdfPage, "Ufficio controllo gestione " & Format(Now, "dd/MM/yyyy HH:mm:ss"), DimensioneFont, XBrushes.DarkBlue, 20, Val(pdfPage.Height.ToString) - 10, 200, "S")
-        ScriviStringa(gfx, pdfPage, "Pagina " & g, DimensioneFont, XBrushes.DarkBlue, 722, Val(pdfPage.Height.ToString) - 10, 100, "D")
+        ScriviStringa(gfx, pdfPage, "Pagina " & g, DimensioneFont, XBrushes.DarkBlue, pdfPage.Width.Point - 120, Val(pdfPage.Height.ToString) - 10, 100, "D")
         CreaPDF(pdf)
 
         ' Cursore default
