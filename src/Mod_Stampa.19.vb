@@ -138,6 +138,18 @@ Partial Module Mod_Stampa
             ' Closes the previous level before this row is drawn. That is why the label uses
             ' PrecDescrizione and not the current row.
             If Rs_Report.Fields("Liv0").Value <> Liv0 And Not Primo Then
+                ' The level totals take up to 40 points, so the page is broken first if they do
+                ' not fit.
+                If RigaAna + 80 > page.Height Then
+                    ScriviStringa(gfxBis, page, "Ufficio controllo gestione " & Format(Now, "dd/MM/yyyy HH:mm:ss"), FontNo, XBrushes.DarkBlue, 20, Val(page.Height.ToString()) - 10, 200, "S", False, False, 0, 1, False)
+                    ScriviStringa(gfxBis, page, "Pagina " & Pagina, FontNo, XBrushes.DarkBlue, Val(page.Width.ToString()) - 120, Val(page.Height.ToString()) - 10, 100, "D", False, False, 0, 1, False)
+                    RigaAna = 30
+                    page = document.AddPage()
+                    page.Orientation = PageOrientation.Portrait
+                    page.Size = PageSize.A4
+                    gfxBis = XGraphics.FromPdfPage(page)
+                    PrimoGiro = True
+                End If
                 'totale 
                 RigaAna = RigaAna + 5
 
@@ -216,7 +228,7 @@ Partial Module Mod_Stampa
             If RigaAna + 40 > page.Height And Not Primo Then
 
                 ScriviStringa(gfxBis, page, "Ufficio controllo gestione " & Format(Now, "dd/MM/yyyy HH:mm:ss"), FontNo, XBrushes.DarkBlue, 20, Val(page.Height.ToString()) - 10, 200, "S", False, False, 0, 1, False)
-                ScriviStringa(gfxBis, page, "Pagina " & Pagina, FontNo, XBrushes.DarkBlue, 722, Val(page.Height.ToString()) - 10, 100, "D", False, False, 0, 1, False)
+                ScriviStringa(gfxBis, page, "Pagina " & Pagina, FontNo, XBrushes.DarkBlue, Val(page.Width.ToString()) - 120, Val(page.Height.ToString()) - 10, 100, "D", False, False, 0, 1, False)
 
                 RigaAna = 30
                 page = document.AddPage()
@@ -327,6 +339,16 @@ Partial Module Mod_Stampa
 
         ' Closes the last level, which the loop cannot close because no further row triggers it.
         ' If there are no rows, no header is drawn and the footer shows "Pagina 0".
+        If RigaAna + 105 > page.Height Then
+            ScriviStringa(gfxBis, page, "Ufficio controllo gestione " & Format(Now, "dd/MM/yyyy HH:mm:ss"), FontNo, XBrushes.DarkBlue, 20, Val(page.Height.ToString()) - 10, 200, "S", False, False, 0, 1, False)
+            ScriviStringa(gfxBis, page, "Pagina " & Pagina, FontNo, XBrushes.DarkBlue, Val(page.Width.ToString()) - 120, Val(page.Height.ToString()) - 10, 100, "D", False, False, 0, 1, False)
+            RigaAna = 30
+            page = document.AddPage()
+            page.Orientation = PageOrientation.Portrait
+            page.Size = PageSize.A4
+            gfxBis = XGraphics.FromPdfPage(page)
+            Pagina = Pagina + 1
+        End If
         RigaAna = RigaAna + 15
 
 
@@ -397,7 +419,7 @@ Partial Module Mod_Stampa
             ScriviStringa(gfxBis, page, "Ufficio controllo gestione " & Format(Now, "dd/MM/yyyy HH:mm:ss"), FontNo, XBrushes.DarkBlue, 20, Val(page.Height.ToString()) - 10, 200, "S", False, False, 0, 1, False)
         End If
 
-        ScriviStringa(gfxBis, page, "Pagina " & Pagina, FontNo, XBrushes.DarkBlue, 722, Val(page.Height.ToString()) - 10, 100, "D", False, False, 0, 1, False)
+        ScriviStringa(gfxBis, page, "Pagina " & Pagina, FontNo, XBrushes.DarkBlue, Val(page.Width.ToString()) - 120, Val(page.Height.ToString()) - 10, 100, "D", False, False, 0, 1, False)
 
         CreaPDF(document)
 
