@@ -115,7 +115,7 @@ Partial Module Mod_Stampa
         If Top + 40 > PDFPage.Height And NuovaPagina = False Then
 
             ScriviStringa(MyGraphics, PDFPage, "Ufficio controllo gestione " & Format(Now, "dd/MM/yyyy HH:mm:ss"), MyFont, XBrushes.DarkBlue, 20, Val(PDFPage.Height.ToString) - 10, 200, "S")
-            ScriviStringa(MyGraphics, PDFPage, "Pagina " & Riga, MyFont, XBrushes.DarkBlue, 722, Val(PDFPage.Height.ToString) - 10, 100, "D")
+            ScriviStringa(MyGraphics, PDFPage, "Pagina " & Riga, MyFont, XBrushes.DarkBlue, Val(PDFPage.Width.ToString) - 120, Val(PDFPage.Height.ToString) - 10, 100, "D")
             Top = 30
 
             PDFPage = MyPDF.AddPage
@@ -249,7 +249,7 @@ Partial Module Mod_Stampa
             If IdProgetto <> 0 Then
                 ' Master total of the TipoRiga 1 rows, which are the rows shown from Grd1.
                 Rs.Open("Select Sum(Qta * PzzoUnitario) as Importo from PJ_ProgettiR Group By Id, TipoRiga having Id = " & IdProgetto & " and TipoRiga = 1", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
-                Prev = Rs("Importo").Value
+                If Rs.EOF = False Then Prev = Rs("Importo").Value Else Prev = 0
                 Rs.Close()
             Else
                 Prev = Provvisorio
@@ -348,7 +348,7 @@ Partial Module Mod_Stampa
             If IdProgetto <> 0 Then
                 ' Master total of TipoRiga 2 and 3, matching the Grd2 and Grd3 sums above.
                 Rs.Open("Select Sum(Qta * PzzoUnitario) as Importo from PJ_ProgettiR where (TipoRiga = 2 or TipoRiga = 3) Group By Id having Id = " & IdProgetto, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
-                Prev = Rs("Importo").Value
+                If Rs.EOF = False Then Prev = Rs("Importo").Value Else Prev = 0
                 Rs.Close()
             Else
                 Prev = Provvisorio
@@ -574,7 +574,7 @@ Partial Module Mod_Stampa
             If IdProgetto <> 0 Then
                 ' Master total of TipoRiga 4 to 6, matching the Grd4 to Grd6 sums.
                 Rs.Open("Select Sum(Qta * PzzoUnitario) as Importo from PJ_ProgettiR where (TipoRiga = 4 or TipoRiga = 5 or TipoRiga = 6) Group By Id having Id = " & IdProgetto, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
-                Prev = Rs("Importo").Value
+                If Rs.EOF = False Then Prev = Rs("Importo").Value Else Prev = 0
                 Rs.Close()
             Else
                 Prev = Provvisorio
@@ -798,7 +798,7 @@ Partial Module Mod_Stampa
             For X = 6 To Mese + 5
                 ScriviStringa(MyGraphics, PDFPage, Format(Actual(X), "#,##0;(#,##0)"), MyFont, XBrushes.Black, ColPos(X), Top, 35, "D")
             Next
-            MyGraphics.DrawLine(MyBrushBlack, 10, Top + 3, MyGraphics.PageSize.Width - 30, Top + 5)
+            MyGraphics.DrawLine(MyBrushBlack, 10, Top + 3, MyGraphics.PageSize.Width - 30, Top + 3)
             Top += 15
             ScriviStringa(MyGraphics, PDFPage, "Margine", MyFont, XBrushes.Black, ColPos(1), Top, 150, "S")
             For X = 6 To Mese + 5
@@ -827,7 +827,7 @@ Partial Module Mod_Stampa
         Top += 20
         ScriviStringa(MyGraphics, PDFPage, "Ufficio controllo gestione " & Format(Now, "dd/MM/yyyy HH:mm:ss"), MyFont, XBrushes.DarkBlue, 20, Val(PDFPage.Height.ToString) - 10, 200, "S")
         ' Riga is 1 after the header, so the footer reads "Pagina 1".
-        ScriviStringa(MyGraphics, PDFPage, "Pagina " & Riga, MyFont, XBrushes.DarkBlue, 722, Val(PDFPage.Height.ToString) - 10, 100, "D")
+        ScriviStringa(MyGraphics, PDFPage, "Pagina " & Riga, MyFont, XBrushes.DarkBlue, Val(PDFPage.Width.ToString) - 120, Val(PDFPage.Height.ToString) - 10, 100, "D")
 
 
         ' The whole report is built in memory, and CreaPDF receives the finished document.
