@@ -132,7 +132,7 @@ Module Mod_Stampa
 
         If RigaPage + 40 > pdfPage.Height And PrimoGiro = False Then
             ScriviStringa(gfx, pdfPage, "Ufficio controllo gestione " & Format(Now, "dd/MM/yyyy HH:mm:ss"), FontVoce, XBrushes.DarkBlue, 20, Val(pdfPage.Height.ToString) - 10, 200, "S", False, False, 0, 1, False)
-            ScriviStringa(gfx, pdfPage, "Pagina " & CStr(NumPagina), FontVoce, XBrushes.DarkBlue, 722, Val(pdfPage.Height.ToString) - 10, 100, "D", False, False, 0, 1, False)
+            ScriviStringa(gfx, pdfPage, "Pagina " & CStr(NumPagina), FontVoce, XBrushes.DarkBlue, Val(pdfPage.Width.ToString) - 120, Val(pdfPage.Height.ToString) - 10, 100, "D", False, False, 0, 1, False)
 
             RigaPage = 30
             pdfPage = document.AddPage
@@ -283,6 +283,18 @@ Module Mod_Stampa
                 TotFinito = TotFinito + CDbl(.Grd1.Cell(i, 7).Text)
             Next
 
+            If IdProgetto <> 0 Then
+                rsProgettoS.Open("Select Sum(Qta * PzzoUnitario) as Importo from PJ_ProgettiR where TipoRiga = 1 Group By Id having Id = " & IdProgetto, Db, 3, 1)
+                If rsProgettoS.EOF = False Then
+                    ImportoRT = rsProgettoS.Fields("Importo").Value
+                Else
+                    ImportoRT = 0
+                End If
+                rsProgettoS.Close()
+            Else
+                ImportoRT = TotFinito
+            End If
+
             ScriviStringa(gfx, pdfPage, "RICAVI", FontDescrizione, XBrushes.Black, grandezzex(1), RigaPage, 150, "S", False, False, 0, 1, False)
             ScriviStringa(gfx, pdfPage, Format(ImportoRT / 1000, "#,##0"), FontDescrizione, XBrushes.Black, grandezzex(2), RigaPage, 35, "D", False, False, 0, 1, False)
             ScriviStringa(gfx, pdfPage, Format(TotFinito / 1000, "#,##0"), FontDescrizione, XBrushes.Black, grandezzex(3), RigaPage, 35, "D", False, False, 0, 1, False)
@@ -390,7 +402,11 @@ Module Mod_Stampa
                 ' Adds row types 2 and 3 of the project found with VersioneMaster = 1 into a
                 ' single figure for the initial column.
                 rsProgettoS.Open("Select Sum(Qta * PzzoUnitario) as Importo from PJ_ProgettiR where (TipoRiga = 2 or TipoRiga = 3) Group By Id having Id = " & IdProgetto, Db, 3, 1)
-                ImportoRT = rsProgettoS.Fields("Importo").Value
+                If rsProgettoS.EOF = False Then
+                    ImportoRT = rsProgettoS.Fields("Importo").Value
+                Else
+                    ImportoRT = 0
+                End If
                 rsProgettoS.Close()
 
             Else
@@ -453,7 +469,11 @@ Module Mod_Stampa
 
                     rsProgettoS.Open("Select Qta * PzzoUnitario as Importo from PJ_ProgettiR where Id = " & IdProgetto & " and TipoRiga = 2 and SubRiga = " & Val(.Grd2.Cell(i, 0).Text), Db, 3, 1)
 
-                    ImportoRT = rsProgettoS.Fields("Importo").Value
+                    If rsProgettoS.EOF = False Then
+                        ImportoRT = rsProgettoS.Fields("Importo").Value
+                    Else
+                        ImportoRT = 0
+                    End If
                     rsProgettoS.Close()
 
                 Else
@@ -577,6 +597,11 @@ Module Mod_Stampa
             RigaPage = RigaPage + 2
 
             ScriviStringa(gfx, pdfPage, " RICAVI CC", FontDescrizione, XBrushes.Black, grandezzex(1), RigaPage, 150, "S", False, False, 0, 1, False)
+
+            TotFinito = 0
+            For i = 1 To .Grd2.RowCount - 1
+                TotFinito = TotFinito + CDbl(.Grd2.Cell(i, 7).Text)
+            Next
 
             ' Revenue for the cost area is the variable cost scaled by 1.2. For example, 40,000 ×
             ' 10 / 100 / 1000 × 1.2 prints 5.
@@ -785,7 +810,7 @@ Module Mod_Stampa
         ' The footer sits 10 points above the bottom edge. The page height goes through Val to
         ' become a plain number.
         ScriviStringa(gfx, pdfPage, "Ufficio controllo gestione " & Format(Now, "dd/MM/yyyy HH:mm:ss"), FontVoce, XBrushes.DarkBlue, 20, Val(pdfPage.Height.ToString) - 10, 200, "S", False, False, 0, 1, False)
-        ScriviStringa(gfx, pdfPage, "Pagina " & CStr(NumPagina), FontVoce, XBrushes.DarkBlue, 722, Val(pdfPage.Height.ToString) - 10, 100, "D", False, False, 0, 1, False)
+        ScriviStringa(gfx, pdfPage, "Pagina " & CStr(NumPagina), FontVoce, XBrushes.DarkBlue, Val(pdfPage.Width.ToString) - 120, Val(pdfPage.Height.ToString) - 10, 100, "D", False, False, 0, 1, False)
 
         CreaPDF(document)
         System.Windows.Forms.Cursor.Current = Cursors.Default
