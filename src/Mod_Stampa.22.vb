@@ -136,7 +136,7 @@ Partial Module Mod_Stampa
             ' PIE' DI PAGINA
 
             ScriviStringa(gfx, page, "Ufficio controllo gestione " & Format(Now, "dd/MM/yyyy HH:mm:ss"), font, XBrushes.DarkBlue, 20, Val(page.Height.ToString) - 10, 200, "S")
-            ScriviStringa(gfx, page, "Pagina " & NumFoglio, font, XBrushes.DarkBlue, 722, Val(page.Height.ToString) - 10, 100, "D")
+            ScriviStringa(gfx, page, "Pagina " & NumFoglio, font, XBrushes.DarkBlue, Val(page.Width.ToString) - 120, Val(page.Height.ToString) - 10, 100, "D")
             Y = 30
             page = document.AddPage()
             page.Orientation = PageOrientation.Portrait
@@ -232,7 +232,11 @@ Partial Module Mod_Stampa
             If idProgetto <> 0 Then
                 w_Stringa = "Select Sum(Qta * PzzoUnitario) as Importo from PJ_ProgettiR Group By Id, TipoRiga having Id = " & idProgetto & " and TipoRiga = 1"
                 RsProgetto.Open(w_Stringa, Db, 3)
-                WrkBudgetAnnuale = RsProgetto.Fields("Importo").Value
+                If Not RsProgetto.EOF Then
+                    WrkBudgetAnnuale = RsProgetto.Fields("Importo").Value
+                Else
+                    WrkBudgetAnnuale = 0
+                End If
                 RsProgetto.Close()
             Else
                 WrkBudgetAnnuale = WrkTotaleRicaviAnno
@@ -304,7 +308,11 @@ Partial Module Mod_Stampa
             If idProgetto <> 0 Then
                 w_Stringa = "Select Sum(Qta * PzzoUnitario) as Importo from PJ_ProgettiR where (TipoRiga = 2 or TipoRiga = 3) Group By Id having Id = " & idProgetto
                 RsProgetto.Open(w_Stringa, Db, 3)
-                WrkBudgetAnnuale = RsProgetto.Fields("Importo").Value
+                If Not RsProgetto.EOF Then
+                    WrkBudgetAnnuale = RsProgetto.Fields("Importo").Value
+                Else
+                    WrkBudgetAnnuale = 0
+                End If
                 RsProgetto.Close()
             Else
                 WrkBudgetAnnuale = WrkTotaleRicaviAnno
@@ -338,7 +346,11 @@ Partial Module Mod_Stampa
                 If idProgetto <> 0 Then
                     w_Stringa = "Select Qta * PzzoUnitario as Importo from PJ_ProgettiR where Id = " & idProgetto & " and TipoRiga = 2 and SubRiga = " & Val(.Grd2.Cell(I, 0).Text)
                     RsProgetto.Open(w_Stringa, Db, 3)
-                    WrkBudgetAnnuale = RsProgetto.Fields("Importo").Value
+                    If Not RsProgetto.EOF Then
+                        WrkBudgetAnnuale = RsProgetto.Fields("Importo").Value
+                    Else
+                        WrkBudgetAnnuale = 0
+                    End If
                     RsProgetto.Close()
                 Else
                     WrkBudgetAnnuale = WrkTotaleRicaviAnno
@@ -435,7 +447,11 @@ and C.GroupCode = '" & Replace(arrParam(0), "'", "''") & "'"
                 If idProgetto <> 0 Then
                     w_Stringa = "Select Qta * PzzoUnitario as Importo from PJ_ProgettiR where Id = " & idProgetto & " and TipoRiga = 3 and SubRiga = " & Val(.Grd3.Cell(I, 0).Text)
                     RsProgetto.Open(w_Stringa, Db, 3)
-                    WrkBudgetAnnuale = RsProgetto.Fields("Importo").Value
+                    If Not RsProgetto.EOF Then
+                        WrkBudgetAnnuale = RsProgetto.Fields("Importo").Value
+                    Else
+                        WrkBudgetAnnuale = 0
+                    End If
                     RsProgetto.Close()
                 Else
                     WrkBudgetAnnuale = WrkTotaleRicaviAnno
@@ -483,9 +499,13 @@ and C.GroupCode = '" & Replace(arrParam(0), "'", "''") & "'"
                 WrkTotaleRicaviAnno = WrkTotaleRicaviAnno + .Grd6.Cell(I, 7).Text
             Next
             If idProgetto <> 0 Then
-                w_Stringa = "Select Sum(Qta * PzzoUnitario) as Importo from PJ_ProgettiR Group By Id, TipoRiga having Id = " & idProgetto & " and (TipoRiga = 2 or TipoRiga = 3)"
+                w_Stringa = "Select Sum(Qta * PzzoUnitario) as Importo from PJ_ProgettiR where (TipoRiga = 4 or TipoRiga = 5 or TipoRiga = 6) Group By Id having Id = " & idProgetto
                 RsProgetto.Open(w_Stringa, Db, 3)
-                WrkBudgetAnnuale = RsProgetto.Fields("Importo").Value
+                If Not RsProgetto.EOF Then
+                    WrkBudgetAnnuale = RsProgetto.Fields("Importo").Value
+                Else
+                    WrkBudgetAnnuale = 0
+                End If
                 RsProgetto.Close()
             Else
                 WrkBudgetAnnuale = WrkTotaleRicaviAnno
@@ -670,7 +690,7 @@ and C.GroupCode = '" & Replace(arrParam(0), "'", "''") & "'"
         Y = Y + 20
         ' Val reads only the leading number of the page height text.
         ScriviStringa(gfx, page, "Ufficio controllo gestione " & Format(Now, "dd/MM/yyyy HH:mm:ss"), font, XBrushes.DarkBlue, 20, Val(page.Height.ToString) - 10, 200, "S")
-        ScriviStringa(gfx, page, "Pagina " & NumFoglio, font, XBrushes.DarkBlue, 722, Val(page.Height.ToString) - 10, 100, "D")
+        ScriviStringa(gfx, page, "Pagina " & NumFoglio, font, XBrushes.DarkBlue, Val(page.Width.ToString) - 120, Val(page.Height.ToString) - 10, 100, "D")
 
         ' chiusura PDF
         CreaPDF(document)
