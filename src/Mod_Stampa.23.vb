@@ -97,9 +97,9 @@ Partial Module Mod_Stampa
         ' footer is printed.
         While Not (PrimaPag = True And Rec.EOF = True)
 
-            ' A new page starts when fewer than 50 units remain between the cursor and the page
-            ' height.
-            If (Int_RigaDaStampare + 50) > MyPDFPage.Height Then
+            ' A new page starts when fewer than 120 units remain between the cursor and the page
+            ' height, enough for a pass that closes a group with subtotal, level row and heading.
+            If (Int_RigaDaStampare + 120) > MyPDFPage.Height Then
                 Int_RigaDaStampare = 30
 
                 MyPDFPage = MyPDFDocume.AddPage()
