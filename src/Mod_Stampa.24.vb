@@ -78,9 +78,10 @@ Partial Module Mod_Stampa
         ' row DestroinConto stays False, so one more pass runs at EOF to close the last item and
         ' group.
         Do Until DestroinConto And RsStampa.EOF
-            ' Starts a new page when under 50 points remain. Added pages are landscape while the
+            ' Starts a new page when under 130 points remain, enough for an item total, a group
+            ' total, a new heading and a row in one pass. Added pages are landscape while the
             ' first is portrait, and each reprints the header.
-            If (YRecord + 50) > CDbl(PAGINA.Height) Then
+            If (YRecord + 130) > CDbl(PAGINA.Height) Then
                 YRecord = 30
                 PAGINA = Documento.AddPage()
                 PAGINA.Orientation = PageOrientation.Landscape
