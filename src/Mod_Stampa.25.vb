@@ -7,8 +7,8 @@ Imports PdfSharp.Internal
 Partial Module Mod_Stampa
 
   ''' <summary>
-  ''' The whole sheet goes on a single A4 page. Riga is never compared with the page height, so long
-  ''' grids run past the bottom edge.
+  ''' The sheet starts on an A4 page. Before each grid heading and row, Riga is compared with the page
+  ''' height and a new A4 page is added when the bottom is reached.
   ''' </summary>
   Public Sub StampaSchedaProgetto_SZ()
     Dim myDoc As PdfDocument
@@ -191,9 +191,10 @@ Partial Module Mod_Stampa
       ScriviStringa(gfxPage, myPage, "Mezzi propri:", FontS, XBrushes.Black, vetX(0), Riga, vetX(1) - vetX(0), "S", False, False, 0, 1, False)
       Riga += 10
       ScriviStringa(gfxPage, myPage, "Copertura O.F.", FontN, XBrushes.Black, vetX(0), Riga, vetX(1) - vetX(0), "S", False, False, 0, 1, False)
-      ' Unlike the boxes around it, TextBox10 is converted without an empty check, so it must hold
-      ' a number when printing starts.
-      ScriviStringa(gfxPage, myPage, Format(CDbl(.TextBox10.Text), "#,##0"), FontS, XBrushes.Black, vetX(1), Riga, vetX(6) - vetX(1), "D", False, False, 0, 1, False)
+      ' Like the boxes around it, TextBox10 is converted only when it is not empty.
+      If .TextBox10.Text <> "" Then
+        ScriviStringa(gfxPage, myPage, Format(CDbl(.TextBox10.Text), "#,##0"), FontS, XBrushes.Black, vetX(1), Riga, vetX(6) - vetX(1), "D", False, False, 0, 1, False)
+      End If
       Riga += 10
       ScriviStringa(gfxPage, myPage, "sui costi totali", FontN, XBrushes.Black, vetX(0), Riga, vetX(1) - vetX(0), "S", False, False, 0, 1, False)
       If .TextBox13.Text <> "" Then
@@ -243,6 +244,7 @@ Partial Module Mod_Stampa
       ScriviStringa(gfxPage, myPage, "RICAVI", FontN, XBrushes.Black, vetX(0), Riga, vetX(1) - vetX(0), "S", False, False, 0, 1, False)
 
       Riga += 12
+      ControllaFinePagina(myDoc, myPage, gfxPage, Riga)
       ScriviStringa(gfxPage, myPage, "1", FontN, XBrushes.Black, vetX(0), Riga, vetX(1) - vetX(0) - 2, "C", True, False, 0, 1, False)
       ScriviStringa(gfxPage, myPage, "VENDITE / LOCAZIONI", FontN, XBrushes.Black, vetX(1), Riga, vetX(2) - vetX(1) - 2, "C", True, False, 0, 1, False)
       ScriviStringa(gfxPage, myPage, "U.M.", FontN, XBrushes.Black, vetX(2), Riga, vetX(3) - vetX(2) - 2, "C", True, False, 0, 1, False)
@@ -257,6 +259,7 @@ Partial Module Mod_Stampa
         ' Row 0 of each grid is skipped as its header. A grid with only that row prints just the
         ' section heading.
         For x1 = 1 To .RowCount - 1
+          ControllaFinePagina(myDoc, myPage, gfxPage, Riga)
           For Col = 0 To 6
             If Col = 0 Then
               ' The "1." prefix ties each row code to the section number printed in the heading
@@ -300,9 +303,11 @@ Partial Module Mod_Stampa
       App_Y = 0
 
       Riga += 5
+      ControllaFinePagina(myDoc, myPage, gfxPage, Riga)
       ScriviStringa(gfxPage, myPage, "COSTI", FontN, XBrushes.Black, vetX(0), Riga, vetX(1) - vetX(0), "S", False, False, 0, 1, False)
 
       Riga += 12
+      ControllaFinePagina(myDoc, myPage, gfxPage, Riga)
       ScriviStringa(gfxPage, myPage, "1", FontN, XBrushes.Black, vetX(0), Riga, vetX(1) - vetX(0) - 2, "C", True, False, 0, 1, False)
       ScriviStringa(gfxPage, myPage, "COSTRUZIONE", FontN, XBrushes.Black, vetX(1), Riga, vetX(2) - vetX(1) - 2, "C", True, False, 0, 1, False)
       ScriviStringa(gfxPage, myPage, "U.M.", FontN, XBrushes.Black, vetX(2), Riga, vetX(3) - vetX(2) - 2, "C", True, False, 0, 1, False)
@@ -317,6 +322,7 @@ Partial Module Mod_Stampa
       Riga += 15
       With .Grd2
         For x1 = 1 To .RowCount - 1
+          ControllaFinePagina(myDoc, myPage, gfxPage, Riga)
           For Col = 0 To 6
             If Col = 0 Then
               ScriviStringa(gfxPage, myPage, "1." & .Cell(x1, Col).Text, FontS, XBrushes.Black, vetX(Col), Riga, vetX(Col + 1) - vetX(Col) - 2, "S", False, False, 0, 1, False)
@@ -345,6 +351,7 @@ Partial Module Mod_Stampa
       End With
 
       Riga += 12
+      ControllaFinePagina(myDoc, myPage, gfxPage, Riga)
       ScriviStringa(gfxPage, myPage, "2", FontN, XBrushes.Black, vetX(0), Riga, vetX(1) - vetX(0) - 2, "C", True, False, 0, 1, False)
       ScriviStringa(gfxPage, myPage, "URBANIZZAZIONI", FontN, XBrushes.Black, vetX(1), Riga, vetX(2) - vetX(1) - 2, "C", True, False, 0, 1, False)
       ScriviStringa(gfxPage, myPage, "U.M.", FontN, XBrushes.Black, vetX(2), Riga, vetX(3) - vetX(2) - 2, "C", True, False, 0, 1, False)
@@ -356,6 +363,7 @@ Partial Module Mod_Stampa
       Riga += 15
       With .Grd3
         For x1 = 1 To .RowCount - 1
+          ControllaFinePagina(myDoc, myPage, gfxPage, Riga)
           For Col = 0 Or Col = 1 To 6
             If Col = 0 Then
               ScriviStringa(gfxPage, myPage, "2." & .Cell(x1, Col).Text, FontS, XBrushes.Black, vetX(Col), Riga, vetX(Col + 1) - vetX(Col) - 2, "S", False, False, 0, 1, False)
@@ -383,6 +391,7 @@ Partial Module Mod_Stampa
       End With
 
       Riga += 12
+      ControllaFinePagina(myDoc, myPage, gfxPage, Riga)
       ScriviStringa(gfxPage, myPage, "3", FontN, XBrushes.Black, vetX(0), Riga, vetX(1) - vetX(0) - 2, "C", True, False, 0, 1, False)
       ScriviStringa(gfxPage, myPage, "COSTO DEL TERRENO", FontN, XBrushes.Black, vetX(1), Riga, vetX(2) - vetX(1) - 2, "C", True, False, 0, 1, False)
       ScriviStringa(gfxPage, myPage, "U.M.", FontN, XBrushes.Black, vetX(2), Riga, vetX(3) - vetX(2) - 2, "C", True, False, 0, 1, False)
@@ -394,6 +403,7 @@ Partial Module Mod_Stampa
       Riga += 15
       With .Grd4
         For x1 = 1 To .RowCount - 1
+          ControllaFinePagina(myDoc, myPage, gfxPage, Riga)
           For Col = 0 To 6
 
             If Col = 0 Then
@@ -422,6 +432,7 @@ Partial Module Mod_Stampa
       End With
 
       Riga += 12
+      ControllaFinePagina(myDoc, myPage, gfxPage, Riga)
       ScriviStringa(gfxPage, myPage, "4", FontN, XBrushes.Black, vetX(0), Riga, vetX(1) - vetX(0) - 2, "C", True, False, 0, 1, False)
       ScriviStringa(gfxPage, myPage, "ONERI E TASSE COMUNALI", FontN, XBrushes.Black, vetX(1), Riga, vetX(2) - vetX(1) - 2, "C", True, False, 0, 1, False)
       ScriviStringa(gfxPage, myPage, "U.M.", FontN, XBrushes.Black, vetX(2), Riga, vetX(3) - vetX(2) - 2, "C", True, False, 0, 1, False)
@@ -433,6 +444,7 @@ Partial Module Mod_Stampa
       Riga += 15
       With .Grd5
         For x1 = 1 To .RowCount - 1
+          ControllaFinePagina(myDoc, myPage, gfxPage, Riga)
           For Col = 0 To 6
             If Col = 0 Then
               ScriviStringa(gfxPage, myPage, "4." & .Cell(x1, Col).Text, FontS, XBrushes.Black, vetX(Col), Riga, vetX(Col + 1) - vetX(Col) - 2, "S", False, False, 0, 1, False)
@@ -458,6 +470,7 @@ Partial Module Mod_Stampa
         End If
       End With
       Riga += 12
+      ControllaFinePagina(myDoc, myPage, gfxPage, Riga)
       ScriviStringa(gfxPage, myPage, "5", FontN, XBrushes.Black, vetX(0), Riga, vetX(1) - vetX(0) - 2, "C", True, False, 0, 1, False)
       ScriviStringa(gfxPage, myPage, "COSTI DIVERSI", FontN, XBrushes.Black, vetX(1), Riga, vetX(2) - vetX(1) - 2, "C", True, False, 0, 1, False)
       ScriviStringa(gfxPage, myPage, "U.M.", FontN, XBrushes.Black, vetX(2), Riga, vetX(3) - vetX(2) - 2, "C", True, False, 0, 1, False)
@@ -469,6 +482,7 @@ Partial Module Mod_Stampa
       Riga += 15
       With .Grd6
         For x1 = 1 To .RowCount - 1
+          ControllaFinePagina(myDoc, myPage, gfxPage, Riga)
           For Col = 0 To 6
             If Col = 0 Then
               ScriviStringa(gfxPage, myPage, "5." & .Cell(x1, Col).Text, FontS, XBrushes.Black, vetX(Col), Riga, vetX(Col + 1) - vetX(Col) - 2, "S", False, False, 0, 1, False)
@@ -495,6 +509,7 @@ Partial Module Mod_Stampa
       End With
 
       Riga += 12
+      ControllaFinePagina(myDoc, myPage, gfxPage, Riga)
       ScriviStringa(gfxPage, myPage, "6", FontN, XBrushes.Black, vetX(0), Riga, vetX(1) - vetX(0) - 2, "C", True, False, 0, 1, False)
       ScriviStringa(gfxPage, myPage, "ONERI FINANZIARI", FontN, XBrushes.Black, vetX(1), Riga, vetX(2) - vetX(1) - 2, "C", True, False, 0, 1, False)
       ScriviStringa(gfxPage, myPage, "U.M.", FontN, XBrushes.Black, vetX(2), Riga, vetX(3) - vetX(2) - 2, "C", True, False, 0, 1, False)
@@ -506,6 +521,7 @@ Partial Module Mod_Stampa
       Riga += 15
       With .Grd7
         For x1 = 1 To .RowCount - 1
+          ControllaFinePagina(myDoc, myPage, gfxPage, Riga)
           For Col = 0 To 6
 
             If Col = 0 Then
@@ -542,6 +558,17 @@ Partial Module Mod_Stampa
     'stampa pa pdf per creare un file di anteprima
 
     Cursor.Current = Cursors.Default
+  End Sub
+
+  Private Sub ControllaFinePagina(ByVal myDoc As PdfDocument, ByRef myPage As PdfPage, ByRef gfxPage As XGraphics, ByRef Riga As Double)
+    If Riga + 15 > gfxPage.PageSize.Height - 20 Then
+      gfxPage.Dispose()
+      myPage = myDoc.AddPage
+      myPage.Orientation = PdfSharp.PageOrientation.Portrait
+      myPage.Size = PdfSharp.PageSize.A4
+      gfxPage = XGraphics.FromPdfPage(myPage)
+      Riga = 20
+    End If
   End Sub
 
 End Module
