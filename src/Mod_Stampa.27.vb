@@ -121,6 +121,8 @@ Partial Module Mod_Stampa
         ' and they depend on this order of accumulation.
         For k = 1 To 12
 
+            If riga + 50 > MyPage.Height Then NuovaPaginaPFN(MyDoc, MyPage, gfx, riga, Pagina, Fnt9, Fnt11, Colonna, AnnoCorrente)
+
             Select Case k
                 Case 1
                     Voce = "A"
@@ -412,10 +414,12 @@ Partial Module Mod_Stampa
                     ScriviStringa(gfx, MyPage, Format(Rs!B, "#,##0.00"), Fnt100, XBrushes.Black, Colonna(3), riga, Colonna(4) - Colonna(3), "D", False, False, 0, 1, False)
                     riga = riga + 12
 
-                    ' Page overflow is checked only here, after detail rows. Item and total rows
-                    ' never start a page, so without StampaDettaglio the whole report has to fit
-                    ' on one page. The check leaves 50 points free at the bottom.
+                    ' Page overflow is checked here, after detail rows, and also before each item
+                    ' row and before the totals. The check leaves 50 points free at the bottom.
                     If riga + 50 > MyPage.Height Then
+                        ScriviStringa(gfx, MyPage, "Ufficio controllo gestione " & Format(Now, "dd/MM/yyyy HH:mm:ss"), Fnt9, XBrushes.DarkBlue, 20, Val(MyPage.Height.ToString()) - 10, 200, "S", False, False, 0, 1, False)
+                        ScriviStringa(gfx, MyPage, "Pagina " & Pagina, Fnt9, XBrushes.DarkBlue, 722, Val(MyPage.Height.ToString()) - 10, 100, "D", False, False, 0, 1, False)
+                        Pagina = Pagina + 1
                         MyPage = MyDoc.AddPage()
                         MyPage.Orientation = PdfSharp.PageOrientation.Landscape
                         MyPage.Size = PdfSharp.PageSize.A4
@@ -459,6 +463,8 @@ Partial Module Mod_Stampa
                 Rs.Close()
                 riga = riga + 20
             End If
+
+            If riga + 50 > MyPage.Height Then NuovaPaginaPFN(MyDoc, MyPage, gfx, riga, Pagina, Fnt9, Fnt11, Colonna, AnnoCorrente)
 
             ' Totali
             If k = 3 Then
@@ -615,8 +621,8 @@ Partial Module Mod_Stampa
 
         Next
 
-        ' The footer is drawn once, on whichever page is current at the end. Pagina is incremented
-        ' only once, before the loop, and not at page breaks.
+        ' This footer goes on the last page; earlier pages receive theirs at each page break,
+        ' where Pagina is incremented.
         ScriviStringa(gfx, MyPage, "Ufficio controllo gestione " & Format(Now, "dd/MM/yyyy HH:mm:ss"), Fnt9, XBrushes.DarkBlue, 20, Val(MyPage.Height.ToString()) - 10, 200, "S", False, False, 0, 1, False)
         ScriviStringa(gfx, MyPage, "Pagina " & Pagina, Fnt9, XBrushes.DarkBlue, 722, Val(MyPage.Height.ToString()) - 10, 100, "D", False, False, 0, 1, False)
 
@@ -624,6 +630,42 @@ Partial Module Mod_Stampa
 
         Cursor.Current = System.Windows.Forms.Cursors.Default
 
+    End Sub
+
+    ' Closes the current page with its footer and opens a new one carrying the report header.
+    Private Sub NuovaPaginaPFN(ByVal MyDoc As PdfDocument, ByRef MyPage As PdfPage, ByRef gfx As XGraphics, ByRef riga As Double, ByRef Pagina As Integer, ByVal Fnt9 As XFont, ByVal Fnt11 As XFont, ByVal Colonna() As Double, ByVal AnnoCorrente As Integer)
+        Dim Rs1 As New ADODB.Recordset
+
+        ScriviStringa(gfx, MyPage, "Ufficio controllo gestione " & Format(Now, "dd/MM/yyyy HH:mm:ss"), Fnt9, XBrushes.DarkBlue, 20, Val(MyPage.Height.ToString()) - 10, 200, "S", False, False, 0, 1, False)
+        ScriviStringa(gfx, MyPage, "Pagina " & Pagina, Fnt9, XBrushes.DarkBlue, 722, Val(MyPage.Height.ToString()) - 10, 100, "D", False, False, 0, 1, False)
+        Pagina = Pagina + 1
+
+        MyPage = MyDoc.AddPage()
+        MyPage.Orientation = PdfSharp.PageOrientation.Landscape
+        MyPage.Size = PdfSharp.PageSize.A4
+        gfx = XGraphics.FromPdfPage(MyPage)
+        riga = 20
+
+        gfx.DrawImage(PrintForm.PictureBox8.Image, 50, riga, PrintForm.PictureBox8.Width * 0.5, PrintForm.PictureBox8.Height * 0.5)
+        riga = 40
+
+        Rs1.Open("Select * From AA_Aziende where Codice = '" & Frm_ReportsBCo.ComboBox1.Text.Substring(0, 2).Replace("'", "''") & "'", Db, 3, 1)
+
+        ScriviStringa(gfx, MyPage, "Società:", Fnt9, XBrushes.Black, Colonna(0) + 250, riga, 150, "S", False, False, 0, 1, False)
+        riga = riga + 14
+
+        ScriviStringa(gfx, MyPage, Rs1!RagSociale, Fnt9, XBrushes.Black, Colonna(0) + 250, riga, 150, "C", True, True, 0, 1, False)
+        Rs1.Close()
+        riga = riga + PrintForm.PictureBox8.Height * 0.5 + 10
+
+        ScriviStringa(gfx, MyPage, "POSIZIONE FINANZIARIA NETTA", Fnt11, XBrushes.DarkBlue, Colonna(0), riga, Colonna(2) - Colonna(0), "C", True, True, 1, 1, False)
+
+        ScriviStringa(gfx, MyPage, Frm_ReportsBCo.TextBox1.Text, Fnt11, XBrushes.DarkBlue, Colonna(2), riga, Colonna(3) - Colonna(2), "C", True, True, 1, 1, False)
+        ScriviStringa(gfx, MyPage, "31/12/" & (AnnoCorrente - 1), Fnt11, XBrushes.DarkBlue, Colonna(3), riga, Colonna(4) - Colonna(3), "C", True, True, 1, 1, False)
+
+        ScriviStringa(gfx, MyPage, "Variazione (importo)", Fnt11, XBrushes.DarkBlue, Colonna(4), riga, Colonna(5) - Colonna(4), "C", True, True, 1, 1, False)
+        ScriviStringa(gfx, MyPage, "Variazione (%)", Fnt11, XBrushes.DarkBlue, Colonna(5), riga, Colonna(6) - Colonna(5), "C", True, True, 1, 1, False)
+        riga = riga + 15
     End Sub
 
 End Module
