@@ -595,7 +595,7 @@ ORDER BY
                             End If
                         Else
                             If Rs.Fields("Budget").Value <> 0 Then
-                                ScriviStringa(xgr, pdfPage, Format((-Rs.Fields("Actual").Value + Rs.Fields("Budget").Value) / Rs.Fields("Budget").Value, "#,##0.0%"), fontbloccosxBold, XBrushes.Black, 190 + ((Pos - 1) * 100) + 135, riga, 45, "D", False, False, 0, 1, False)
+                                ScriviStringa(xgr, pdfPage, Format(Math.Abs((-Rs.Fields("Actual").Value + Rs.Fields("Budget").Value) / Rs.Fields("Budget").Value), "#,##0.0%"), fontbloccosxBold, XBrushes.Black, 190 + ((Pos - 1) * 100) + 135, riga, 45, "D", False, False, 0, 1, False)
                             End If
                         End If
 
@@ -614,8 +614,8 @@ ORDER BY
                 ' when Liv0 changes, so it never reaches the final category's total or the net
                 ' income.
                 riga = riga + 9
-                xgr.DrawLine(Penna2, 190 + ((Pos - 1) * 100), riga - 5, 190 + ((Pos - 1) * 100) + (135), riga - 5)
-                xgr.DrawLine(Penna2, 190 + ((Pos - 1) * 100), riga - 4, 190 + ((Pos - 1) * 100) + (135), riga - 4)
+                xgr.DrawLine(Penna2, 190 + ((Pos - 1) * 100), riga - 5, 190 + ((Pos - 1) * 100) + If(q = 3, 135, 90), riga - 5)
+                xgr.DrawLine(Penna2, 190 + ((Pos - 1) * 100), riga - 4, 190 + ((Pos - 1) * 100) + If(q = 3, 135, 90), riga - 4)
 
                 If MesePrima = 1 Then
 
