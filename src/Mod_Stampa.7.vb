@@ -208,10 +208,10 @@ Partial Module Mod_Stampa
 
                             If ValB(40) - ValB(39) >= 0 Then
                                 ScriviStringa(gfx, page, Format(ValB(40) - ValB(39), "#,##0"), Font8B, XBrushes.Black, 170 + ((Col - 1) * 100) + 100, PosizioneY, 50, "D")
-                                ScriviStringa(gfx, page, Format((ValB(40) - ValB(39)) / ValB(39), "#,##0.0%"), Font8B, XBrushes.Black, 170 + ((Col - 1) * 100) + 150, PosizioneY, 50, "D")
+                                ScriviStringa(gfx, page, Format(If(ValB(39) <> 0, (ValB(40) - ValB(39)) / ValB(39), 0), "#,##0.0%"), Font8B, XBrushes.Black, 170 + ((Col - 1) * 100) + 150, PosizioneY, 50, "D")
                             Else
                                 ScriviStringa(gfx, page, Format(-ValB(40) + ValB(39), "(#,##0)"), Font8B, XBrushes.Red, 170 + ((Col - 1) * 100) + 100, PosizioneY, 50, "D")
-                                ScriviStringa(gfx, page, Format(((ValB(40) - ValB(39)) / ValB(39)), "-#,##0.0%"), Font8B, XBrushes.Black, 170 + ((Col - 1) * 100) + 150, PosizioneY, 50, "D")
+                                ScriviStringa(gfx, page, Format(If(ValB(39) <> 0, Math.Abs((ValB(40) - ValB(39)) / ValB(39)), 0), "-#,##0.0%"), Font8B, XBrushes.Black, 170 + ((Col - 1) * 100) + 150, PosizioneY, 50, "D")
                             End If
 
                             ValB(39) = 0
@@ -364,12 +364,6 @@ Partial Module Mod_Stampa
                             Else
                                 Delta = 0
                             End If
-                            If ValPrec(Campo) <> 0 Then
-                                Delta = (ValCorr(Campo) / ValPrec(Campo))
-                            Else
-                                Delta = 0
-                            End If
-
                             If ValCorr(Campo + 1) - ValCorr(Campo) >= 0 Then
                                 ScriviStringa(gfx, page, Format(ValCorr(Campo + 1) - ValCorr(Campo), "#,##0"), Font8, XBrushes.Black, 170 + ((Col - 1) * 100) + 100, PosizioneY - 25, 50, "D")
 
@@ -377,7 +371,12 @@ Partial Module Mod_Stampa
                                 ScriviStringa(gfx, page, Format(Delta, "#,##0.0%"), Font8, XBrushes.Black, 170 + ((Col - 1) * 100) + 150, PosizioneY - 25, 45, "D")
                             Else
                                 ScriviStringa(gfx, page, Format(-ValCorr(Campo + 1) + ValCorr(Campo), "(#,##0)"), Font8, XBrushes.Red, 170 + ((Col - 1) * 100) + 100, PosizioneY - 25, 50, "D")
-                                ScriviStringa(gfx, page, Format(Delta, "-#,##0.0%"), Font8, XBrushes.Black, 170 + ((Col - 1) * 100) + 150, PosizioneY - 25, 45, "D")
+                                ScriviStringa(gfx, page, Format(Math.Abs(Delta), "-#,##0.0%"), Font8, XBrushes.Black, 170 + ((Col - 1) * 100) + 150, PosizioneY - 25, 45, "D")
+                            End If
+                            If ValPrec(Campo) <> 0 Then
+                                Delta = (ValCorr(Campo) / ValPrec(Campo))
+                            Else
+                                Delta = 0
                             End If
 
 
@@ -514,10 +513,10 @@ Partial Module Mod_Stampa
 
                 If ValB(40) - ValB(39) >= 0 Then
                     ScriviStringa(gfx, page, Format(ValB(40) - ValB(39), "#,##0"), Font8B, XBrushes.Black, 170 + ((Col - 1) * 100) + 100, PosizioneY, 50, "D")
-                    ScriviStringa(gfx, page, Format((ValB(40) - ValB(39)) / ValB(39), "#,##0.0%"), Font8B, XBrushes.Black, 170 + ((Col - 1) * 100) + 150, PosizioneY, 50, "D")
+                    ScriviStringa(gfx, page, Format(If(ValB(39) <> 0, (ValB(40) - ValB(39)) / ValB(39), 0), "#,##0.0%"), Font8B, XBrushes.Black, 170 + ((Col - 1) * 100) + 150, PosizioneY, 50, "D")
                 Else
                     ScriviStringa(gfx, page, Format(-ValB(40) + ValB(39), "(#,##0)"), Font8B, XBrushes.Red, 170 + ((Col - 1) * 100) + 100, PosizioneY, 50, "D")
-                    ScriviStringa(gfx, page, Format(((ValB(40) - ValB(39)) / ValB(39)), "-#,##0.0%"), Font8B, XBrushes.Black, 170 + ((Col - 1) * 100) + 150, PosizioneY, 50, "D")
+                    ScriviStringa(gfx, page, Format(If(ValB(39) <> 0, Math.Abs((ValB(40) - ValB(39)) / ValB(39)), 0), "-#,##0.0%"), Font8B, XBrushes.Black, 170 + ((Col - 1) * 100) + 150, PosizioneY, 50, "D")
                 End If
 
                 ValB(39) = 0
@@ -629,12 +628,6 @@ Partial Module Mod_Stampa
                 Else
                     Delta = 0
                 End If
-                If ValPrec(Campo) <> 0 Then
-                    Delta = (ValCorr(Campo) / ValPrec(Campo))
-                Else
-                    Delta = 0
-                End If
-
                 If ValCorr(Campo + 1) - ValCorr(Campo) >= 0 Then
                     ScriviStringa(gfx, page, Format(ValCorr(Campo + 1) - ValCorr(Campo), "#,##0"), Font8, XBrushes.Black, 170 + ((Col - 1) * 100) + 100, PosizioneY - 25, 50, "D")
 
@@ -642,7 +635,12 @@ Partial Module Mod_Stampa
                     ScriviStringa(gfx, page, Format(Delta, "#,##0.0%"), Font8, XBrushes.Black, 170 + ((Col - 1) * 100) + 150, PosizioneY - 25, 50, "D")
                 Else
                     ScriviStringa(gfx, page, Format(-ValCorr(Campo + 1) + ValCorr(Campo), "(#,##0)"), Font8, XBrushes.Red, 170 + ((Col - 1) * 100) + 100, PosizioneY - 25, 50, "D")
-                    ScriviStringa(gfx, page, Format(Delta, "-#,##0.0%"), Font8, XBrushes.Black, 170 + ((Col - 1) * 100) + 150, PosizioneY - 25, 50, "D")
+                    ScriviStringa(gfx, page, Format(Math.Abs(Delta), "-#,##0.0%"), Font8, XBrushes.Black, 170 + ((Col - 1) * 100) + 150, PosizioneY - 25, 50, "D")
+                End If
+                If ValPrec(Campo) <> 0 Then
+                    Delta = (ValCorr(Campo) / ValPrec(Campo))
+                Else
+                    Delta = 0
                 End If
 
                 ScriviStringa(gfx, page, Format(Delta, "#,##0%"), Font8, XBrushes.Black, 170 + ((Col - 1) * 100), PosizioneY - 5, 45, "D")
