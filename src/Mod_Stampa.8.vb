@@ -53,7 +53,7 @@ Partial Module Mod_Stampa
 
         ' Create an empty page
         Dim page As PdfPage = document.AddPage()
-        ' Every row is drawn on this single page.
+        ' Rows continue on further pages of the same format as needed.
         page.Orientation = PageOrientation.Landscape
         ' Portrait or Landscape
         page.Size = PageSize.A3
@@ -90,6 +90,17 @@ Partial Module Mod_Stampa
         ' reads at EOF fail, the Catch turns the level into "", and the last section total and
         ' margin get printed.
         Do Until Pilota = True And rs.EOF = True
+            If YVerticale > page.Height.Point - 100 Then
+                For Quale = 1 To 4
+                    gfx.DrawLine(penBlue, 270 + ((Quale - 1) * 220) - 2, PosTemp - 20, 270 + ((Quale - 1) * 220) - 2, YVerticale + 5)
+                Next
+                gfx.Dispose()
+                page = document.AddPage()
+                page.Orientation = PageOrientation.Landscape
+                page.Size = PageSize.A3
+                gfx = XGraphics.FromPdfPage(page)
+                PrimoGiro = True
+            End If
             If PrimoGiro = True Then
                 ' Header text is written at YVerticale - 20, i.e. 30 from the top.
                 YVerticale = 50
@@ -141,6 +152,7 @@ Partial Module Mod_Stampa
                 PrimoGiro = False
                 ' Body starts 40 below the column headings, leaving room for the blue rule at +25.
                 YVerticale = YVerticale + 40
+                PosTemp = YVerticale + 20
             End If
             Fila = 0
 
@@ -154,7 +166,7 @@ Partial Module Mod_Stampa
                 LivelloGenerale = ""
             End Try
 
-            If LivelloGenerale <> CapoSezione Then
+            If LivelloGenerale <> CapoSezione Or rs.EOF = True Then
                 ' Pilota is True only while handling the first record, so no total is printed
                 ' before the first section.
                 If Pilota = False Then
