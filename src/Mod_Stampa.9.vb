@@ -246,6 +246,10 @@ GeneraDocumento:
                 sizee = gfx.MeasureString(Testo, Carattere)
                 If sizee.Width < L Then
 
+                    If Firs = False Then
+                        Y = Y + sizee.Height
+                    End If
+                    Firs = False
                     gfx.DrawString(Testo, Carattere, PdfSharp.Drawing.XBrushes.Black, X, Y)
 
                 Else
