@@ -113,7 +113,9 @@ Partial Public Class PrintForm
         Dim primaRiga As Integer = (_currentPage - 1) * rowForPage + 1
         Dim ultimaRiga As Integer = Math.Min(primaRiga + rowForPage - 1, tabella.RowCount - 1)
         Dim cella As String
-        e.Graphics.DrawString("STATO AVANZAMENTO LAVORI", New Font("Arial", 18, FontStyle.Bold, GraphicsUnit.World), _defaultBrush, 50, 40)
+        Using Titolo As New Font("Arial", 18, FontStyle.Bold, GraphicsUnit.World)
+            e.Graphics.DrawString("STATO AVANZAMENTO LAVORI", Titolo, _defaultBrush, 50, 40)
+        End Using
         e.Graphics.DrawString("Milano, " & Format(Now, "dd/MM/yyyy HH:mm:ss") & "   -   Pagina " & _currentPage, fontArg, Brushes.DarkBlue, 850, 50)
         daty = 90
         e.Graphics.FillRectangle(sg, 45, CSng(daty), 165 + colonne * larghezza, boxHeigth)
@@ -131,6 +133,12 @@ Partial Public Class PrintForm
         UltimaPagina = _currentPage
         Label1.Text = "Pagina 1 di " & UltimaPagina
         e.HasMorePages = ultimaRiga < tabella.RowCount - 1
+        fontArg.Dispose()
+        sg.Dispose()
+        sb.Dispose()
+        brdPen3.Dispose()
+        brdPen2.Dispose()
+        brdPen.Dispose()
 
     End Sub
 
