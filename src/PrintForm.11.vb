@@ -236,6 +236,7 @@ Partial Public Class PrintForm
         ' height plus 5 further down each time.
         Do Until RS.EOF
 
+            _Font.Dispose()
             _Font = New System.Drawing.Font("Calibri", 9, GraphicsUnit.World)
 
             ' Commessa may be a group code or a job code. The group lookup runs first, and the job
@@ -254,6 +255,7 @@ Partial Public Class PrintForm
 
             RsDescrizione.Close()
 
+            _Font.Dispose()
             _Font = New System.Drawing.Font("Calibri", 11, GraphicsUnit.World)
 
             ' Budget is the default. The level-1 CME sum below replaces it only when the group has
