@@ -61,6 +61,7 @@ Partial Public Class PrintForm
             RS_1.Close()
         End If
 
+        _Font.Dispose()
         _Font = New Font("Arial", 13, FontStyle.Bold, GraphicsUnit.World)
         ' With no group, the heading falls back to the text selected in Frm_Operativo.ComboBox1.
         If Gruppo = "" Then
@@ -74,6 +75,7 @@ Partial Public Class PrintForm
             e.Graphics.DrawString(Gruppo & " - " & Descrizione, _Font, _defaultBrush, CurrentX_D, 60)
         End If
 
+        _Font.Dispose()
         _Font = New Font("Arial", 10, FontStyle.Regular, GraphicsUnit.World)
         ' In a .NET date format, "/" prints the current culture's date separator, not always a
         ' slash.
@@ -89,6 +91,7 @@ Partial Public Class PrintForm
 
         ' *****************************************
 
+        _Font.Dispose()
         _Font = New Font("Arial", 18, FontStyle.Bold, GraphicsUnit.World)
         CurrentX = 400
         e.Graphics.DrawString("Quadro Economico Finanziario PASSIVO", _Font, Brushes.DarkBlue, CurrentX, 430)
@@ -127,6 +130,7 @@ Partial Public Class PrintForm
         LCol(23) = 50 + 10
         LCol(24) = 0
 
+        _Font.Dispose()
         _Font = New Font("Arial", 8, FontStyle.Bold, GraphicsUnit.World)
 
         CurrentX = 50
@@ -165,6 +169,7 @@ Partial Public Class PrintForm
         TextMeasurement = e.Graphics.MeasureString("PAGATO", _Font)
         e.Graphics.DrawString("PAGATO", _Font, _defaultBrush, CurrentX + (LCol(22) + LCol(23) + LCol(24)) / 2 - (TextMeasurement.Width / 2), CurrentY)
         LRiga += (LCol(22) + LCol(23) + LCol(24))
+        _Font.Dispose()
         _Font = New Font("Arial", 10, FontStyle.Bold, GraphicsUnit.World)
         ' The step uses the height measured for "PAGATO" in the 8-unit font, not the 10-unit font
         ' now set. Later heading rows reuse that same measurement.
@@ -197,9 +202,11 @@ Partial Public Class PrintForm
         Stampa(e, 20, 0, _Font, _defaultBrush, "C", "TAG", CurrentY, False, Nothing, False)
         Stampa(e, 21, 0, _Font, _defaultBrush, "C", "netto", CurrentY, False, Nothing, False)
 
+        _Font.Dispose()
         _Font = New Font("Arial", 9, FontStyle.Bold, GraphicsUnit.World)
         Stampa(e, 22, 0, _Font, _defaultBrush, "C", "Pagato", CurrentY, False, Nothing, False)
         Stampa(e, 23, 0, _Font, _defaultBrush, "C", "Da pagare", CurrentY, False, Nothing, False)
+        _Font.Dispose()
         _Font = New Font("Calibri", 10, FontStyle.Bold, GraphicsUnit.World)
 
         CurrentY += (TextMeasurement.Height + 10)
@@ -216,11 +223,13 @@ Partial Public Class PrintForm
         e.Graphics.DrawLine(Pens.Black, 536, Y1, 536, Y1 + 55)
         YTesta = Y1 + 37
 
+        _Font.Dispose()
         _Font = New Font("Calibri", 11, GraphicsUnit.World)
         TextMeasurement = e.Graphics.MeasureString("X", _Font)
         CurrentY += (TextMeasurement.Height + 10)
 
         Do While RS.EOF = False
+            _Font.Dispose()
             _Font = New Font("Calibri", 9, GraphicsUnit.World)
             ' A description is looked up first as a job group and then as a single job. If neither
             ' exists, reading Fields at EOF raises an error.
@@ -231,6 +240,7 @@ Partial Public Class PrintForm
             End If
             Stampa(e, 2, 0, _Font, _defaultBrush, "S", RS_1.Fields("Description").Value, CurrentY, False, Nothing, False)
             RS_1.Close()
+            _Font.Dispose()
             _Font = New Font("Calibri", 10, GraphicsUnit.World)
             ' The "Ultima versione" amount starts as Budget. It is replaced by the sum of level-1
             ' CME amounts whenever that query returns a row.
@@ -363,6 +373,7 @@ Partial Public Class PrintForm
         CurrentY += 35
         CurrentX = 50
 
+        _Font.Dispose()
         _Font = New Font("Calibri", 10, GraphicsUnit.World)
         ' CompanyNameTesta is appended to the totals label as it stands.
         e.Graphics.DrawString("TOTALE COSTI VARIABILI " & CompanyNameTesta, _Font, _defaultBrush, CurrentX, CurrentY)
@@ -431,6 +442,7 @@ Partial Public Class PrintForm
         e.Graphics.DrawLine(Pens.Black, 658, Y1, 658, Y2)
         e.Graphics.DrawLine(Pens.Black, 1025, Y1, 1025, Y2)
         e.Graphics.DrawLine(Pens.Black, 1150, Y1, 1150, Y2)
+        FillPen.Dispose()
     End Sub
 
 End Class
