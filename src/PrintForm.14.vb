@@ -29,13 +29,14 @@ Partial Public Class PrintForm
         For x = 0 To UBound(ArrStringa)
             Testo = ArrStringa(x)
             RStringa = ""
+            PrimaRiga = True
             If Testo.ToString.Length Then
 
-                TextMeasurement = e.Graphics.MeasureString(Testo, XFont)
+                TextMeasurement = e.Graphics.MeasureString(" " + Testo, XFont)
 
                 'se lo stempo (con un carattere prima) è minore dalla lunghezza della cella posso stamparlo NORMALMENTE
                 If TextMeasurement.Width < LCol(Colonna) Then
-                    e.Graphics.DrawString(" " + Testo, XFont, XdefaultBrush, CurrentX, CurrentY)
+                    e.Graphics.DrawString(" " + Testo, XFont, XdefaultBrush, XAllineata(CurrentX, LCol(Colonna), Sposta, Allineamento, TextMeasurement.Width), CurrentY)
                 Else
                     'spezzo il testo:
                     'lo stampo mettendo allineato a sinistra tutte le parole
@@ -50,7 +51,7 @@ Partial Public Class PrintForm
                         ' Measures the accumulated words plus the next one. The width check is
                         ' strict, so text exactly as wide as the column wraps.
                         TextMeasurement = e.Graphics.MeasureString(RStringa & ArrParole(i), XFont)
-                        If TextMeasurement.Width < LCol(Colonna) Then
+                        If TextMeasurement.Width < LCol(Colonna) Or RStringa = "" Then
                             RStringa &= ArrParole(i) & " "
                         Else
                             e.Graphics.DrawString(" " + RStringa, XFont, XdefaultBrush, CurrentX, CurrentY)
@@ -60,8 +61,8 @@ Partial Public Class PrintForm
                         End If
                     Next
                     If RStringa <> "" Then
-                        ' PrimaRiga is set only once, so every paragraph after the first that
-                        ' needs wrapping moves down one more line before its last piece.
+                        ' PrimaRiga is set again for each paragraph, so the last piece follows the
+                        ' line drawn before it.
                         If Not (PrimaRiga) Then CurrentY = CurrentY + TextMeasurement.Height
                         PrimaRiga = False
                         e.Graphics.DrawString(" " + RStringa, XFont, XdefaultBrush, CurrentX, CurrentY)
@@ -98,11 +99,16 @@ Partial Public Class PrintForm
                 RigaOmbra.X = RigaCornice.X + 2
                 RigaOmbra.Width = RigaCornice.Width
                 RigaOmbra.Height = RigaCornice.Height
+                ControlPaint.DrawBorder(e.Graphics, RigaOmbra, Color.Black, ButtonBorderStyle.Solid)
                 CurrentX += 2
             End If
 
             e.Graphics.FillRectangle(MyBrush, RigaCornice)
             ControlPaint.DrawBorder(e.Graphics, RigaCornice, Color.Gray, ButtonBorderStyle.Dotted)
+            ' A single-piece cell lies under the fill, so its last line is drawn again on top.
+            If x = 1 Then e.Graphics.DrawString(" " + If(RStringa <> "", RStringa, Testo), XFont, XdefaultBrush, If(RStringa <> "", CurrentX, XAllineata(CurrentX, LCol(Colonna), Sposta, Allineamento, TextMeasurement.Width)), CurrentY)
+            p.Dispose()
+            MyBrush.Dispose()
 
         End If
 
@@ -131,8 +137,9 @@ Partial Public Class PrintForm
         Dim TestoSplit As String
 
         LineaIniziale = CurrentY
+        TextMeasurement = e.Graphics.MeasureString(Testo, XFont)
 
-        ' Positions with the TextMeasurement held on entry, before this text is measured.
+        ' Positions with the measurement of this text.
         If Allineamento = "D" Then
             CurrentX += Lunghezza - TextMeasurement.Width - 5
         End If
@@ -172,6 +179,8 @@ Partial Public Class PrintForm
             End If
 
             ControlPaint.DrawBorder(e.Graphics, r, Color.Black, ButtonBorderStyle.Solid)
+            p.Dispose()
+            MyBrush.Dispose()
 
 
         End If
@@ -228,5 +237,15 @@ Partial Public Class PrintForm
         End If
 
     End Sub
+
+    Private Function XAllineata(ByVal CurrentX As Single, ByVal Larghezza As Single, ByVal Sposta As Single, ByVal Allineamento As String, ByVal LarghezzaTesto As Single) As Single
+        Select Case Allineamento
+            Case "D"
+                Return CurrentX + Larghezza - LarghezzaTesto - 2
+            Case "C"
+                Return CurrentX + Sposta + (Larghezza - Sposta) / 2 - LarghezzaTesto / 2
+        End Select
+        Return CurrentX
+    End Function
 
 End Class
