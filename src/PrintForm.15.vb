@@ -110,6 +110,7 @@ PrintPage:
             End With
         End If
 
+        _Font.Dispose()
         _Font = New Font("Arial", 12, FontStyle.Bold, GraphicsUnit.World)
 
         If ModVariabili.Gruppo = "" Then
@@ -127,6 +128,7 @@ PrintPage:
         End If
 
 
+        _Font.Dispose()
         _Font = New Font("Arial", 18, FontStyle.Bold, GraphicsUnit.World)
 
         CurrentX = 500
@@ -136,15 +138,18 @@ PrintPage:
 
         DisegnaBordo(e, _defaultPen, 395, 78, 500, 25, 0)
 
+        _Font.Dispose()
         _Font = New Font("Arial", 10, GraphicsUnit.World)
 
         e.Graphics.DrawString("Ufficio controllo gestione - " & Format(Now, "dd/MM/yyyy HH:mm:ss"), _Font, Brushes.DarkBlue, 50, 800)
 
+        _Font.Dispose()
         _Font = New Font("Arial", 8, GraphicsUnit.World)
 
         CurrentY = 150
         Y1 = 148
 
+        _Font.Dispose()
         _Font = New Font("Arial", 10, FontStyle.Bold, GraphicsUnit.World)
 
         ' Both layouts are 1099 units wide: 75 + 140 + 12*67 + 80 and 75 + 140 + 13*62 + 78.
@@ -219,6 +224,7 @@ PrintPage:
         ' and gives 10.5.
         If Frm_Operativo.TextBox1.Text.Contains(",") = True Then k = 1 + (Frm_Operativo.TextBox1.Text) / 100 Else k = 1 + Val(Frm_Operativo.TextBox1.Text) / 100
 
+        _Font.Dispose()
         _Font = New Font("Arial", 9, GraphicsUnit.World)
 
         CurrentY += (TextMeasurement.Height + 10)
@@ -258,6 +264,7 @@ PrintPage:
         YTesta = Y1 + 40
 
 
+        _Font.Dispose()
         _Font = New Font("Arial", 10, GraphicsUnit.World)
         TextMeasurement = e.Graphics.MeasureString("X", _Font)
 
@@ -384,6 +391,7 @@ PrintPage:
 
             CurrentY += 20
 
+            _Font.Dispose()
             _Font = New Font("Arial", 10, FontStyle.Bold, GraphicsUnit.World)
 
             Stampa(e, 1, 0, _Font, _defaultBrush, "S", "U T I L E", CurrentY, False, Nothing, False)
@@ -451,6 +459,7 @@ PrintPage:
         ' The second separator sits before the total column. Its position sums one more column
         ' when TipoStampa is not 1006.
         e.Graphics.DrawLine(oPen, p, Y1, p, Y2)
+        oPen.Dispose()
 
         ' FINE CICLO RIGHE
 
@@ -467,6 +476,7 @@ PrintPage:
         Else
             If _currentPage < _PDoc.PrinterSettings.FromPage Then 'stampa solo le pagine richieste dall'operatore 
                 e.Graphics.Clear(Color.White)
+                e.Graphics.ResetTransform()
                 GoTo PrintPage
             End If
         End If
