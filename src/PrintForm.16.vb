@@ -76,6 +76,7 @@ Partial Public Class PrintForm
             e.Graphics.DrawImage(PictureBox8.Image, 50, 30, 150, 80)
         End If
 
+        _Font.Dispose()
         _Font = New Font("Arial", 12, FontStyle.Bold, GraphicsUnit.World)
 
         TextMeasurement = e.Graphics.MeasureString(Frm_Operativo.ComboBox1.Text, _Font)
@@ -83,6 +84,7 @@ Partial Public Class PrintForm
         CurrentX_D = (800 - TextMeasurement.Width)
         e.Graphics.DrawString(Frm_Operativo.ComboBox1.Text, _Font, Brushes.DarkBlue, CurrentX_D, 50)
 
+        _Font.Dispose()
         _Font = New Font("Arial", 18, FontStyle.Bold, GraphicsUnit.World)
 
         CurrentX = 300
@@ -92,12 +94,15 @@ Partial Public Class PrintForm
         Y2 = CurrentY + TextMeasurement.Height + 1
         DisegnaBordo(e, _defaultPen, 295, 98, CInt(TextMeasurement.Width + 15), 25, 0)
 
+        _Font.Dispose()
         _Font = New Font("Arial", 10, GraphicsUnit.World)
         ' This stamps the time of printing, not the time of the data.
         e.Graphics.DrawString("Ufficio controllo gestione - " & Format(Now, "dd/MM/yyyy HH:mm:ss"), _Font, Brushes.DarkBlue, 50, 1100)
+        _Font.Dispose()
         _Font = New Font("Arial", 8, GraphicsUnit.World)
 
         CurrentY = 120
+        _Font.Dispose()
         _Font = New Font("Arial", 10, FontStyle.Bold, GraphicsUnit.World)
 
         ' Impostiamo le ampiezze delle colonne
@@ -109,6 +114,7 @@ Partial Public Class PrintForm
         LCol(6) = 50
         LCol(7) = 80
         LCol(8) = 80
+        _Font.Dispose()
         _Font = New Font("Arial", 11, GraphicsUnit.World)
         CurrentY += TextMeasurement.Height + 10
 
@@ -129,6 +135,7 @@ Partial Public Class PrintForm
         StampaIntestazione(e, 50, 250, _Font, Brushes.DarkBlue, "S", "COSTI VARIABILI", CurrentY, True, Nothing, True)
 
         CurrentY += TextMeasurement.Height + 10
+        _Font.Dispose()
         _Font = New Font("Arial", 11, GraphicsUnit.World)
 
         TextMeasurement = e.Graphics.MeasureString("X", _Font)
@@ -140,10 +147,15 @@ Partial Public Class PrintForm
         Do While CurrentY < i.PageH - 200 And Not RS.EOF
 
             ' A change of job, on any row but the first, ends the page. Iniz stops this check, and
-            ' the subtotal below, from firing before any row is printed.
-            If OldCommessa <> RS.Fields("Job").Value And Not Iniz Then fullPage = True
-            If RS.Fields("CostCenter").Value <> OldCostCenter Or fullPage Then
+            ' the subtotal below, from firing before any row of a job is printed.
+            If OldCommessa <> RS.Fields("Job").Value And Not Iniz Then
+                fullPage = True
+                Iniz = True
+                Exit Do
+            End If
+            If RS.Fields("CostCenter").Value <> OldCostCenter Or fullPage Or Iniz Then
                 If Not Iniz Then
+                    _Font.Dispose()
                     _Font = New Font("Arial", 11, FontStyle.Bold, GraphicsUnit.World)
                     ' Riga totale sul CDC appena finito
                     Stampa(e, 5, 0, _Font, _defaultBrush, "S", "TOTALE " & OldCostCenterDescr, CurrentY, False, Nothing, False)
@@ -154,6 +166,7 @@ Partial Public Class PrintForm
                     ' page.
                     If CurrentY > i.PageH - 30 Then Exit Do
                 End If
+                _Font.Dispose()
                 _Font = New Font("Arial", 9, FontStyle.Bold, GraphicsUnit.World)
                 ' Nuovo Blocco CostCenter
                 Stampa(e, 2, 0, _Font, _defaultBrush, "D", CStr(RS.Fields("CostCenter").Value), CurrentY, False, Nothing, False)
@@ -172,6 +185,7 @@ Partial Public Class PrintForm
                 Exit Do
             End If
 
+            _Font.Dispose()
             _Font = New Font("Arial", 11, GraphicsUnit.World)
             Stampa(e, 2, 0, _Font, _defaultBrush, "C", CStr(RS.Fields("Supplier").Value), CurrentY, True, Nothing, False)
             Stampa(e, 3, 0, _Font, _defaultBrush, "S", " " & Replace(RS.Fields("CompanyName").Value, vbLf, "-"), CurrentY, False, Nothing, False)
@@ -194,6 +208,7 @@ Partial Public Class PrintForm
         ' The summary and authorization request print once per job, at a change of job or at the
         ' end of the data.
         If RS.EOF Or fullPage Then
+            _Font.Dispose()
             _Font = New Font("Arial", 11, FontStyle.Bold, GraphicsUnit.World)
             ' Riga totale sul C.Costo
             Stampa(e, 5, 0, _Font, _defaultBrush, "S", "TOTALE " & OldCostCenterDescr, CurrentY, False, Nothing, False)
@@ -204,6 +219,7 @@ Partial Public Class PrintForm
             Y1 = CurrentY
             e.Graphics.DrawLine(Pens.Black, 710, Y1, 805, Y1)
 
+            _Font.Dispose()
             _Font = New Font("Arial", 12, FontStyle.Bold, GraphicsUnit.World)
 
             CurrentY += 10
@@ -242,6 +258,7 @@ Partial Public Class PrintForm
             ' The invoice total is the job total plus the fee, so 10,000.00 at 5 gives 10,500.00.
             StampaIntestazione(e, 720, 80, _Font, _defaultBrush, "D", Format(TotFornitore(1) * (1 + Perce), "#,##0.00;(#,##0.00)"), CurrentY, True, Nothing, False)
 
+            _Font.Dispose()
             _Font = New Font("Arial", 9, GraphicsUnit.World)
             e.Graphics.DrawString("Data _________________________________", _Font, Brushes.DarkBlue, 50, CurrentY + 60)
             e.Graphics.DrawString("Firma CC _____________________________________________________", _Font, Brushes.DarkBlue, 500, CurrentY + 60)
@@ -249,6 +266,7 @@ Partial Public Class PrintForm
             TotFornitore(1) = 0
         End If
         Y2 = CurrentY + 15
+        _dottedPen.Dispose()
         ' This is rewritten on every page, so after the last page it holds the page count.
         UltimaPagina = _currentPage
         Label1.Text = "Pagina 1 di " & CStr(UltimaPagina)
@@ -319,8 +337,12 @@ AltroNome:
             _PDoc.Print()
             UltimoPDF = sName
         Catch ex As Exception
-            ' If Print fails, for example because the file is locked, it retries with the next
-            ' number until Print succeeds.
+            ' If Print fails while the file exists, for example because it is locked, it retries
+            ' with the next number; otherwise it reports the error and stops.
+            If Not File.Exists(sName) Then
+                MsgBox(ex.Message)
+                Exit Sub
+            End If
             Pdf += 1
             GoTo AltroNome
         End Try
@@ -356,6 +378,10 @@ AltroNome:
             _PDoc.Print()
             UltimoPDF = sName
         Catch ex As Exception
+            If Not File.Exists(sName) Then
+                MsgBox(ex.Message)
+                Exit Sub
+            End If
             Pdf += 1
             GoTo AltroNome
         End Try
@@ -374,7 +400,11 @@ AltroNome:
             Catch ex As Exception
             End Try
             ' This copies the file from the last successful print run.
-            File.Copy(UltimoPDF, salva.FileName)
+            Try
+                File.Copy(UltimoPDF, salva.FileName)
+            Catch ex As Exception
+                MsgBox(ex.Message)
+            End Try
         End If
     End Sub
 
