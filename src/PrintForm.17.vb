@@ -261,11 +261,11 @@ Partial Public Class PrintForm
             Dim TotOrdini As Double = 0
             Dim NumOr As Long = 0
             Dim TotFatturato As Double = 0
-            ' Group By SuppQuotaId returns one row per quotation not yet approved, and only the
-            ' first row's total is read into CCOrdinato.
+            ' The sum covers every quotation of this job and cost center not yet approved, and
+            ' the total is read into CCOrdinato.
             strSQLGruppo = "Select ISNULL(Sum(TaxableAmount),0) as VecchiOrdini " &
                        "from " & NDataBase & ".dbo.MA_SuppQuotasDetail " &
-                       "where Job = '" & Commessa & "' and CostCenter = '" & Replace(CostCenter, "'", "''") & "' and ReferenceDocNo <> 'OK' Group By SuppQuotaId"
+                       "where Job = '" & Commessa & "' and CostCenter = '" & Replace(CostCenter, "'", "''") & "' and ReferenceDocNo <> 'OK'"
             RS1.Open(strSQLGruppo, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             If RS1.EOF = False Then
                 CCOrdinato = RS1!VecchiOrdini
@@ -511,7 +511,7 @@ Partial Public Class PrintForm
                 O = O + 25
             End If
         End If
-        e.Graphics.DrawLine(System.Drawing.Pens.Gray, 50, 890, 800, O)
+        e.Graphics.DrawLine(System.Drawing.Pens.Gray, 50, 890, 800, 890)
         O = 895
         e.Graphics.DrawString($"     NOTE:", _Font, Brushes.DarkBlue, 50, O)
         e.Graphics.DrawLine(System.Drawing.Pens.Gray, 50, O + 10, 120, O + 11)
@@ -620,6 +620,7 @@ Partial Public Class PrintForm
             End If
         Else
             e.Graphics.Clear(Color.White)
+            e.Graphics.ResetTransform()
             StampaRichiestaAutorizzazione(e)
         End If
     End Sub
