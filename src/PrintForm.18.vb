@@ -10,7 +10,7 @@ Partial Public Class PrintForm
     Inherits System.Windows.Forms.Form
 
     Private Sub StampaApprovazioneOrdineAcquisto(e As PrintPageEventArgs)
-        Dim FuoriBudget As Double
+        Static FuoriBudget As Double
         Dim DaAutorizzareEscluso As Double
         Dim LA_Money As Boolean = False
 
@@ -68,8 +68,8 @@ Partial Public Class PrintForm
             Dim Barcode3of9Brush As Brush = Brushes.Black
 
             Dim rs_Aziende As New Recordset
-            Dim MyHeaderString As String = String.Empty
-            Dim DaAutorizzare As Double = 0
+            Static MyHeaderString As String = String.Empty
+            Static DaAutorizzare As Double = 0
 
             'setta i margini
             '-----------------------------------------------------------------------------------
@@ -138,7 +138,9 @@ Partial Public Class PrintForm
             Dim QRCodeData = QRCodeGen.CreateQrCode(QRCode, QRCoder.QRCodeGenerator.ECCLevel.Q)
             Dim QRCodeGraphic As QRCoder.QRCode = New QRCoder.QRCode(QRCodeData)
 
+            Dim OldQRImage As Image = PicQRCode.Image
             PicQRCode.Image = QRCodeGraphic.GetGraphic(6)
+            If OldQRImage IsNot Nothing Then OldQRImage.Dispose()
 
             ' The QR code is drawn on the first page only, except for AB, where it is drawn on
             ' every page.
@@ -188,6 +190,8 @@ Partial Public Class PrintForm
             ' The budget summary, supplier and payment block is printed only when a page
             ' starts a group.
             If PrimaRigaOrdine = True Then
+                FuoriBudget = 0
+                MyHeaderString = String.Empty
 
                 If IsDBNull(RS.Fields("Notes").Value) = False Then
                     MyHeaderString = RS.Fields("Notes").Value
@@ -470,7 +474,7 @@ Partial Public Class PrintForm
                 If AZC <> "AB" Then
                     DaAutorizzare -= RS.Fields("TaxableAmount").Value
                 Else
-                    If RS.Fields("ReferenceDocNo").Value <> "OK" Then
+                    If IsDBNull(RS.Fields("ReferenceDocNo").Value) OrElse RS.Fields("ReferenceDocNo").Value <> "OK" Then
                         DaAutorizzare -= RS.Fields("TaxableAmount").Value
                     End If
                 End If
@@ -517,7 +521,7 @@ Partial Public Class PrintForm
                 posizY += 30
                 e.Graphics.FillRectangle(Brushes.LightGray, 50, posizY, 760, 4)
 
-                e.Graphics.DrawLine(Pens.LightGray, 50, 890, 810, posizY)
+                e.Graphics.DrawLine(Pens.LightGray, 50, 890, 810, 890)
 
                 posizY = 895
 
@@ -635,6 +639,7 @@ Partial Public Class PrintForm
 
             If _currentPage < _PDoc.PrinterSettings.FromPage Then
                 e.Graphics.Clear(Color.White)
+                e.Graphics.TranslateTransform(margins.Left, margins.Top)
             Else
                 Exit Do
             End If
@@ -648,9 +653,11 @@ Partial Public Class PrintForm
             PaginaCorrente = 1
         Else
             e.HasMorePages = True
-            ' The next page prints the summary block again, and its order total starts from 0.
-            PrimaRigaOrdine = True
-            TotOrdine(1) = 0
+            ' When a new account starts, the next page prints the summary block again, and its order total starts from 0.
+            If RS.Fields("Conto").Value <> OldConto Then
+                PrimaRigaOrdine = True
+                TotOrdine(1) = 0
+            End If
         End If
 
     End Sub
