@@ -162,8 +162,11 @@ Partial Public Class PrintForm
 
             Y1 = Y2 + 10
 
+            _Font.Dispose()
             _Font = New Font("Arial", 8, GraphicsUnit.World)
             StampaIntestazione(e, 80, 500, _Font, _defaultBrush, "S", Now.ToString("dd/MM/yyyy HH:mm:ss"), Y1)
+            _Font.Dispose()
+            penna.Dispose()
 
             ' A ToPage of 0 means no range was chosen, so the label shows the pages counted so
             ' far.
@@ -185,6 +188,7 @@ Partial Public Class PrintForm
             If _currentPage >= _PDoc.PrinterSettings.FromPage Then Exit Do
 
             e.Graphics.Clear(Color.White)
+            e.Graphics.TranslateTransform(infoMargini.Left, infoMargini.Top)
 
         Loop
 
@@ -266,6 +270,8 @@ Partial Public Class PrintForm
             End If
             e.Graphics.FillRectangle(myBrush, l)
             ControlPaint.DrawBorder(e.Graphics, l, Color.Gray, ButtonBorderStyle.Dotted)
+            penna.Dispose()
+            myBrush.Dispose()
 
         End If
 
@@ -340,7 +346,12 @@ Partial Public Class PrintForm
 
                 ' GetGraphic(6) draws 6 pixels per module, but the image is scaled to 70x70 when
                 ' drawn.
+                Dim immaginePrecedente = PicQRCode.Image
                 PicQRCode.Image = QRqr.GetGraphic(6)
+                If immaginePrecedente IsNot Nothing Then immaginePrecedente.Dispose()
+                QRqr.Dispose()
+                datiQR.Dispose()
+                generatoreQR.Dispose()
 
 
                 e.Graphics.DrawImage(PicQRCode.Image, 0, 25, 70, 70)
@@ -430,6 +441,8 @@ Partial Public Class PrintForm
                 CurrentX = CurrentX + 4
             End If
             ControlPaint.DrawBorder(e.Graphics, r, Color.Black, ButtonBorderStyle.Solid)
+            penna.Dispose()
+            myBrush.Dispose()
         End If
 
         If Allineamento = "D" Then CurrentX = CurrentX + (Lunghezza - TextMeasurement.Width - 5)
