@@ -348,17 +348,17 @@ NuovaPagina:
                 TotOrdine(2) = 0
             End If
 
-            ' A record is listed when its DocNo is not empty and at most the certificate number in
-            ' TextBox2, or when it starts a new Line.
-            If ((RS.Fields("DocNo").Value <= Frm_Certificati.TextBox2.Text) And (RS.Fields("DocNo").Value <> "")) Or (RS.Fields("Line").Value <> RiferimentoNumerico) Then
-                If RS.Fields("DocNo").Value <> "" Then
+            ' A record that starts a new Line passes here too, but a record is only listed when its
+            ' DocNo is not empty and at most the certificate number in TextBox2.
+            If ((ConfrontaSAL(RS.Fields("DocNo").Value, Frm_Certificati.TextBox2.Text) <= 0) And (RS.Fields("DocNo").Value <> "")) Or (RS.Fields("Line").Value <> RiferimentoNumerico) Then
+                If RS.Fields("DocNo").Value <> "" AndAlso ConfrontaSAL(RS.Fields("DocNo").Value, Frm_Certificati.TextBox2.Text) <= 0 Then
 
                     Stampa(e, 6, 0, _Font, _defaultBrush, "D", RS.Fields("DocNo").Value, CurrentY, False, Nothing, False)
                     Stampa(e, 7, 0, _Font, _defaultBrush, "D", Format(RS.Fields("DocumentDate").Value, "dd/MM/yyyy"), CurrentY, False, Nothing, False)
 
                     ' A lower DocNo belongs to an earlier certificate and goes under Precedente.
                     ' An equal DocNo belongs to this certificate and goes under Parziale.
-                    If RS.Fields("DocNo").Value < Frm_Certificati.TextBox2.Text Then
+                    If ConfrontaSAL(RS.Fields("DocNo").Value, Frm_Certificati.TextBox2.Text) < 0 Then
                         'Precedente
                         Stampa(e, 8, 0, _Font, _defaultBrush, "D", Format(RS.Fields("Eseguito").Value, "#,##0.00"), CurrentY, False, Nothing, False)
                         TotOrdine(1) += RS.Fields("Eseguito").Value
@@ -405,7 +405,7 @@ NuovaPagina:
                         End If
                     End If
 
-                    If Frm_Certificati.CheckBox4.Checked = "1" And (RS.Fields("DocNo").Value <= Frm_Certificati.TextBox2.Text) And (RS.Fields("DocNo").Value <> "") And (RS.Fields("DepartMent").Value = "*") Then
+                    If Frm_Certificati.CheckBox4.Checked = "1" And (ConfrontaSAL(RS.Fields("DocNo").Value, Frm_Certificati.TextBox2.Text) <= 0) And (RS.Fields("DocNo").Value <> "") And (RS.Fields("DepartMent").Value = "*") Then
                         ' This reuses giorniRitardo, measured here against the order date in
                         ' DataScadenza. It must stay after the intermediate penalty, which needs
                         ' the value from the document date.
@@ -488,6 +488,7 @@ NuovaPagina:
         '-------------ANALISI RIGHI STAMPATI---- ---------------
         '-------------------------------------------------
         '-------------------------------------------------
+        CurrentX = 83
         CurrentX += 40
         ' Total boxes sit under Importo (83+40+240 = 363), Precedente (363+80+25+50+60 = 578),
         ' Parziale (658), Progressivo (738) and ImpPenale (818+60+60+60+25 = 1023).
@@ -556,6 +557,15 @@ NuovaPagina:
         CurrentX += 800
         e.Graphics.DrawString("L'impresa", GrassettoCorsivo, _defaultBrush, CurrentX + 75, CurrentY)
 
+        defaultPen.Dispose()
+        evidenziaPen.Dispose()
+        giallobrush.Dispose()
+        brusha.Dispose()
+        brushaGrigio.Dispose()
+        LargoFont.Dispose()
+        FontAzienda.Dispose()
+        GrassettoCorsivo.Dispose()
+
 
         UltimaPagina = _currentPage
         Me.Label1.Text = "Pagina 1 di " & UltimaPagina
@@ -574,6 +584,7 @@ NuovaPagina:
         ' Graphics, so only pages from FromPage on reach the printer.
         If _currentPage < _PDoc.PrinterSettings.FromPage Then
             e.Graphics.Clear(Color.White)
+            e.Graphics.TranslateTransform(RB.Left, RB.Top)
             GoTo NuovaPagina
         End If
 
@@ -597,4 +608,13 @@ Usciamo:
 
 
     End Sub
+
+    ''' <summary>
+    ''' Compares two SAL numbers: as numbers when both are numbers, so 9 comes before 10, otherwise
+    ''' as text, so SAL2 comes before SAL3.
+    ''' </summary>
+    Private Shared Function ConfrontaSAL(ByVal NumeroA As String, ByVal NumeroB As String) As Integer
+        If IsNumeric(NumeroA) And IsNumeric(NumeroB) Then Return Val(NumeroA).CompareTo(Val(NumeroB))
+        Return String.CompareOrdinal(NumeroA, NumeroB)
+    End Function
 End Class
