@@ -265,14 +265,14 @@ Partial Public Class PrintForm
 
                 Dim WMTipo As String
                 Dim WMDescrizione As String
-                WMTipo = RS.Fields("CostCenter").Value
-                WMDescrizione = RS.Fields("CCDescription").Value
+                WMTipo = RS.Fields("CostCenter").Value & ""
+                WMDescrizione = RS.Fields("CCDescription").Value & ""
                 Riga = Riga + 18
                 e.Graphics.DrawLine(Pens.DarkBlue, 50, Riga, 810, Riga)
                 Riga = Riga + 7
                 Stampa(e, 1, 0, _Font, Brushes.DarkBlue, "S", "CDC:", Riga, True, Nothing, False)
-                Stampa(e, 2, 0, _Font, Brushes.DarkBlue, "S", RS.Fields("CostCenter").Value, Riga, False, Nothing, False)
-                Stampa(e, 3, 0, _Font, Brushes.DarkBlue, "C", RS.Fields("CCDescription").Value, Riga, False, Nothing, False)
+                Stampa(e, 2, 0, _Font, Brushes.DarkBlue, "S", RS.Fields("CostCenter").Value & "", Riga, False, Nothing, False)
+                Stampa(e, 3, 0, _Font, Brushes.DarkBlue, "C", RS.Fields("CCDescription").Value & "", Riga, False, Nothing, False)
 
                 Stampa(e, 4, 10, _Font, Brushes.Black, "D", Format(rsTemp.Fields("BudgetIniziale").Value, "#,##0"), Riga, False, Nothing, False)
                 Stampa(e, 5, 0, _Font, Brushes.Black, "D", Format(rsTemp.Fields("Budget").Value, "#,##0"), Riga, True, Nothing, False)
@@ -420,6 +420,8 @@ Partial Public Class PrintForm
                     If BudgetResiduo < 0 Then
                         Riga = Riga + 25
                         e.Graphics.DrawLine(Pens.LightGray, 50, Riga, 810, Riga)
+                        Riga = Riga + 10
+                        e.Graphics.DrawString(FuoriBudget & Format(-BudgetResiduo, "#,##0"), _Font, Brushes.Red, 50, CSng(Riga))
                     End If
 
                     TotOrdine(1) = 0
@@ -648,6 +650,7 @@ Partial Public Class PrintForm
             ' Wipes the skipped page so its drawing does not show under the page that is finally
             ' emitted on this Graphics.
             e.Graphics.Clear(System.Drawing.Color.White)
+            e.Graphics.TranslateTransform(margins.Left, margins.Top)
         Loop
 
         ' Reaching ToPage stops the job even if rows remain.
