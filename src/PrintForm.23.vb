@@ -124,9 +124,11 @@ Partial Public Class PrintForm
                             "where TblA.DocNo = '" & Replace(frm_Pagamenti.ComboBox3.Text, "'", "''") & "' and DebitCreditSign = 4980736 and TblD.Account Like 'AC04%' " &
                             " and Year(TblA.AccrualDate) = " & Year(Now)
             RS.Open(Qry, Db, 3, 1)
-            sBanca = RS.Fields("Description").Value
-            sAgenzia = RS.Fields("City").Value
-            sIban = RS.Fields("IBAN").Value
+            If RS.EOF = False Then
+                sBanca = RS.Fields("Description").Value
+                sAgenzia = RS.Fields("City").Value
+                sIban = RS.Fields("IBAN").Value
+            End If
             RS.Close()
 
             RS.Open("Select * from " & ModVariabili.NDataBase & ".dbo.MA_Company", Db, 3, 1)
@@ -186,6 +188,7 @@ Partial Public Class PrintForm
 
         sNominativo = frm_Pagamenti.ComboBox4.Text
 
+        If _Font IsNot Nothing Then _Font.Dispose()
         _Font = New Font("Arial", 13, GraphicsUnit.World)
         Dim _FontCorpo As New Font("Arial", 14, FontStyle.Bold, GraphicsUnit.World)
 
@@ -251,6 +254,9 @@ Partial Public Class PrintForm
         ' This is a single-page letter, so the print job ends after this page.
         e.HasMorePages = False
 
+        _FontCorpo.Dispose()
+        RowPen.Dispose()
+
     End Sub
 
     Private Sub StampaRichiestaEmissioneFattura(ByVal e As PrintPageEventArgs)
@@ -311,6 +317,7 @@ Partial Public Class PrintForm
 
         ' This uses the class-level RS. It stays open until every field below has been read and is
         ' closed only after the signature.
+        If RS.State <> ADODB.ObjectStateEnum.adStateClosed Then RS.Close()
         RS.Open(ModVariabili.QryElenco, Db, 3, 1)
 
         Dim Titolare As String = "Direzione Amministrativa"
@@ -371,24 +378,31 @@ Partial Public Class PrintForm
 
         End Try
 
-        ' Any failure moves on to the next file name (Firma_000.jpg, then Firma_001.jpg, and so
-        ' on). This skips a file still locked because Image.FromFile keeps its file open while the
-        ' image exists.
+        ' A failure on a file that exists moves on to the next file name (Firma_000.jpg, then
+        ' Firma_001.jpg, and so on). This skips a file still locked because Image.FromFile keeps
+        ' its file open while the image exists.
         Do
 
             Try
 
                 Dim BinaryStream As New ADODB.Stream
-                BinaryStream.Type = ADODB.StreamTypeEnum.adTypeBinary
-                BinaryStream.Open()
-                ' Only the signature row with Id 1 is read.
-                ModVariabili.RSElenco.Open("Select * from AA_Firme where Id = 1", ModVariabili.Db, 3, 1)
-                BinaryStream.Write(ModVariabili.RSElenco.Fields("Firma").Value)
-                ModVariabili.RSElenco.Close()
-                ' Option 2 overwrites an existing file of the same name.
-                BinaryStream.SaveToFile("C:\windows\temp\Firma_" & Format(ImgNr, "000") & ".jpg", 2)
+                Try
+                    BinaryStream.Type = ADODB.StreamTypeEnum.adTypeBinary
+                    BinaryStream.Open()
+                    ' Only the signature row with Id 1 is read.
+                    ModVariabili.RSElenco.Open("Select * from AA_Firme where Id = 1", ModVariabili.Db, 3, 1)
+                    BinaryStream.Write(ModVariabili.RSElenco.Fields("Firma").Value)
+                    ModVariabili.RSElenco.Close()
+                    ' Option 2 overwrites an existing file of the same name.
+                    BinaryStream.SaveToFile("C:\windows\temp\Firma_" & Format(ImgNr, "000") & ".jpg", 2)
+                Finally
+                    If ModVariabili.RSElenco.State <> ADODB.ObjectStateEnum.adStateClosed Then ModVariabili.RSElenco.Close()
+                    If BinaryStream.State <> ADODB.ObjectStateEnum.adStateClosed Then BinaryStream.Close()
+                End Try
 
+                Dim OldImg As Image = PictureBox13.Image
                 PictureBox13.Image = Image.FromFile("C:\windows\temp\Firma_" & Format(ImgNr, "000") & ".jpg")
+                If OldImg IsNot Nothing Then OldImg.Dispose()
                 ' The signature is drawn at 30% of the PictureBox size, for example 200 x 100
                 ' becomes 60 x 30. It starts 50 units above Y1 so it sits over the sender line
                 ' printed below it.
@@ -398,6 +412,8 @@ Partial Public Class PrintForm
                 e.Graphics.DrawImage(PictureBox13.Image, 500, Y1 - 50, w, h)
 
             Catch ex As System.Exception
+                ' Otherwise, a signature that cannot be read or saved, the letter goes on without it.
+                If Not IO.File.Exists("C:\windows\temp\Firma_" & Format(ImgNr, "000") & ".jpg") Then Exit Do
                 ImgNr += 1
                 Continue Do
             End Try
