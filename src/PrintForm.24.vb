@@ -38,6 +38,10 @@ Partial Public Class PrintForm
         success = email.AddCC("Tesoreria", "treasury@company.example")
 
         Dim FileList As String = email.AddFileAttachment("C:\CAT\Temp_000.pdf")
+        If (FileList Is Nothing) Then
+            MsgBox(email.LastErrorText)
+            Exit Sub
+        End If
 
         success = mailman.SendEmail(email)
         If (success <> True) Then

@@ -56,6 +56,7 @@ Namespace Chilkat
         Public Property Subject As String = ""
         Public Property Body As String = ""
         Public Property From As String = ""
+        Public ReadOnly Property LastErrorText As String = ""
 
         Public Function AddTo(ByVal friendlyName As String, ByVal emailAddress As String) As Boolean
             Return Aggiungi(mTo, friendlyName, emailAddress)
@@ -72,6 +73,7 @@ Namespace Chilkat
             Try
                 File.OpenRead(path).Dispose()
             Catch ex As Exception
+                _LastErrorText = ex.Message
                 Return Nothing
             End Try
             mAllegati.Add(path)
