@@ -14,7 +14,7 @@ Partial Public Class PrintForm
 
         Do
 
-            e.Graphics.DrawImage(PictureBox6.Image, 0, 0, 810, 1150)
+            If PictureBox6.Image IsNot Nothing Then e.Graphics.DrawImage(PictureBox6.Image, 0, 0, 810, 1150)
 
             'STAMPA SU TUTTE LE PAGINE
             e.HasMorePages = False
@@ -291,7 +291,7 @@ Partial Public Class PrintForm
 
     End Sub
     Private Sub StampaCartaIntestata(ByVal e As System.Drawing.Printing.PrintPageEventArgs)
-        e.Graphics.DrawImage(PictureBox6.Image, 0, 0, 810, 1150)
+        If PictureBox6.Image IsNot Nothing Then e.Graphics.DrawImage(PictureBox6.Image, 0, 0, 810, 1150)
 
         'STAMPA SU TUTTE LE PAGINE
         e.HasMorePages = False

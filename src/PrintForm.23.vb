@@ -11,7 +11,7 @@ Partial Public Class PrintForm
 
     Private Sub StampaMandatoPagamento(ByVal e As PrintPageEventArgs)
 
-        e.Graphics.DrawImage(PictureBox6.Image, 0, 0, 810, 1150)
+        If PictureBox6.Image IsNot Nothing Then e.Graphics.DrawImage(PictureBox6.Image, 0, 0, 810, 1150)
         e.HasMorePages = False
         PaginaCorrente = 1
 
@@ -261,7 +261,7 @@ Partial Public Class PrintForm
 
     Private Sub StampaRichiestaEmissioneFattura(ByVal e As PrintPageEventArgs)
 
-        e.Graphics.DrawImage(PictureBox6.Image, 0, 0, 810, 1150)
+        If PictureBox6.Image IsNot Nothing Then e.Graphics.DrawImage(PictureBox6.Image, 0, 0, 810, 1150)
         e.HasMorePages = False
         PaginaCorrente = 1
 

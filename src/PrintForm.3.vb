@@ -190,7 +190,7 @@ Partial Public Class PrintForm
                 _PDoc.DocumentName = "Operativo - Economico/Finanziario passivo"
                 _PDoc.DefaultPageSettings.PaperSize = FormCarta
                 PageSetupDialog1.PageSettings.Landscape = True
-                PrintPreviewControl1.Document.DocumentName = "Operativo - Economico/Finanziario attivo "
+                PrintPreviewControl1.Document.DocumentName = "Operativo - Economico/Finanziario passivo"
                 QuerySet()
             Case 2002
                 Dim FormCarta = New Printing.PaperSize("A4", 830, 1169)
@@ -278,15 +278,17 @@ Partial Public Class PrintForm
                     ' Image.FromFile keeps a file locked while its image is in use, so an earlier
                     ' letterhead can survive the Kill and block an overwrite. On failure the index
                     ' goes up and the save is retried with Lettera_000.jpg, then Lettera_001.jpg,
-                    ' and so on until one save succeeds.
+                    ' and so on while the name that failed is an existing file.
                     StreamLettera.SaveToFile("C:\windows\temp\Lettera_" & Format(i, "000") & ".jpg", ADODB.SaveOptionsEnum.adSaveCreateOverWrite)
                 Catch ex As Exception
+                    If Not File.Exists("C:\windows\temp\Lettera_" & Format(i, "000") & ".jpg") Then Throw
                     i = i + 1
                     GoTo 1
                 End Try
                 ' RSElenco is opened again by other cases, and ADODB raises an error when Open is
                 ' called on a recordset that is already open.
                 RSElenco.Close()
+                StreamLettera.Close()
                 ' i still holds the index of the file that was actually saved, so this loads the
                 ' same name the retry loop wrote.
                 PictureBox6.Image = Image.FromFile("C:\windows\temp\Lettera_" & Format(i, "000") & ".jpg")
@@ -363,7 +365,7 @@ Partial Public Class PrintForm
                 If Not Docuware Or Frm_AutorizzaOrdini.CheckGiaStampati.Checked Then
                     Button12.Visible = False
                 End If
-                PrintPreviewControl1.Document.DocumentName = "Stampa richiesta acquisto"
+                PrintPreviewControl1.Document.DocumentName = "Stampa ordine acquisto"
                 QuerySet()
             Case 6000, 7001
                 Dim FormCarta = New Printing.PaperSize("A4", 830, 1169)
@@ -387,13 +389,15 @@ Partial Public Class PrintForm
                 End Try
 2:
                 Try
-                    StreamLettera.SaveToFile("C:\windows\temp\Lettera_" & Format(i, "000") & ".jpg", ADODB.SaveOptionsEnum.adSaveCreateOverWrite)
+                    If StreamLettera.Size > 0 Then StreamLettera.SaveToFile("C:\windows\temp\Lettera_" & Format(i, "000") & ".jpg", ADODB.SaveOptionsEnum.adSaveCreateOverWrite)
                 Catch ex As Exception
+                    If Not File.Exists("C:\windows\temp\Lettera_" & Format(i, "000") & ".jpg") Then Throw
                     i = i + 1
                     GoTo 2
                 End Try
                 RSElenco.Close()
-                PictureBox6.Image = Image.FromFile("C:\windows\temp\Lettera_" & Format(i, "000") & ".jpg")
+                If StreamLettera.Size > 0 Then PictureBox6.Image = Image.FromFile("C:\windows\temp\Lettera_" & Format(i, "000") & ".jpg")
+                StreamLettera.Close()
                 '*****************************************************************
                 _PDoc.DocumentName = "Stampa carta intestata"
                 _PDoc.DefaultPageSettings.PaperSize = FormCarta
@@ -429,7 +433,7 @@ Partial Public Class PrintForm
                 ' text.
                 CartaAzienda = Frm_Pagamenti.ComboBox1.Text.Substring(0, 2)
                 RSElenco.Open("Select * from AA_Aziende_Lettere where Codice = '" & Replace(CartaAzienda, "'", "''") & "'", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
-                StreamLettera.Write(RSElenco.Fields("Lettera").Value)
+                If Not RSElenco.EOF Then StreamLettera.Write(RSElenco.Fields("Lettera").Value)
                 Dim i As Integer
                 Try
                     Kill("c:\windows\temp\lettera*.jpg")
@@ -437,13 +441,15 @@ Partial Public Class PrintForm
                 End Try
 3:
                 Try
-                    StreamLettera.SaveToFile("C:\windows\temp\Lettera_" & Format(i, "000") & ".jpg", ADODB.SaveOptionsEnum.adSaveCreateOverWrite)
+                    If StreamLettera.Size > 0 Then StreamLettera.SaveToFile("C:\windows\temp\Lettera_" & Format(i, "000") & ".jpg", ADODB.SaveOptionsEnum.adSaveCreateOverWrite)
                 Catch ex As Exception
+                    If Not File.Exists("C:\windows\temp\Lettera_" & Format(i, "000") & ".jpg") Then Throw
                     i = i + 1
                     GoTo 3
                 End Try
                 RSElenco.Close()
-                PictureBox6.Image = Image.FromFile("C:\windows\temp\Lettera_" & Format(i, "000") & ".jpg")
+                If StreamLettera.Size > 0 Then PictureBox6.Image = Image.FromFile("C:\windows\temp\Lettera_" & Format(i, "000") & ".jpg")
+                StreamLettera.Close()
                 '*****************************************************************
                 Dim FormCarta = New Printing.PaperSize("A4", 830, 1169)
                 _PDoc.DocumentName = "Tesoreria - Mandati pagamwento"
@@ -472,7 +478,7 @@ Partial Public Class PrintForm
                 StreamLettera.Open()
                 CartaAzienda = Frm_RichiestaFatture.ComboBox1.Text.Substring(0, 2)
                 RSElenco.Open("Select * from AA_Aziende_Lettere where Codice = '" & Replace(CartaAzienda, "'", "''") & "'", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
-                StreamLettera.Write(RSElenco.Fields("Lettera").Value)
+                If Not RSElenco.EOF Then StreamLettera.Write(RSElenco.Fields("Lettera").Value)
                 Dim i As Integer
                 Try
                     Kill("c:\windows\temp\lettera*.jpg")
@@ -480,13 +486,15 @@ Partial Public Class PrintForm
                 End Try
 4:
                 Try
-                    StreamLettera.SaveToFile("C:\windows\temp\Lettera_" & Format(i, "000") & ".jpg", ADODB.SaveOptionsEnum.adSaveCreateOverWrite)
+                    If StreamLettera.Size > 0 Then StreamLettera.SaveToFile("C:\windows\temp\Lettera_" & Format(i, "000") & ".jpg", ADODB.SaveOptionsEnum.adSaveCreateOverWrite)
                 Catch ex As Exception
+                    If Not File.Exists("C:\windows\temp\Lettera_" & Format(i, "000") & ".jpg") Then Throw
                     i = i + 1
                     GoTo 4
                 End Try
                 RSElenco.Close()
-                PictureBox6.Image = Image.FromFile("C:\windows\temp\Lettera_" & Format(i, "000") & ".jpg")
+                If StreamLettera.Size > 0 Then PictureBox6.Image = Image.FromFile("C:\windows\temp\Lettera_" & Format(i, "000") & ".jpg")
+                StreamLettera.Close()
                 '*****************************************************************
                 Dim FormCarta = New Printing.PaperSize("A4", 830, 1169)
                 _PDoc.DocumentName = "Tesoreria - Richiesta emissione fattura"
