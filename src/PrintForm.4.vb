@@ -130,7 +130,7 @@ Partial Public Class PrintForm
 
 #Region "Utility functions"
     Private Sub DrawRect(ByVal g As System.Drawing.Graphics, ByVal p As System.Drawing.Pen, ByVal left As Single, ByVal top As Single, ByVal width As Single, ByVal height As Single)
-        g.DrawRectangle(_defaultPen, CInt(left), CInt(top), CInt(width), CInt(height))
+        g.DrawRectangle(p, CInt(left), CInt(top), CInt(width), CInt(height))
     End Sub
 
     Private Sub DrawLine(ByVal g As Graphics, ByVal p As Pen, ByVal X1 As Single, ByVal Y1 As Single, ByVal X2 As Single, ByVal Y2 As Single)
@@ -143,8 +143,10 @@ Partial Public Class PrintForm
         Dim myPen2 As New System.Drawing.Pen(Color.White, 1)
         ' A gray line at y=53 over a white line at y=54 gives an etched separator. Both are
         ' redrawn on every Paint.
-        Me.CreateGraphics().DrawLine(myPen, Me.Left, 53, Me.Width, 53)
-        Me.CreateGraphics().DrawLine(myPen2, Me.Left, 54, Me.Width, 54)
+        e.Graphics.DrawLine(myPen, 0, 53, Me.Width, 53)
+        e.Graphics.DrawLine(myPen2, 0, 54, Me.Width, 54)
+        myPen.Dispose()
+        myPen2.Dispose()
     End Sub
 
     Private Sub PrintForm_Resize(sender As Object, e As EventArgs) Handles Me.Resize
