@@ -120,11 +120,17 @@ ww:
         Try
             s.SaveToFile("C:\windows\temp\Logo_" & Format(contash, "000") & ".jpg", ADODB.SaveOptionsEnum.adSaveCreateOverWrite)
         Catch ex As Exception
+            If Not File.Exists("C:\windows\temp\Logo_" & Format(contash, "000") & ".jpg") Then
+                s.Close()
+                Throw
+            End If
             contash = contash + 1
             GoTo ww
         End Try
+        s.Close()
         ' The image is loaded from the same numbered file that was just written. Bitmap.FromFile
         ' keeps that file open for as long as the image lives.
+        If PictureBox9.Image IsNot Nothing Then PictureBox9.Image.Dispose()
         PictureBox9.Image = Drawing.Bitmap.FromFile("C:\windows\temp\Logo_" & Format(contash, "000") & ".jpg")
         e.Graphics.DrawImage(PictureBox9.Image, 50, 30, 133, 54)
         ' The border sits 2 units outside the logo on every side: the logo is 133x54 at (50,30),
@@ -137,10 +143,11 @@ ww:
         y = 50 - Distacco
 
 
+        font.Dispose()
         font = New Drawing.Font("Arial", 14, GraphicsUnit.World)
         If FrmCashFlow.ComboBox1.Text <> "" Then
             RSElenco.Open("Select RagSociale FROM AA_Aziende where Codice = '" & Replace(Mid(FrmCashFlow.ComboBox1.Text, 1, 2), "'", "''") & "'", Db, 3, 1)
-            stringSize = e.Graphics.MeasureString("Stampa FORECASH - Azienda: " & RSElenco.Fields("RagSociale").Value, font)
+            stringSize = e.Graphics.MeasureString("Stampa FORECASH - Azienda: " & RSElenco.Fields("RagSociale").Value, _bodyFont)
             ' Centers the title inside the margins. For example, with pageWidth 1000, leftMargin
             ' 25 and a text width of 400, x = 500 - 200 + 25 = 325.
             x = pageWidth / 2 - (stringSize.Width / 2) + leftMargin
@@ -149,23 +156,25 @@ ww:
             e.Graphics.DrawString("Stampa FORECASH - Azienda: " & RSElenco.Fields("RagSociale").Value, _bodyFont, _defaultBrush, x, 100 - Distacco)
             RSElenco.Close()
         Else
-            stringSize = e.Graphics.MeasureString("Stampa FORECASH - ""Gruppo"" (escluso PRE, MARCONI e MERLATA)", font)
+            stringSize = e.Graphics.MeasureString("Stampa FORECASH - ""Gruppo""  (escluso PRE, MARCONI e MERLATA)", _bodyFont)
             x = pageWidth / 2 - (stringSize.Width / 2) + leftMargin
             e.Graphics.DrawString("Stampa FORECASH - ""Gruppo""  (escluso PRE, MARCONI e MERLATA)", _bodyFont, _defaultBrush, x, 100 - Distacco)
 
         End If
 
         If FrmCashFlow.ComboBox2.Text <> "" Then
-            stringSize = e.Graphics.MeasureString("Commessa/e " & FrmCashFlow.ComboBox2.Text & " " & FrmCashFlow.ComboBox4.Text & " " & FrmCashFlow.ComboBox5.Text, font)
+            stringSize = e.Graphics.MeasureString("Commessa/e " & FrmCashFlow.ComboBox2.Text & " " & FrmCashFlow.ComboBox4.Text & " " & FrmCashFlow.ComboBox5.Text, _bodyFont)
             x = pageWidth / 2 - (stringSize.Width / 2) + leftMargin
             e.Graphics.DrawString("Commessa/e " & FrmCashFlow.ComboBox2.Text & " " & FrmCashFlow.ComboBox4.Text & " " & FrmCashFlow.ComboBox5.Text, _bodyFont, _defaultBrush, x, 112)
 
         End If
 
+        font.Dispose()
         font = New System.Drawing.Font("Arial", 10, GraphicsUnit.World)
 
         e.Graphics.DrawString("Milano, " & Format(Now, "dd/MM/yyyy HH:mm:ss"), font, Brushes.DarkBlue, 950, 50)
 
+        font.Dispose()
         font = New Drawing.Font("Arial", 8, GraphicsUnit.World)
         Dim altezza = 13
         Dim larghezza = 75
@@ -196,6 +205,7 @@ ww:
             e.Graphics.FillRectangle(SolidBrushGrigio, rectbackground)
             y = 150 - Distacco
             Distacco2 = 140 - Distacco
+            font.Dispose()
             font = New Drawing.Font("Arial", 10, GraphicsUnit.World)
 
             Dim tabellaCF = FrmCashFlow.Grd1
@@ -215,6 +225,7 @@ ww:
             x = 50
             Dim rectbacktotali As New Rectangle(45, y, 1080, altezza - 1)
             e.Graphics.FillRectangle(solidBrushYellow, rectbacktotali)
+            font.Dispose()
             font = New Drawing.Font("Arial", 10, FontStyle.Bold, GraphicsUnit.World)
             x = 50
             e.Graphics.DrawString(tabellaCF.Cell(1, 0).Text, font, _defaultBrush, x, y)
@@ -230,6 +241,7 @@ ww:
                     e.Graphics.DrawString(tabellaCF.Cell(1, co).Text, font, _defaultBrush, x - stringSize.Width, y)
                 End If
             Next
+            font.Dispose()
             font = New Drawing.Font("Arial", 10, GraphicsUnit.World)
 
             ' Rows 2 to 11 are the detail lines under the yellow total row 1.
@@ -264,6 +276,7 @@ ww:
             e.Graphics.FillRectangle(solidBrushYellow, rectbacktotali2)
 
             x = 50
+            font.Dispose()
             font = New Drawing.Font("Arial", 10, FontStyle.Bold, GraphicsUnit.World)
 
             x = 50
@@ -280,6 +293,7 @@ ww:
                 End If
             Next
 
+            font.Dispose()
             font = New Drawing.Font("Arial", 10, GraphicsUnit.World)
 
             ' TemplateCashFlow is always 0 in this method, so every "+ TemplateCashFlow" row below
@@ -312,6 +326,7 @@ ww:
             y = y + 20
             DrawRect(e.Graphics, _defaultPen, 45, y, 1080, 50)
             y = y + 10
+            font.Dispose()
             font = New Drawing.Font("Arial", 10, FontStyle.Bold, GraphicsUnit.World)
 
             ' Rows 26 and 28 go inside the 50-high box drawn just above. Rows 27 and 29 are not
@@ -414,6 +429,7 @@ ww:
             Dim SolidBrushGrigio2 = New SolidBrush(Color.FromArgb(240, 240, 240))
             Dim rectbackgrig As New Rectangle(46, y + altezza - 1, 1078, altezza + 1)
             e.Graphics.FillRectangle(SolidBrushGrigio2, rectbackgrig)
+            SolidBrushGrigio2.Dispose()
             y = y + altezza
             x = 50
 
@@ -490,6 +506,7 @@ ww:
             ' used on page 1.
             y = 150
             Distacco2 = 140
+            font.Dispose()
             font = New Drawing.Font("Arial", 10, GraphicsUnit.World)
 
 
@@ -511,6 +528,7 @@ ww:
             x = 50
             Dim rectbacktotali As New Rectangle(45, y, 1080, altezza - 1)
             e.Graphics.FillRectangle(solidBrushYellow, rectbacktotali)
+            font.Dispose()
             font = New Drawing.Font("Arial", 10, FontStyle.Bold, GraphicsUnit.World)
             e.Graphics.DrawString(tabellaCF.Cell(1, 0).Text, font, _defaultBrush, x, y)
             x = x + 160
@@ -524,6 +542,7 @@ ww:
                     e.Graphics.DrawString(tabellaCF.Cell(1, co).Text, font, _defaultBrush, x - stringSize.Width, y)
                 End If
             Next
+            font.Dispose()
             font = New Drawing.Font("Arial", 10, GraphicsUnit.World)
 
             For r = 2 To 11
@@ -549,6 +568,7 @@ ww:
 
             Dim rectbacktotali2 As New Rectangle(45, y, 1080, altezza - 1)
             e.Graphics.FillRectangle(solidBrushYellow, rectbacktotali2)
+            font.Dispose()
             font = New Drawing.Font("Arial", 10, FontStyle.Bold, GraphicsUnit.World)
             e.Graphics.DrawString(tabellaCF.Cell(12, 0).Text, font, _defaultBrush, x, y)
             x = x + 160
@@ -562,6 +582,7 @@ ww:
                     e.Graphics.DrawString(tabellaCF.Cell(12, co).Text, font, _defaultBrush, x - stringSize.Width, y)
                 End If
             Next
+            font.Dispose()
             font = New Drawing.Font("Arial", 10, GraphicsUnit.World)
 
             For r = 13 To 25
@@ -585,6 +606,7 @@ ww:
             y = y + 20
             DrawRect(e.Graphics, _defaultPen, 45, y, 1080, 50)
             y = y + 10
+            font.Dispose()
             font = New Drawing.Font("Arial", 10, FontStyle.Bold, GraphicsUnit.World)
 
             e.Graphics.DrawString(tabellaCF.Cell(26, 0).Text, font, _defaultBrush, x, y)
@@ -675,6 +697,7 @@ ww:
             Dim SolidBrushGrigio2 = New SolidBrush(Color.FromArgb(240, 240, 240))
             Dim rectbackgrig As New Rectangle(46, y + altezza - 1, 1078, altezza + 1)
             e.Graphics.FillRectangle(SolidBrushGrigio2, rectbackgrig)
+            SolidBrushGrigio2.Dispose()
             y = y + altezza
             x = 50
 
@@ -760,9 +783,16 @@ ww:
         DrawRect(e.Graphics, _defaultPen, 45, y - 10, 1080, 30)
         DrawRect(e.Graphics, _defaultPen, 45, Distacco2, 1080, 25)
         DrawRect(e.Graphics, _defaultPen, 45, Distacco2, 1080, y - 125)
+        font.Dispose()
         font = New Drawing.Font("Arial", 10, GraphicsUnit.World)
 
         stringSize = e.Graphics.MeasureString("X", font)
+        font.Dispose()
+        pen.Dispose()
+        penBlack.Dispose()
+        penBlack2.Dispose()
+        solidBrushYellow.Dispose()
+        SolidBrushGrigio.Dispose()
         y = y + stringSize.Height
         PaginaCorrente = 1
         UltimaPagina = _currentPage
