@@ -44,6 +44,7 @@ Partial Public Class PrintForm
 
         TextMeasurement = e.Graphics.MeasureString("Cantieri Commerciali", _Font)
 
+        _Font.Dispose()
         _Font = New Font("Arial", 10 + 4, GraphicsUnit.World)
 
         CurrentX = 55
@@ -51,6 +52,7 @@ Partial Public Class PrintForm
         e.Graphics.DrawString("SCHEDA FORNITORE", _Font, _defaultBrush, CurrentX, 120)
 
         'Scrive anno Corrente in alto a destra
+        _Font.Dispose()
         _Font = New Font("Arial", 10 + 2, FontStyle.Bold, GraphicsUnit.World)
 
         TextMeasurement = e.Graphics.MeasureString(Frm_Operativo.ComboBox1.Text, _Font)
@@ -59,6 +61,7 @@ Partial Public Class PrintForm
         e.Graphics.DrawString(Frm_Operativo.ComboBox1.Text, _Font, _defaultBrush, CurrentX_D, 50)
 
 
+        _Font.Dispose()
         _Font = New Font("Arial", 18, FontStyle.Bold, GraphicsUnit.World)
 
         CurrentX = 400
@@ -73,6 +76,7 @@ Partial Public Class PrintForm
         Y1 = 148
 
         'Disegna riquadri - Intestazione
+        _Font.Dispose()
         _Font = New Font("Arial", 10, FontStyle.Bold, GraphicsUnit.World)
         ' Only indices 1 to 12 are used, so LCol must hold at least 13 entries. The widths add up
         ' to 1080, so from x 50 the table ends at 1130.
