@@ -104,6 +104,7 @@ Partial Public Class PrintForm
         End If
 
         '***************************INTESTAZIONE COMMESSA ALTA DESTRA***************************
+        _Font.Dispose()
         _Font = New Font("Arial", 12, FontStyle.Bold, GraphicsUnit.World)
         TextMeasurement = e.Graphics.MeasureString(Frm_Operativo.ComboBox1.Text, _Font)
         ' The job caption is right-aligned at x = 1150: a caption 300 units wide starts at 850.
@@ -116,22 +117,25 @@ Partial Public Class PrintForm
         Dim CodiceCommessa As String = Mid(Frm_Operativo.ComboBox1.Text, 1, IndexCommessa)
 
         '***************************TITOLO DOCUMENTO CENTRATO***************************
+        _Font.Dispose()
         _Font = New Font("Arial", 18, FontStyle.Bold, GraphicsUnit.World)
         CurrentX = 300
         e.Graphics.DrawString("QUADRO ECONOMICO - OPERATIVO DI COMMESSA", _Font, _defaultBrush, CurrentX, 80)
-        Y2 = CurrentY + TextMeasurement.Height + 1
 
         ''***************************RIQUADRO AL CENTRO***************************
         DisegnaBordo(e, _defaultPen, 245, 78, 588, 25, 0)
 
+        _Font.Dispose()
         _Font = New Font("Arial", 10, GraphicsUnit.World)
         e.Graphics.DrawString("Ufficio controllo gestione - " & Format(Now, "dd/MM/yyyy HH:mm:ss"), _Font, Brushes.DarkBlue, 50, 790)
 
         ''***************************RIQUADRI COMMESSE ALTA***************************
+        _Font.Dispose()
         _Font = New Font("Arial", 8, GraphicsUnit.World)
         CurrentY = 150
         Y1 = 148
 
+        _Font.Dispose()
         _Font = New Font("Arial", 10, FontStyle.Bold, GraphicsUnit.World)
 
         LCol(1) = 60 'Codice
@@ -162,8 +166,9 @@ Partial Public Class PrintForm
 
 
         TextMeasurement = e.Graphics.MeasureString("OPERE", _Font)
+        Y2 = CurrentY + TextMeasurement.Height + 1
         e.Graphics.DrawString("OPERE", _Font, _defaultBrush, CurrentX + ((LCol(1) + LCol(2)) / 2) - (TextMeasurement.Width / 2), CurrentY)
-        e.Graphics.DrawLine(Pens.Black, 50, Y2, LRiga, Y2)
+        e.Graphics.DrawLine(Pens.Black, 50, Y2, 50 + LCol(1) + LCol(2) - 5, Y2)
 
         ' LRiga tracks the right edge of the column groups drawn so far; the 5-unit gaps keep the
         ' underlines of neighbouring groups from touching.
@@ -195,9 +200,9 @@ Partial Public Class PrintForm
         LRiga += LCol(14) + LCol(15)
         CurrentX += LCol(14) + LCol(15) + 2
         TextMeasurement = e.Graphics.MeasureString("PAGATO", _Font)
-        e.Graphics.DrawString("PAGATO", _Font, _defaultBrush, CurrentX + ((LCol(14) + LCol(15)) / 2) - (TextMeasurement.Width / 2), CurrentY)
-        e.Graphics.DrawLine(Pens.Black, LRiga + 5, Y2, LRiga + LCol(14) + LCol(15) - 5, Y2)
-        LRiga += LCol(14) + LCol(15)
+        e.Graphics.DrawString("PAGATO", _Font, _defaultBrush, CurrentX + ((LCol(16) + LCol(17)) / 2) - (TextMeasurement.Width / 2), CurrentY)
+        e.Graphics.DrawLine(Pens.Black, LRiga + 5, Y2, LRiga + LCol(16) + LCol(17) - 5, Y2)
+        LRiga += LCol(16) + LCol(17)
         CurrentY += TextMeasurement.Height + 10
         CurrentX = 50
 
@@ -222,11 +227,13 @@ Partial Public Class PrintForm
 
         CurrentY += TextMeasurement.Height + 5
         CurrentX = 50
+        _Font.Dispose()
         _Font = New Font("Arial", 7, FontStyle.Bold, GraphicsUnit.World)
         ' This caption is printed in column 17 one line below "Da pagare", in a smaller font, so
         ' it sits under that header.
         Stampa(e, 17, 20, _Font, _defaultBrush, "D", "(su autorizzato)", CurrentY, False, Nothing, False)
 
+        _Font.Dispose()
         _Font = New Font("Arial", 10, FontStyle.Bold, GraphicsUnit.World)
         CurrentY += TextMeasurement.Height + 10
         CurrentX = 50
@@ -241,6 +248,7 @@ Partial Public Class PrintForm
         ''***************************FINE STAMPA RIQUADRI COMMESSE***************************
         ''***************************FINE STAMPA PARTE ALTA***************************
 
+        _Font.Dispose()
         _Font = New Font("Calibri", 10, GraphicsUnit.World)
         TextMeasurement = e.Graphics.MeasureString("X", _Font)
         CurrentY += TextMeasurement.Height + 10
@@ -374,6 +382,7 @@ Partial Public Class PrintForm
 
         ''***************************TOTALE IN BASSO***************************
         CurrentX = 50
+        _Font.Dispose()
         _Font = New Font("Calibri", 10, FontStyle.Bold, GraphicsUnit.World)
         e.Graphics.DrawString("TOTALE COSTI VARIABILI " & CompanyNameTesta, _Font, _defaultBrush, CurrentX, CurrentY)
 
