@@ -118,13 +118,13 @@ Partial Public Class PrintForm
         If m.Msg = WM_MOUSEWHEEL Then
             '' Ottieni il parametro asse z. Se ha un valore positivo, l'utente sta scorrendo verso l'alto. 
             '' Se è negativo, l'utente sta scorrendo verso il basso.
-            Dim z As Integer = m.WParam.ToInt32() >> 16
+            Dim z As Integer = CInt((m.WParam.ToInt64() << 32) >> 48)
 
             '' Controlla se l'utente rotella in avanti o in basso e quindi chiama SendMessage Win API 
             '' per scorrere una pagina in avanti o in basso sul Control PrintPreview 
             If z < 0 Then
                 ' The high word of wParam is the signed wheel delta. The arithmetic shift on
-                ' Integer keeps its sign, so a negative value means the wheel turned toward the
+                ' Long keeps its sign, so a negative value means the wheel turned toward the
                 ' user. Each notch then moves the preview a whole page down, not one line.
                 SendMessage(PrintPreviewControl1.Handle, WM_VSCROLL, CType(SB_PAGEDOWN, IntPtr), IntPtr.Zero)
             Else
