@@ -113,14 +113,15 @@ Module Ui
 
     ''' <summary>
     ''' From now on, the first open form whose caption or type name fits gets the answer (once),
-    ''' while the job that opened it waits in its modal loop.
+    ''' while the job that opened it waits in its modal loop. Mono shows a form before its Load has
+    ''' run (is_loaded), and a Load that lets events run (DoEvents) must not be answered halfway.
     ''' </summary>
     Sub Rispondi(ByVal nome As String, ByVal risposta As Action(Of Form))
         Dim T As New Windows.Forms.Timer With {.Interval = 150}
         Risposte.Add(T)
         AddHandler T.Tick, Sub()
                                For Each f As Form In Application.OpenForms
-                                   If f.Visible AndAlso (f.Text = nome OrElse f.GetType().Name = nome) Then
+                                   If f.Visible AndAlso (f.Text = nome OrElse f.GetType().Name = nome) AndAlso CBool(GetType(Form).GetField("is_loaded", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)) Then
                                        T.Stop()
                                        Risposte.Remove(T)
                                        T.Dispose()
