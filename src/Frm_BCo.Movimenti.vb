@@ -339,7 +339,12 @@ Partial Public Class Frm_BCo
         If MsgBox("Procedo con l'elaborazione del file " & Percorso & "?", MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, "Importazione movimenti banca") = MsgBoxResult.No Then Exit Sub
 
         Dim xlApp As Object = CreateObject("Excel.Application")
-        xlApp.Workbooks.Open(Percorso)
+        Try
+            xlApp.Workbooks.Open(Percorso)
+        Catch
+            xlApp.Quit()
+            Throw
+        End Try
         Dim Celle As Microsoft.Office.Interop.Excel.Range = xlApp.ActiveWorkbook.Worksheets(1).UsedRange
         Dim Colonne As New Dictionary(Of String, Integer)
         For Colonna As Integer = 1 To 50
