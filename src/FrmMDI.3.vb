@@ -38,7 +38,8 @@ Partial Public Class FrmMDI
         Dim primoAvvio As Boolean = LeggiINI(fileini, "opzioni", "primoAvvio")
 
         cerca_NRecords = 1000
-        cerca_NRecords = LeggiINI(fileini, "DATABASE", "maxrecord")
+        Dim maxrecord As String = LeggiINI(fileini, "DATABASE", "maxrecord")
+        If IsNumeric(maxrecord) Then cerca_NRecords = maxrecord
 
 
         DataBaseXXX = ""
