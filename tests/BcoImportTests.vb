@@ -79,6 +79,27 @@ Public Class BcoImportTests
                End Sub)
     End Sub
 
+    ''' <summary>BCO-12 on empty budget tables (a first import): the voce and its month are numbered from 1.</summary>
+    <Fact>
+    Public Sub ImportaBudgetStartsOnEmptyTables()
+        Esegui(Sub()
+                   Dati()
+                   Sql("Delete from BCO_MovBudgetRDVociTempi", "Delete from BCO_MovBudgetRDVoci")
+                   Dim P = Foglio("x21budget1", R(1, "X1", 4, "X21C1", 5, "X21CONTO1", 6, "F1", 7, "Voce X21", 8, 22, 9, Anno, 10, 12, 11, Anno, 12, 12, 13, 100, 15, "TEST", 16, New Date(Anno, 1, 5)))
+                   Dim F = ApriBCo("", Anno)
+                   Dim Testi As New List(Of String)
+                   Try
+                       File("Importazione budget", P)
+                       Msg(testi:=Testi) : Msg(testi:=Testi)
+                       F.ImportaBudgetDaExcelToolStripMenuItem.PerformClick()
+                       Assert.Equal("Fine elaborazione", Testi.Last())
+                       Assert.Equal("1|1", Righe("Select T.IdMovTempi, V.IdMov from BCO_MovBudgetRDVociTempi T inner join BCO_MovBudgetRDVoci V on T.IdMov = V.IdMov"))
+                   Finally
+                       Chiudi(F)
+                   End Try
+               End Sub)
+    End Sub
+
     ''' <summary>BCO-21: the company's movements of the year go (AC04 accounts stay); each row's sign from column 57.</summary>
     <Fact>
     Public Sub ImpropriReplacesTheYearsMovements()
@@ -122,6 +143,29 @@ Public Class BcoImportTests
                        Assert.Equal("Fine elaborazione", Testi.Last())
                        Assert.Equal("2|X21PRIMA|" & Anno - 1 & "-02-01|||||||||;201|X21BANCA|" & Anno & "-03-01|4980737|-200|0|200|A|1|Saldo|CF1|RIP.SALDO X21;202|X21BANCA|" & Anno & "-03-02|4980736|80|80|0||1|Pagamento||DOC2",
                                     Righe("Select Id, Account, Date_Format(ValueDate,'%Y-%m-%d'), DebitCreditSign, Cast(Amount as int), Cast(Debit as int), Cast(Credit as int), AC, Riga, Descrizione, CliFor, NrDocumento from BC_MovimentiCoGe where Azienda = 'X2' order by Id"))
+                   Finally
+                       Chiudi(F)
+                   End Try
+               End Sub)
+    End Sub
+
+    ''' <summary>BCO-22: a row that cannot be read undoes the whole import; the year's movements stay.</summary>
+    <Fact>
+    Public Sub BancaCashFlowBadRowKeepsTheMovements()
+        Esegui(Sub()
+                   Dati()
+                   Sql("Insert into BC_MovimentiCoGe (Azienda, Id, Account, ValueDate) values ('X2', 1, 'X21OLD', '" & Anno & "-02-01')")
+                   Dim P = Foglio("x21bancaerr",
+                                  R(1, New Date(Anno, 3, 1), 4, "DOC1", 5, "X21BANCA", 9, 80, 19, 201),
+                                  R(1, New Date(Anno, 3, 2), 4, "DOC2", 5, "X21BANCA", 9, "ottanta", 19, 202))
+                   Dim F = ApriBCo("X2", Anno)
+                   Dim Testi As New List(Of String)
+                   Try
+                       File("Importazione budget", P)
+                       Msg(testi:=Testi) : Msg(testi:=Testi)
+                       F.ImportazioneMovimentiBancaPerCashFlowToolStripMenuItem.PerformClick()
+                       Assert.NotEqual("Fine elaborazione", Testi.Last())
+                       Assert.Equal("1|X21OLD", Righe("Select Id, Account from BC_MovimentiCoGe where Azienda = 'X2' order by Id"))
                    Finally
                        Chiudi(F)
                    End Try
@@ -192,6 +236,26 @@ Public Class BcoImportTests
                        Assert.Equal("Fine importazione", Testi.Last())
                        Assert.Equal("X21000000001|X21000000001|0000|9999|R1|Ricavi X21;X21000000002|X21000000009|0000|9999|R1|Ricavi X21;X21000000010|X21000000010|0100|0100|R3|Costi X21;X21000000010|X21000000010|0200|0299|R3|Costi X21",
                                     Righe("Select * from `BC_Riclassifiche_P&L` order by ContoDa, CCDa"))
+                   Finally
+                       Chiudi(F)
+                   End Try
+               End Sub)
+    End Sub
+
+    ''' <summary>BCO-26: a code of column P without ".." that is not 4 characters (a number that lost its leading zero) is stored with both ends equal.</summary>
+    <Fact>
+    Public Sub RighePLTakeAShortCode()
+        Esegui(Sub()
+                   Dati()
+                   Dim P = Foglio("x21plcodice", R(1, 1, 2, "R1", 3, "Ricavi X21", 5, "X21000000001", 16, 100))
+                   Dim F = ApriBCo("", Anno)
+                   Dim Testi As New List(Of String)
+                   Try
+                       File("Importazione schema riclassificazione", P)
+                       Msg(testi:=Testi) : Msg(testi:=Testi)
+                       F.AnalisiRiclassificaContabilitàIndustrialeToolStripMenuItem.PerformClick()
+                       Assert.Equal("Fine importazione", Testi.Last())
+                       Assert.Equal("X21000000001|X21000000001|100|100|R1|Ricavi X21", Righe("Select * from `BC_Riclassifiche_P&L`"))
                    Finally
                        Chiudi(F)
                    End Try
