@@ -299,6 +299,32 @@ Public Class AltreFinestreTests
                End Sub)
     End Sub
 
+    ''' <summary>IMP-02: the rows past the 301st of the sheet are imported too, a numeric job code among them.</summary>
+    <Fact>
+    Public Sub ImportaExcelReadsEveryRowOfTheSheet()
+        Esegui(Sub()
+                   Dim File = IO.Path.GetFullPath("V11righe.xlsx")
+                   Dim X As New Microsoft.Office.Interop.Excel.Application
+                   Dim W = X.Workbooks.Add()
+                   X.Cells(1, 1).Value = "COMMESSA"
+                   X.Cells(400, 1).Value = 11400
+                   W.SaveAs(File)
+                   X.Quit()
+                   Dim I As New Frm_ImportaExcel, Msg As New List(Of String)
+                   Try
+                       I.Show()
+                       GetType(Frm_ImportaExcel).GetField("NomeFile", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(I, File)
+                       I.ComboBox1.Text = "Foglio1"
+                       RispondiMsg(Msg, DialogResult.Yes, Sub() RispondiMsg(Msg, DialogResult.Yes, Sub() RispondiMsg(Msg)))
+                       I.Button1.PerformClick()
+                   Finally
+                       I.Dispose()
+                   End Try
+                   Assert.Equal("Importazione completata", Msg.Last())
+                   Assert.Equal("11400", Righe("Select Commessa from CC_Immobili"))
+               End Sub)
+    End Sub
+
     <Fact>
     Public Sub ReportImmobiliPrintsTheSalesByStatus()
         Esegui(Sub()
