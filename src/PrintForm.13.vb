@@ -226,8 +226,10 @@ Partial Public Class PrintForm
         ' RS must be open on its first row and carry every field read below. The loop reads it to
         ' EOF, and every row is drawn on this one page with no page break.
         Do While Not RS.EOF
+            _Font.Dispose()
             _Font = New Font("Calibri", 9, GraphicsUnit.World)
             Stampa(e, 2, 0, _Font, _defaultBrush, "S", RS("Descrizione").Value.ToString.ToUpper, CurrentY)
+            _Font.Dispose()
             _Font = New Font("Calibri", 10, GraphicsUnit.World)
             Dim Budget As Double = 0
             If Cme = False Then
