@@ -10,10 +10,12 @@ Partial Public Class Frm_BCo
             Exit Sub
         End If
 
-        ' InputBox returns text, and an empty or cancelled answer fails the conversion to Integer.
-        Dim perprevisionale As Integer = InputBox("Solo scritture effettive (0) o comprese le 'previsionali' (1)?", "Generazione bilancio per PROFIS", 0)
-        Dim mese As Integer = InputBox("Situazione al mese........?", "Generazione bilancio per PROFIS", Month(Now))
-        Dim anno As Integer = InputBox("Situazione dell'anno........?", "Generazione bilancio per PROFIS", Year(Now))
+        ' InputBox returns text: Val gives 0 for an empty or cancelled answer, and no month or year
+        ' ends the job.
+        Dim perprevisionale As Integer = Val(InputBox("Solo scritture effettive (0) o comprese le 'previsionali' (1)?", "Generazione bilancio per PROFIS", 0))
+        Dim mese As Integer = Val(InputBox("Situazione al mese........?", "Generazione bilancio per PROFIS", Month(Now)))
+        Dim anno As Integer = Val(InputBox("Situazione dell'anno........?", "Generazione bilancio per PROFIS", Year(Now)))
+        If mese = 0 Or anno = 0 Then Exit Sub
         Dim SoloEffettive As String = "and Nature <> '9306113' "
         ' Any answer other than 1 keeps only actual entries.
         If perprevisionale = 1 Then
