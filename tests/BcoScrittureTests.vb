@@ -208,6 +208,47 @@ Public Class BcoScrittureTests
                End Sub)
     End Sub
 
+    ''' <summary>BCO-50 on line 1 leaves the link of a deferral of line 10 (RefNo "866E21-10-1").</summary>
+    <Fact>
+    Public Sub CancellaRiscontiLeavesTheDeferralsOfOtherLines()
+        Esegui(Sub()
+                   Dati()
+                   Sql("Insert into BCO_PNotaRGenRisc (Azienda, IdPNota, Riga, Stato) values ('K1', 8810001, 1, 'OK')",
+                       "Insert into DorbeVan_Net.MA_CostAccEntries (EntryId, JournalEntryId, RefNo) values (8810005, 8810005, '" & Rif & "0-1')",
+                       "Insert into BCO_MovBudgetRDVociMovAnaR (Azienda, IdMovAna, Riga, IdMov, Anno, Stato) values ('K1', 8810001, 1, 8810011, " & Anno & ", 'OK'), ('K1', 8810005, 1, 8810011, " & Anno & ", 'OK')")
+                   Dim F = Apri("K1")
+                   Try
+                       F.ListView5.Items(0).Selected = True
+                       Msg()
+                       F.Button21.PerformClick()
+                       Assert.Equal("8810005", Righe("Select IdMovAna from BCO_MovBudgetRDVociMovAnaR where Azienda = 'K1'"))
+                   Finally
+                       Chiudi(F)
+                   End Try
+               End Sub)
+    End Sub
+
+    ''' <summary>BCO-36 deletes K1's link to a line gone from the ERP, and keeps K2's link to its BC movement.</summary>
+    <Fact>
+    Public Sub ControlloErroriAssociazioneDeletesOnlyTheOrphanLinks()
+        Esegui(Sub()
+                   Dati()
+                   Sql("Insert into BCO_MovBudgetRDVociMovAnaR (Azienda, IdMovAna, Riga, IdMov, Anno, Stato) values ('K1', 8810009, 1, 8810011, " & Anno & ", 'OK'), ('K2', 8810003, 0, 8810012, " & Anno & ", 'OK')")
+                   Dim F = ApriBCo("", Anno)
+                   Dim Testi As New List(Of String)
+                   Dim T = Sempre(Testi)
+                   Try
+                       Elenco(New List(Of String))
+                       F.ControlloErroriAssociazioneScrittureToolStripMenuItem.PerformClick()
+                       Assert.Equal("Operazione completata", Testi.Last())
+                       Assert.Equal("K2|8810003", Righe("Select Azienda, IdMovAna from BCO_MovBudgetRDVociMovAnaR where Azienda in ('K1','K2')"))
+                   Finally
+                       T.Stop()
+                       Chiudi(F)
+                   End Try
+               End Sub)
+    End Sub
+
     ''' <summary>
     ''' BCO-39: the unlinked lines of every company are linked to the voci that fit (ERP K1 through
     ''' BCO_MovBudgetRDVociUniche, BC K2 through BCO_MovBudgetRDVociSingole on the job ABIDO002),
