@@ -99,9 +99,10 @@ Partial Module Mod_Stampa
         Dim y As Double = 20
         Dim Anno As Integer
 
-        ' InputBox returns text, which is converted to Integer here. Cancel or an empty answer
-        ' returns an empty string, which does not convert and raises an exception.
-        Anno = InputBox("Anno....", "Situazione commesse a reddito", Year(Now))
+        ' InputBox returns text: Cancel or an empty answer ends the report.
+        Dim AnnoTesto As String = InputBox("Anno....", "Situazione commesse a reddito", Year(Now))
+        If AnnoTesto = "" Then Exit Sub
+        Anno = AnnoTesto
 
         ' Every occurrence of the text 2023 in QryElenco is replaced with the chosen year, and the
         ' result is stored back into QryElenco itself.
@@ -374,7 +375,9 @@ Partial Module Mod_Stampa
         y += (PrintForm.PictureBox10.Height * 0.5)
 
         Anno = 2022
-        Anno = InputBox("Anno di riferimento", "Report spese straordinarie", Year(Now))
+        Dim AnnoTesto As String = InputBox("Anno di riferimento", "Report spese straordinarie", Year(Now))
+        If AnnoTesto = "" Then Exit Sub
+        Anno = AnnoTesto
 
         Dim NumRiga As Integer
         Dim myQuery As String
