@@ -133,7 +133,7 @@ Partial Module Mod_Stampa
                 ScriviStringa(gfx, pagina, "Ufficio controllo gestione " & Format(Now, "dd/MM/yyyy HH:mm:ss"), Fnt, XBrushes.DarkBlue, 20, Val(pagina.Height.ToString) - 10, 200, "S", False, False, 0, 1, False)
                 ' Pg was already incremented when this page's header was drawn, so the footer
                 ' number matches the page.
-                ScriviStringa(gfx, pagina, "Pagina " & Pg, Fnt, XBrushes.DarkBlue, 722, Val(pagina.Height.ToString) - 10, 100, "D", False, False, 0, 1, False)
+                ScriviStringa(gfx, pagina, "Pagina " & Pg, Fnt, XBrushes.DarkBlue, Val(pagina.Width.ToString) - 120, Val(pagina.Height.ToString) - 10, 100, "D", False, False, 0, 1, False)
                 Riga = 30
                 pagina = pdf.AddPage()
                 pagina.Orientation = PageOrientation.Landscape
@@ -265,7 +265,7 @@ Partial Module Mod_Stampa
         ' The last page gets its footer here, because the page-break branch never runs after the
         ' loop.
         ScriviStringa(gfx, pagina, "Ufficio controllo gestione " & Format(Now, "dd/MM/yyyy HH:mm:ss"), Fnt, XBrushes.DarkBlue, 20, Val(pagina.Height.ToString) - 10, 200, "S", False, False, 0, 1, False)
-        ScriviStringa(gfx, pagina, "Pagina " & Pg, Fnt, XBrushes.DarkBlue, 722, Val(pagina.Height.ToString) - 10, 100, "D", False, False, 0, 1, False)
+        ScriviStringa(gfx, pagina, "Pagina " & Pg, Fnt, XBrushes.DarkBlue, Val(pagina.Width.ToString) - 120, Val(pagina.Height.ToString) - 10, 100, "D", False, False, 0, 1, False)
         CreaPDF(pdf)
         Cursor.Current = Cursors.Default
     End Sub
