@@ -457,7 +457,7 @@ Partial Module Mod_Stampa
                 ' Val keeps only the leading number of the height text, which places the footer 10
                 ' points above the bottom. Pagina already counts the page being closed, because it
                 ' is increased when the header is drawn.
-                ScriviStringa(graph, pdfPage, "Pagina " & Pagina, Font10, XBrushes.DarkBlue, 722, Val(pdfPage.Height.ToString) - 10, 100, "D")
+                ScriviStringa(graph, pdfPage, "Pagina " & Pagina, Font10, XBrushes.DarkBlue, Val(pdfPage.Width.ToString) - 120, Val(pdfPage.Height.ToString) - 10, 100, "D")
                 yPosition = 30
                 ' An XGraphics draws on a single page, so a new one is created for each added
                 ' page. Nuovapagina then makes the header block run.
@@ -507,9 +507,9 @@ Partial Module Mod_Stampa
                             Case 2
                                 Appoggio = 28
                         End Select
-                        ' Whether February gets a leap day depends on AnnoDefault being divisible
-                        ' by 4, not on the year in Data2.
-                        If ModVariabili.AnnoDefault Mod 4 = 0 And Mese = 2 Then Appoggio = 29
+                        ' February gets a leap day when Data2's year, the one written below, is
+                        ' divisible by 4.
+                        If Val(Data2.Substring(6, 4)) Mod 4 = 0 And Mese = 2 Then Appoggio = 29
                         Data2 = Appoggio.ToString("00") & "/" & Val(Frm_ReportsBCo.ComboBoxMeseFine.Text).ToString("00") & "/" & Data2.Substring(6, 4)
                     End If
                     If Data2.Substring(0, 5) = "01/01" Then
@@ -545,7 +545,7 @@ Partial Module Mod_Stampa
                             Case 2
                                 Appoggio = 28
                         End Select
-                        If ModVariabili.AnnoDefault Mod 4 = 0 And Mese = 2 Then Appoggio = 29
+                        If Val(Data2.Substring(6, 4)) Mod 4 = 0 And Mese = 2 Then Appoggio = 29
                         Data2 = Appoggio.ToString("00") & "/" & Val(Frm_ReportsBCo.ComboBoxMeseFine.Text).ToString("00") & "/" & Data2.Substring(6, 4)
                     End If
                     If Data2.Substring(0, 5) = "01/01" Then
@@ -1006,7 +1006,7 @@ Partial Module Mod_Stampa
         ' The last page's footer is drawn here, because the page-break block only closes pages
         ' that are followed by another one.
         ScriviStringa(graph, pdfPage, "Ufficio controllo gestione " & Format(Now, "dd/MM/yyyy HH:mm:ss"), Font10, XBrushes.DarkBlue, 20, Val(pdfPage.Height.ToString) - 10, 200, "S")
-        ScriviStringa(graph, pdfPage, "Pagina " & Pagina, Font10, XBrushes.DarkBlue, 722, Val(pdfPage.Height.ToString) - 10, 100, "D")
+        ScriviStringa(graph, pdfPage, "Pagina " & Pagina, Font10, XBrushes.DarkBlue, Val(pdfPage.Width.ToString) - 120, Val(pdfPage.Height.ToString) - 10, 100, "D")
         CreaPDF(pdfDocument)
 
         Cursor.Current = Cursors.Default
