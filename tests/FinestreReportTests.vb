@@ -161,6 +161,31 @@ Public Class FinestreReportTests
                End Sub)
     End Sub
 
+    ''' <summary>Stampa scheda with the own-means coverage box empty and more revenue rows than one A4 page holds.</summary>
+    <Fact>
+    Public Sub ProgettiSZPrintsLongGridsOnFurtherPages()
+        Esegui(Sub()
+                   Finestre.Frm_Menu_SZ.Show()
+                   Finestre.Frm_Menu_SZ.Button14.PerformClick()
+                   Dim F = Finestre.Frm_Progetti_SZ
+                   F.TextBox10.Text = ""
+                   F.Grd1.RowCount = 81
+                   For R = 1 To 80
+                       For C = 0 To 7
+                           F.Grd1.Cell(R, C).Text = If(C < 3, "W9R" & R, "11")
+                       Next
+                   Next
+                   UltimoPDF = Nothing
+                   F.CmdStampaScheda.PerformClick()
+                   F.Close()
+                   Finestre.Frm_Menu_SZ.Close()
+                   Dim T = TestoPdf()
+                   ' The last row and the revenue total (80 x 11) go on the second page.
+                   Assert.Contains("W9R80", T)
+                   Assert.Contains("880", T)
+               End Sub)
+    End Sub
+
     ''' <summary>FrmMDI › Cash flow allows one open window: closing it clears the flag, so the menu opens it again.</summary>
     <Fact>
     Public Sub CashFlowClosedCanBeOpenedAgainFromTheMenu()
