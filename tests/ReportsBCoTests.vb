@@ -204,6 +204,30 @@ Public Class ReportsBCoTests
                End Sub)
     End Sub
 
+    ''' <summary>The detailed net financial position with forty more cash accounts of R1 (10 each on 01/02/2019) runs onto a second page.</summary>
+    <Fact>
+    Public Sub PosizioneFinanziariaNettaDetailGoesOnAfterAPageBreak()
+        Esegui(Sub()
+                   Dati()
+                   Giornale()
+                   Dim N = Enumerable.Range(101, 40)
+                   Sql("Insert into BCO_ZRiclassifica_PDC_DB_StatoPatrimoniale (Id_Az, Conto, RigaDare, RigaAvere) Values " & String.Join(", ", N.Select(Function(i) "('R1', 'R9CASSA00" & i & "', 'A', 'A')")),
+                       "Insert into DorbeVan_Net.MA_JournalEntriesGLDetail (JournalEntryId, Line, Account, DebitCreditSign, Amount, AccRsn, AccrualDate) Values " & String.Join(", ", N.Select(Function(i) "(993" & i & ", 1, 'R9CASSA00" & i & "', 4980736, 10, 'R9', '2019-02-01')")))
+                   Dim F = Apri()
+                   Try
+                       F.TextBox1.Text = "31/03/2019"
+                       F.Button18.PerformClick()
+                       Dim T = TestoPdf()
+                       ' The items after the detail down to the closing total O are printed, and each page has its number.
+                       Assert.Contains("Posizione finanziaria netta (J) + (N)", T)
+                       Assert.Contains("Pagina 1", T)
+                       Assert.Contains("Pagina 2", T)
+                   Finally
+                       F.Close()
+                   End Try
+               End Sub)
+    End Sub
+
     ''' <summary>Cash account R9CASSA00001 of R1 (line A of the net financial position): 5000 in 2018, 1234 and -800 in 2019.</summary>
     Private Shared Sub Giornale()
         Sql("Delete from DorbeVan_Net.MA_JournalEntriesGLDetail where Account like 'R9%'",
