@@ -73,6 +73,23 @@ Public Class ReportsBCoTests
     End Sub
 
     <Fact>
+    Public Sub LoadWithoutArchivesOpensWithNoArchiveDate()
+        Esegui(Sub()
+                   Db.BeginTrans()
+                   Try
+                       Sql("Delete from BCO_ArchivioBudget", "Delete from BCO_ArchivioBudgetDinamico")
+                       Dim F = ApriReportsBCo("")
+                       Assert.Equal(0, F.ComboDataBudget.Items.Count + F.ComboDataTrim.Items.Count)
+                       ' The rest of the Load ran: the stored rate is shown with three decimals.
+                       Assert.Matches("^[0-9]+,[0-9]{3}$", F.TextBox2.Text)
+                       F.Close()
+                   Finally
+                       Db.RollbackTrans()
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub ForecastYtdPrintsQuarterlyBudgetAndActual()
         Esegui(Sub()
                    Dati()
@@ -86,6 +103,28 @@ Public Class ReportsBCoTests
                        Assert.Contains("Ricavi vendite R9", T)
                        Assert.Contains("3.000", T)
                        Assert.Contains("3.400", T)
+                   Finally
+                       F.Close()
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ForecastYtdGoesOnToANewPageAndClosesAnUnclassifiedLastAccount()
+        Esegui(Sub()
+                   Dati()
+                   Query()
+                   ' 60 COSTI accounts, more than one A3 page holds; R9SENZA00001 has no reclassification, so its level is null and it comes last.
+                   Sql("Insert into BCO_ArchivioBudget (Azienda, Commessa, Pdc, DataArchiviazione, MeseComp, ImportoBudget) Values ('R1', '', 'R9SENZA00001', '2019-01-01', 1, 7777)" &
+                       String.Concat(Enumerable.Range(1, 60).Select(Function(i) ", ('R1', '', 'R9X" & i.ToString("000") & "', '2019-01-01', 1, 1)")),
+                       "Insert into BCO_ZRiclassifica_PDC_DB (ID_Az, Conto, Descri, Riclassifica, RiclAgg, Riclassifica_GS_C) Values " &
+                       String.Join(", ", Enumerable.Range(1, 60).Select(Function(i) "('R1', 'R9X" & i.ToString("000") & "', 'Voce R9X" & i.ToString("000") & "', 'B7', 'COSTI', 'COSTI')")))
+                   Dim F = Apri()
+                   Try
+                       F.Button1.PerformClick()
+                       Dim T = TestoPdf()
+                       Assert.Contains("Voce R9X060", T)
+                       Assert.Contains("7.777", T)
                    Finally
                        F.Close()
                    End Try
@@ -150,6 +189,15 @@ Public Class ReportsBCoTests
                        F.Button1.PerformClick()
                        Assert.Equal("A T T E N Z I O N E !!!", Msg)
                        Assert.Equal("", UltimoPDF)
+                       ' Dettaglio primanota PFN too.
+                       Msg = Nothing
+                       Rispondi("MessageBoxForm", Sub(m)
+                                                      Msg = m.Text
+                                                      m.Close()
+                                                  End Sub)
+                       F.TextBox1.Text = "31/03/2019"
+                       F.Button19.PerformClick()
+                       Assert.Equal("A T T E N Z I O N E !!!", Msg)
                    Finally
                        F.Close()
                    End Try
