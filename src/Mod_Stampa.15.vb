@@ -275,10 +275,10 @@ Partial Module Mod_Stampa
                             ' example, 100 then 120 gives 20 and 20.0%.
                             If Totale(40) - Totale(39) >= 0 Then
                                 ScriviStringa(gfx, myPage, Format(Totale(40) - Totale(39), "#,##0"), FontDescrizioneGrassetto, XBrushes.Black, 170 + (Colonne - 1) * 100 + 100, x, 50, "D", False, False, 0, 1, False)
-                                ScriviStringa(gfx, myPage, Format((Totale(40) - Totale(39)) / Totale(39), "#,##0.0%"), FontDescrizioneGrassetto, XBrushes.Black, 170 + (Colonne - 1) * 100 + 150, x, 50, "D", False, False, 0, 1, False)
+                                ScriviStringa(gfx, myPage, Format(If(Totale(39) <> 0, (Totale(40) - Totale(39)) / Totale(39), 0), "#,##0.0%"), FontDescrizioneGrassetto, XBrushes.Black, 170 + (Colonne - 1) * 100 + 150, x, 50, "D", False, False, 0, 1, False)
                             Else
                                 ScriviStringa(gfx, myPage, Format(Totale(40) * -1 + Totale(39), "(#,##0)"), FontDescrizioneGrassetto, XBrushes.Red, 170 + (Colonne - 1) * 100 + 100, x, 50, "D", False, False, 0, 1, False)
-                                ScriviStringa(gfx, myPage, Format((Totale(40) - Totale(39)) / Totale(39), "-#,##0.0%"), FontDescrizioneGrassetto, XBrushes.Black, 170 + (Colonne - 1) * 100 + 150, x, 50, "D", False, False, 0, 1, False)
+                                ScriviStringa(gfx, myPage, Format(If(Totale(39) <> 0, Math.Abs((Totale(40) - Totale(39)) / Totale(39)), 0), "-#,##0.0%"), FontDescrizioneGrassetto, XBrushes.Black, 170 + (Colonne - 1) * 100 + 150, x, 50, "D", False, False, 0, 1, False)
                             End If
 
                             Totale(39) = 0
@@ -435,18 +435,17 @@ Partial Module Mod_Stampa
                                 PercColonna = 0
                             End If
 
-                            If Ricavi(Sequenza) <> 0 Then
-                                PercColonna = TotRicavi(Sequenza) / Ricavi(Sequenza)
-                            Else
-                                PercColonna = 0
-                            End If
-
                             If TotRicavi(Sequenza + 1) - TotRicavi(Sequenza) >= 0 Then
                                 ScriviStringa(gfx, myPage, Format(TotRicavi(Sequenza + 1) - TotRicavi(Sequenza), "#,##0"), FontDescrizione, XBrushes.Black, 170 + (Colonne - 1) * 100 + 100, x - 25, 50, "D", False, False, 0, 1, False)
                                 ScriviStringa(gfx, myPage, Format(PercColonna, "#,##0.0%"), FontDescrizione, XBrushes.Black, 170 + (Colonne - 1) * 100 + 150, x - 25, 45, "D", False, False, 0, 1, False)
                             Else
                                 ScriviStringa(gfx, myPage, Format(TotRicavi(Sequenza + 1) * -1 + TotRicavi(Sequenza), "(#,##0)"), FontDescrizione, XBrushes.Red, 170 + (Colonne - 1) * 100 + 100, x - 25, 50, "D", False, False, 0, 1, False)
-                                ScriviStringa(gfx, myPage, Format(PercColonna, "-#,##0.0%"), FontDescrizione, XBrushes.Black, 170 + (Colonne - 1) * 100 + 150, x - 25, 45, "D", False, False, 0, 1, False)
+                                ScriviStringa(gfx, myPage, Format(Math.Abs(PercColonna), "-#,##0.0%"), FontDescrizione, XBrushes.Black, 170 + (Colonne - 1) * 100 + 150, x - 25, 45, "D", False, False, 0, 1, False)
+                            End If
+                            If Ricavi(Sequenza) <> 0 Then
+                                PercColonna = TotRicavi(Sequenza) / Ricavi(Sequenza)
+                            Else
+                                PercColonna = 0
                             End If
                             ScriviStringa(gfx, myPage, Format(PercColonna, "#,##0%"), FontDescrizione, XBrushes.Black, 170 + (Colonne - 1) * 100, x - 5, 50, "D", False, False, 0, 1, False)
 
@@ -590,10 +589,10 @@ Partial Module Mod_Stampa
                 TotRicavi(2) = TotRicavi(2) + Totale(40)
                 If Totale(40) - Totale(39) >= 0 Then
                     ScriviStringa(gfx, myPage, Format(Totale(40) - Totale(39), "#,##0"), FontDescrizioneGrassetto, XBrushes.Black, 170 + (Colonne - 1) * 100 + 100, x, 50, "D", False, False, 0, 1, False)
-                    ScriviStringa(gfx, myPage, Format((Totale(40) - Totale(39)) / Totale(39), "#,##0.0%"), FontDescrizioneGrassetto, XBrushes.Black, 170 + (Colonne - 1) * 100 + 150, x, 50, "D", False, False, 0, 1, False)
+                    ScriviStringa(gfx, myPage, Format(If(Totale(39) <> 0, (Totale(40) - Totale(39)) / Totale(39), 0), "#,##0.0%"), FontDescrizioneGrassetto, XBrushes.Black, 170 + (Colonne - 1) * 100 + 150, x, 50, "D", False, False, 0, 1, False)
                 Else
                     ScriviStringa(gfx, myPage, Format(Totale(40) * -1 + Totale(39), "(#,##0)"), FontDescrizioneGrassetto, XBrushes.Red, 170 + (Colonne - 1) * 100 + 100, x, 50, "D", False, False, 0, 1, False)
-                    ScriviStringa(gfx, myPage, Format((Totale(40) - Totale(39)) / Totale(39), "-#,##0.0%"), FontDescrizioneGrassetto, XBrushes.Black, 170 + (Colonne - 1) * 100 + 150, x, 50, "D", False, False, 0, 1, False)
+                    ScriviStringa(gfx, myPage, Format(If(Totale(39) <> 0, Math.Abs((Totale(40) - Totale(39)) / Totale(39)), 0), "-#,##0.0%"), FontDescrizioneGrassetto, XBrushes.Black, 170 + (Colonne - 1) * 100 + 150, x, 50, "D", False, False, 0, 1, False)
                 End If
 
                 Totale(39) = 0
@@ -708,18 +707,17 @@ Partial Module Mod_Stampa
                     PercColonna = 0
                 End If
 
-                If Ricavi(Sequenza) <> 0 Then
-                    PercColonna = TotRicavi(Sequenza) / Ricavi(Sequenza)
-                Else
-                    PercColonna = 0
-                End If
-
                 If TotRicavi(Sequenza + 1) - TotRicavi(Sequenza) >= 0 Then
                     ScriviStringa(gfx, myPage, Format(TotRicavi(Sequenza + 1) - TotRicavi(Sequenza), "#,##0"), FontDescrizione, XBrushes.Black, 170 + (Colonne - 1) * 100 + 100, x - 25, 50, "D", False, False, 0, 1, False)
                     ScriviStringa(gfx, myPage, Format(PercColonna, "#,##0.0%"), FontDescrizione, XBrushes.Black, 170 + (Colonne - 1) * 100 + 150, x - 25, 50, "D", False, False, 0, 1, False)
                 Else
                     ScriviStringa(gfx, myPage, Format(TotRicavi(Sequenza + 1) * -1 + TotRicavi(Sequenza), "(#,##0)"), FontDescrizione, XBrushes.Red, 170 + (Colonne - 1) * 100 + 100, x - 25, 50, "D", False, False, 0, 1, False)
-                    ScriviStringa(gfx, myPage, Format(PercColonna, "-#,##0.0%"), FontDescrizione, XBrushes.Black, 170 + (Colonne - 1) * 100 + 150, x - 25, 50, "D", False, False, 0, 1, False)
+                    ScriviStringa(gfx, myPage, Format(Math.Abs(PercColonna), "-#,##0.0%"), FontDescrizione, XBrushes.Black, 170 + (Colonne - 1) * 100 + 150, x - 25, 50, "D", False, False, 0, 1, False)
+                End If
+                If Ricavi(Sequenza) <> 0 Then
+                    PercColonna = TotRicavi(Sequenza) / Ricavi(Sequenza)
+                Else
+                    PercColonna = 0
                 End If
                 ScriviStringa(gfx, myPage, Format(PercColonna, "#,##0%"), FontDescrizione, XBrushes.Black, 170 + (Colonne - 1) * 100, x - 5, 45, "D", False, False, 0, 1, False)
 

@@ -57,6 +57,9 @@ Public Class ReportsDirezionaleTests
                        ' Aggregate of V1 and V2: revenue 5800 / 5300.
                        Assert.Contains("5.800", T)
                        Assert.Contains("5.300", T)
+                       ' Aggregate revenue and net income (3800 / 2800) below budget by 8,6% and 26,3%, one minus sign each.
+                       Assert.Contains(RighePdf(T, "RICAVI"), Function(r) r.EndsWith("5.800 5.300 (500) -8,6%"))
+                       Assert.Contains(RighePdf(T, "NET INCOME"), Function(r) r.EndsWith("2.800 (1.000) -26,3%"))
                    Finally
                        F.Close()
                    End Try
