@@ -413,6 +413,11 @@ Public Class OperativoTests
             Prima = Stampati()
             GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(P.Button12, {EventArgs.Empty})
             Esiti.Add(CStr(NuovoStampato(Prima, "O10J099")))
+            ' PDF: no printer is named "Microsoft Print to PDF", so the print fails once, with a message.
+            Dim Msgs As New List(Of String)
+            Msg(True, Msgs)
+            P.Button11.PerformClick()
+            Esiti.Add(CStr(Msgs.Count))
         Catch ex As Exception
             Errore = ex
         End Try
@@ -437,7 +442,7 @@ Public Class OperativoTests
             If Errore IsNot Nothing Then Throw Errore
             F.RadioButton1.Checked = True
             F.Close()
-            Assert.Equal({"2 Pagina 1 di 2", "1 Pagina 2 di 2", "0 0,5", "2", "2"}, Esiti)
+            Assert.Equal({"2 Pagina 1 di 2", "1 Pagina 2 di 2", "0 0,5", "2", "2", "1"}, Esiti)
         End Sub)
     End Sub
 
