@@ -154,15 +154,20 @@ Partial Public Class PrintForm
                 "LEFT JOIN " & Tabelle & "MA_PurchaseDocShipping AS Sh ON D.PurchaseDocId = Sh.PurchaseDocId " &
                 "LEFT JOIN " & Tabelle & "MA_CustSupp AS S ON O.Supplier = S.CustSupp AND S.CustSuppType = 3211265 " &
                 "LEFT JOIN " & Tabelle & "MA_Jobs AS J ON O.Job = J.Job " &
-                "WHERE O.InternalOrdNo = ? AND D.DocNo <= ? " &
+                "WHERE O.InternalOrdNo = ? " &
                 "GROUP BY O.InternalOrdNo, O.OrderDate, O.Job, J.Description, O.Supplier, S.CompanyName, S.Address, S.ZIPCode, S.City, S.County, T.Ordinato, D.DocNo, D.DocumentDate " &
                 "ORDER BY D.DocNo, D.DocumentDate"
-            RS.Open(ComandoDirezione(Sql, Frm_Certificati.TextBox1.Text, Frm_Certificati.TextBox2.Text))
+            RS.Open(ComandoDirezione(Sql, Frm_Certificati.TextBox1.Text))
         End If
         e.Graphics.DrawImage(PictureBox6.Image, 0, 0, 810, 1150)
         Dim Fondo As Single = ImpostaPagina(e)
         Dim Grassetto As New Font("Arial", 12, FontStyle.Bold, GraphicsUnit.World)
         _Font = New Font("Arial", 11, GraphicsUnit.World)
+        ' The SALs after this one are left out, SAL 10 after SAL 9 too (a text comparison in the
+        ' query would put it before).
+        Do While Not RS.EOF AndAlso ConfrontaSAL(TestoDi(RS("DocNo").Value), Frm_Certificati.TextBox2.Text) > 0
+            RS.MoveNext()
+        Loop
         If RS.EOF Then
             StampaIntestazione(e, 80, 660, Grassetto, _defaultBrush, "C", "Nessun SAL " & Frm_Certificati.TextBox2.Text & " per l'ordine " & Frm_Certificati.TextBox1.Text, 300)
             ChiudiPagina(e)
@@ -203,6 +208,7 @@ Partial Public Class PrintForm
         Dim PercTAG As Double = 0
         ' The certificate is one page: every SAL is added up, those past the room left are not listed.
         Do While Not RS.EOF
+            If ConfrontaSAL(TestoDi(RS("DocNo").Value), Frm_Certificati.TextBox2.Text) > 0 Then RS.MoveNext() : Continue Do
             Dim Eseguito As Double = ImportoDi(RS("Eseguito").Value)
             If Y1 < Fondo - 330 Then
                 Stampa(e, 2, 0, _Font, _defaultBrush, "S", TestoDi(RS("DocNo").Value), Y1)
