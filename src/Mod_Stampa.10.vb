@@ -65,13 +65,14 @@ Partial Module Mod_Stampa
         Dim Conta As Integer
         Conta = 0
         ' SaveToFile throws while an earlier Logo_NNN.jpg is still locked, for example by an image
-        ' loaded in a previous print, so the counter moves on to Logo_001, Logo_002 and so on. The
-        ' loop ends only on a successful save, and Conta then names the file that was written.
+        ' loaded in a previous print, so the counter moves on to Logo_001, Logo_002 and so on. A
+        ' failure with no such file is passed on; Conta names the file that was written.
         Do
             Try
                 fs.SaveToFile("C:\windows\temp\Logo_" & Format(Conta, "000") & ".jpg", ADODB.SaveOptionsEnum.adSaveCreateOverWrite)
                 Exit Do
             Catch ex As Exception
+                If Not System.IO.File.Exists("C:\windows\temp\Logo_" & Format(Conta, "000") & ".jpg") Then Throw
                 Conta = Conta + 1
             End Try
         Loop
@@ -384,8 +385,9 @@ Partial Module Mod_Stampa
         Dim Conta As Integer
 
         Conta = 0
-        ' Tries Temp_000.pdf, Temp_001.pdf and so on. A failure in either Save or Process.Start
-        ' moves to the next name. Process.Start opens the file with the default PDF program.
+        ' Tries Temp_000.pdf, Temp_001.pdf and so on. A failure in either Save or Process.Start on
+        ' a file that exists moves to the next name. Process.Start opens the file with the default
+        ' PDF program.
         Do
             Try
                 NomeFile = "C:\windows\temp\Temp_" & Format(Conta, "000") & ".pdf"
@@ -393,6 +395,7 @@ Partial Module Mod_Stampa
                 Process.Start("xdg-open", """" & NomeFile & """")
                 Exit Do
             Catch ex As Exception
+                If Not System.IO.File.Exists(NomeFile) Then Throw
                 Conta += 1
             End Try
         Loop

@@ -62,11 +62,12 @@ Partial Module Mod_Stampa
         End Try
         ' SaveToFile with option 2 overwrites, but it throws if the file is still held open, for
         ' example by an image loaded on an earlier run; the counter then moves to the next name,
-        ' Lettera_001.jpg and so on.
+        ' Lettera_001.jpg and so on. A failure with no such file is passed on.
         Do
             Try
                 st.SaveToFile("C:\windows\temp\Lettera_" & Format(A, "000") & ".jpg", 2)
             Catch ex As Exception
+                If Not IO.File.Exists("C:\windows\temp\Lettera_" & Format(A, "000") & ".jpg") Then Throw
                 A = A + 1
                 Continue Do
             End Try
@@ -151,6 +152,8 @@ Partial Module Mod_Stampa
                 ' Drawn 51.8 above CoordinataY so the signature sits above the signatory's name.
                 Gfx.DrawImage(PrintForm.PictureBox13.Image, 370, CoordinataY - 51.8, W * 0.74, H * 0.74)
             Catch ex As Exception
+                ' A signature that cannot be read or saved: the letter goes on without it.
+                If Not IO.File.Exists("C:\windows\temp\Firma_" & Format(A, "000") & ".jpg") Then Exit Do
                 A = A + 1
                 Continue Do
             End Try

@@ -294,12 +294,13 @@ Partial Module Mod_Stampa
         End Try
     Riprova:
         Try
-            ' Each failed save or open moves to the next name, e.g. Temp_000.pdf still open in the
-            ' viewer, then Temp_001.pdf; it repeats until both succeed.
+            ' A failed save or open of a name whose file exists moves to the next name, e.g.
+            ' Temp_000.pdf still open in the viewer, then Temp_001.pdf; any other failure is passed on.
             FileNameOut = "C:\windows\temp\" & "Temp_" & Format(tentativo, "000") & ".pdf"
             doc.Save(FileNameOut)
             Process.Start("xdg-open", """" & FileNameOut & """")
         Catch ex As Exception
+            If Not System.IO.File.Exists(FileNameOut) Then Throw
             tentativo += 1
             GoTo Riprova
         End Try

@@ -164,14 +164,15 @@ Partial Module Mod_Stampa
 
         End Try
 
-        ' Tries Temp_000.pdf, Temp_001.pdf and so on, moving to the next number whenever saving or
-        ' opening fails, until one file is both saved and opened.
+        ' Tries Temp_000.pdf, Temp_001.pdf and so on, moving to the next number when saving or
+        ' opening fails on a file that exists, until one file is both saved and opened.
         Do
             Try
                 Dim NomeDoc As String = "C:\windows\temp\Temp_" & Format((I), "000") & ".pdf"
                 doc.Save(NomeDoc)
                 Process.Start("xdg-open", """" & NomeDoc & """")
             Catch ex As Exception
+                If Not System.IO.File.Exists("C:\windows\temp\Temp_" & Format((I), "000") & ".pdf") Then Throw
                 I += 1
                 Continue Do
             End Try

@@ -453,8 +453,8 @@ Partial Module Mod_Stampa
             Kill("c:\windows\temp\Temp*.pdf")
         Catch ex As Exception
         End Try
-        ' If saving or opening fails, the next number is tried: Temp_000.pdf, then Temp_001.pdf,
-        ' and so on. The loop ends only after a file was saved and started.
+        ' If saving or opening fails on a file that exists, the next number is tried: Temp_000.pdf,
+        ' then Temp_001.pdf, and so on. Any other failure is passed on.
         Do
             Try
                 Dim pdfPath As String = "C:\windows\temp\Temp_" & Format(Chiave, "000") & ".pdf"
@@ -462,6 +462,7 @@ Partial Module Mod_Stampa
                 Process.Start("xdg-open", """" & pdfPath & """")
                 Exit Do
             Catch ex As Exception
+                If Not System.IO.File.Exists("C:\windows\temp\Temp_" & Format(Chiave, "000") & ".pdf") Then Throw
                 Chiave += 1
             End Try
 

@@ -11,9 +11,9 @@ Partial Module Mod_Stampa
         Catch ex As Exception
 
         End Try
-        ' The loop ends only after both Save and Process.Start succeed, and any exception moves to
-        ' the next name. If Save works but opening fails, that file stays and the next index is
-        ' tried. Index 7 gives Temp_007.pdf; from 1000 on the name gets four digits.
+        ' The loop ends after both Save and Process.Start succeed. An exception on a name whose file
+        ' exists (still open in a viewer, or saved but not opened) moves to the next name; any other
+        ' is passed on. Index 7 gives Temp_007.pdf; from 1000 on the name gets four digits.
         Do While True
             Try
                 Dim xTemp As String = "C:\windows\temp\Temp_" & Format(xIndice, "000") & ".pdf"
@@ -22,6 +22,7 @@ Partial Module Mod_Stampa
                 UltimoPDF = xTemp
                 Exit Do
             Catch ex As Exception
+                If Not IO.File.Exists("C:\windows\temp\Temp_" & Format(xIndice, "000") & ".pdf") Then Throw
                 xIndice += 1
             End Try
         Loop
@@ -53,6 +54,7 @@ Partial Module Mod_Stampa
                 UltimoPDF = xTemp
                 Exit Do
             Catch ex As Exception
+                If Not IO.File.Exists("C:\windows\temp\Temp_" & Format(xIndice, "000") & ".pdf") Then Throw
                 xIndice += 1
             End Try
         Loop

@@ -592,14 +592,15 @@ Module Stampe_Cantieri
         End Try
 Ripeti:
         ' Tries Temp_000.pdf, Temp_001.pdf and so on. An exception from either Save or
-        ' Process.Start moves on to the next number, so a name still held open by a viewer is
-        ' passed over.
+        ' Process.Start on a file that exists moves on to the next number, so a name still held
+        ' open by a viewer is passed over; any other is passed on.
         Try
             Dim nome As String = "C:\windows\temp\Temp_" & Format(m, "000") & ".pdf"
 
             Document.Save(nome)
             Process.Start("xdg-open", """" & nome & """")
         Catch ex As Exception
+            If Not System.IO.File.Exists("C:\windows\temp\Temp_" & Format(m, "000") & ".pdf") Then Throw
             m += 1
             GoTo Ripeti
         End Try
@@ -1204,6 +1205,7 @@ Ripeti:
             Document.Save(nome)
             Process.Start("xdg-open", """" & nome & """")
         Catch ex As Exception
+            If Not System.IO.File.Exists("C:\windows\temp\Temp_" & Format(m, "000") & ".pdf") Then Throw
             m += 1
             GoTo Ripeti
         End Try
@@ -1304,11 +1306,13 @@ Ripeti:
         LCol(24) = 0
 
 ' 2 is adSaveCreateOverWrite. Image.FromFile keeps its file locked while the image is alive, so a
-' logo file from an earlier run can still be in use. A failed save moves on to the next number.
+' logo file from an earlier run can still be in use. A failed save of an existing file moves on
+' to the next number.
 Ripeti:
         Try
             ADOdbS.SaveToFile("C:\windows\temp\Logo_" & Format(pos, "000") & ".jpg", 2)
         Catch ex As Exception
+            If Not System.IO.File.Exists("C:\windows\temp\Logo_" & Format(pos, "000") & ".jpg") Then Throw
             pos += 1
             GoTo Ripeti
         End Try
@@ -1649,6 +1653,7 @@ Ripeti1:
             Document.Save(nome)
             Process.Start("xdg-open", """" & nome & """")
         Catch ex As Exception
+            If Not System.IO.File.Exists("C:\windows\temp\Temp_" & Format(m, "000") & ".pdf") Then Throw
             m += 1
             GoTo Ripeti1
         End Try
