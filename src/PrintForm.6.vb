@@ -193,10 +193,11 @@ Inizio:
         Else
 
             ' Pages before FromPage are drawn only to move RS past their rows. The surface is then
-            ' wiped and control jumps back to Inizio, which numbers and draws the next page on the
-            ' same Graphics.
+            ' wiped, the margin shift taken back, and control jumps back to Inizio, which numbers and
+            ' draws the next page on the same Graphics.
             If _currentPage < _PDoc.PrinterSettings.FromPage Then
                 e.Graphics.Clear(Color.White)
+                e.Graphics.ResetTransform()
                 GoTo Inizio
             End If
 
