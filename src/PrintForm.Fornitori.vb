@@ -217,7 +217,7 @@ Partial Public Class PrintForm
     End Sub
 
     ''' <summary>
-    ''' TipoStampa 1004/3004 (OPE-01, Frm_Operativo Button6). One line per supplier
+    ''' TipoStampa 1004/3004 (Frm_Operativo Button6). One line per supplier
     ''' (SupplierOrdine, Fornitore) with the sums of the job up to the date limit: ordered, SAL,
     ''' TAG retained on SAL, invoiced from SAL, advances and their closing, TAG and its release,
     ''' net invoiced and VAT; totals at the end. Gruppo set (3004) heads the page with the group
@@ -280,7 +280,7 @@ Partial Public Class PrintForm
     End Sub
 
     ''' <summary>
-    ''' TipoStampa 1005 (OPE-02, Frm_Operativo Button7). The rows of Da_Ordinato_A_Fatturato_SAL
+    ''' TipoStampa 1005 (Frm_Operativo Button7). The rows of Da_Ordinato_A_Fatturato_SAL
     ''' ordered by CostCenter, SuppQuotaId, InternalOrdNo, BillOfLadingNo: per cost centre each
     ''' authorisation (quote) with its amount, under it the orders with the ordered amount and
     ''' under those the SAL with the executed amount; a subtotal per cost centre with what is
@@ -392,7 +392,7 @@ Partial Public Class PrintForm
     End Sub
 
     ''' <summary>
-    ''' TipoStampa 5014 (OPE-04, Frm_Operativo Button24). One line per active-side job row (Job,
+    ''' TipoStampa 5014 (Frm_Operativo Button24). One line per active-side job row (Job,
     ''' Description, GroupCode, Notes) with budget, contract value, SAL issued to the customer,
     ''' the share of the contract already in SAL and what remains to bill; totals at the end.
     ''' </summary>

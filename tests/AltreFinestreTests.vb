@@ -1,7 +1,7 @@
 Imports System.Reflection
 
 ''' <summary>
-''' The other windows of the first commit (issue "The other windows"): Frm_ListaVoci, Frm_Grafici,
+''' The other windows of the first commit: Frm_ListaVoci, Frm_Grafici,
 ''' Frm_GHInput, Frm_MenuCondomini with the windows it opens, Form1.
 ''' </summary>
 Public Class AltreFinestreTests
@@ -46,7 +46,7 @@ Public Class AltreFinestreTests
         Return Application.OpenForms.OfType(Of T)().First()
     End Function
 
-    ' ---------------------------------------------------------------- Frm_ListaVoci (LV-01…08)
+    ' ---------------------------------------------------------------- Frm_ListaVoci
 
     <Fact>
     Public Sub ListaVociFindsTheAccountItsJobsAndItems()
@@ -140,7 +140,7 @@ Public Class AltreFinestreTests
                End Sub)
     End Sub
 
-    ' ---------------------------------------------------------------- Frm_GHInput (GH-01…08)
+    ' ---------------------------------------------------------------- Frm_GHInput
 
     <Fact>
     Public Sub GHInputShowsEditsAndRegistersTheBudget()
@@ -197,7 +197,7 @@ Public Class AltreFinestreTests
                End Sub)
     End Sub
 
-    ' ---------------------------------------------------------------- Frm_MenuCondomini (MC-01…06, IMP-01…03)
+    ' ---------------------------------------------------------------- Frm_MenuCondomini
 
     Private Shared Function MenuCondomini() As Frm_MenuCondomini
         Finestre.Frm_Menu.Show()
@@ -299,7 +299,7 @@ Public Class AltreFinestreTests
                End Sub)
     End Sub
 
-    ''' <summary>IMP-02: the rows past the 301st of the sheet are imported too, a numeric job code among them.</summary>
+    ''' <summary>The rows past the 301st of the sheet are imported too, a numeric job code among them.</summary>
     <Fact>
     Public Sub ImportaExcelReadsEveryRowOfTheSheet()
         Esegui(Sub()

@@ -1,6 +1,6 @@
 Imports ClosedXML.Excel
 
-''' <summary>The Excel imports of Frm_BCo (BCO-12, 21, 22, 23, 26): a sheet written here, the file chosen in the program's dialog.</summary>
+''' <summary>The Excel imports of Frm_BCo: a sheet written here, the file chosen in the program's dialog.</summary>
 Public Class BcoImportTests
 
     Private Const Anno As Integer = 2031
@@ -53,7 +53,7 @@ Public Class BcoImportTests
                          End Sub)
     End Sub
 
-    ''' <summary>BCO-12: rows with empty column B make months of a voce closed by its month-12 row; every row adds to the budget total.</summary>
+    ''' <summary>Rows with empty column B make months of a voce closed by its month-12 row; every row adds to the budget total.</summary>
     <Fact>
     Public Sub ImportaBudgetWritesVociMonthsAndTotals()
         Esegui(Sub()
@@ -79,7 +79,7 @@ Public Class BcoImportTests
                End Sub)
     End Sub
 
-    ''' <summary>BCO-12 on empty budget tables (a first import): the voce and its month are numbered from 1.</summary>
+    ''' <summary>The budget import on empty budget tables (a first import): the voce and its month are numbered from 1.</summary>
     <Fact>
     Public Sub ImportaBudgetStartsOnEmptyTables()
         Esegui(Sub()
@@ -100,7 +100,7 @@ Public Class BcoImportTests
                End Sub)
     End Sub
 
-    ''' <summary>BCO-21: the company's movements of the year go (AC04 accounts stay); each row's sign from column 57.</summary>
+    ''' <summary>The company's movements of the year go (AC04 accounts stay); each row's sign from column 57.</summary>
     <Fact>
     Public Sub ImpropriReplacesTheYearsMovements()
         Esegui(Sub()
@@ -125,7 +125,7 @@ Public Class BcoImportTests
                End Sub)
     End Sub
 
-    ''' <summary>BCO-22: the company's bank movements of the year are replaced; the sign turned, RIP.SALDO rows get type A.</summary>
+    ''' <summary>The company's bank movements of the year are replaced; the sign turned, RIP.SALDO rows get type A.</summary>
     <Fact>
     Public Sub BancaCashFlowReplacesTheYearsMovements()
         Esegui(Sub()
@@ -149,7 +149,7 @@ Public Class BcoImportTests
                End Sub)
     End Sub
 
-    ''' <summary>BCO-22: a row that cannot be read undoes the whole import; the year's movements stay.</summary>
+    ''' <summary>A row that cannot be read undoes the whole import; the year's movements stay.</summary>
     <Fact>
     Public Sub BancaCashFlowBadRowKeepsTheMovements()
         Esegui(Sub()
@@ -172,7 +172,7 @@ Public Class BcoImportTests
                End Sub)
     End Sub
 
-    ''' <summary>BCO-23: rows with an account are added (Id = sheet row, date carried down, side from column 13); rows without are skipped.</summary>
+    ''' <summary>Rows with an account are added (Id = sheet row, date carried down, side from column 13); rows without are skipped.</summary>
     <Fact>
     Public Sub BianchiAddsTheRowsWithAnAccount()
         Esegui(Sub()
@@ -218,7 +218,7 @@ Public Class BcoImportTests
                End Sub)
     End Sub
 
-    ''' <summary>BCO-26: the P&amp;L scheme is replaced; accounts and ranges of column E times the codes of column P; Formula rows skipped.</summary>
+    ''' <summary>The P&amp;L scheme is replaced; accounts and ranges of column E times the codes of column P; Formula rows skipped.</summary>
     <Fact>
     Public Sub RighePLReplaceTheScheme()
         Esegui(Sub()
@@ -242,7 +242,7 @@ Public Class BcoImportTests
                End Sub)
     End Sub
 
-    ''' <summary>BCO-26: a code of column P without ".." that is not 4 characters (a number that lost its leading zero) is stored with both ends equal.</summary>
+    ''' <summary>A code of column P without ".." that is not 4 characters (a number that lost its leading zero) is stored with both ends equal.</summary>
     <Fact>
     Public Sub RighePLTakeAShortCode()
         Esegui(Sub()

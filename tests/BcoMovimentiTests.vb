@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports ClosedXML.Excel
 
 ''' <summary>
-''' Frm_BCo's jobs on movements, lists and keys, and Frm_BCoStorico's remaining events (issue 17):
+''' Frm_BCo's jobs on movements, lists and keys, and Frm_BCoStorico's remaining events:
 ''' deferral and competence of a movement, links by ID, months aligned to the actuals, financial
 ''' months, filters, the Check(s) and BC lists, BC budget rows, the home-banking import, notes
 ''' under the mouse and the keys of lists and fields.

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Frm_BCo's jobs on entries and deferrals (issue "The budget-control windows"): budget deletion,
+''' Frm_BCo's jobs on entries and deferrals: budget deletion,
 ''' the deferrals (risconti) made, undone and deleted, the automatic links, and the lists of a BC
 ''' company (AB/SL), which read BC_MovimentiIndustriale/BC_MovimentiCoGe instead of the ERP.
 ''' </summary>
@@ -62,7 +62,7 @@ Public Class BcoScrittureTests
         Return F
     End Function
 
-    ''' <summary>BCO-14: the company (typed in lower case) and year go, with their months; the next year stays.</summary>
+    ''' <summary>The company (typed in lower case) and year go, with their months; the next year stays.</summary>
     <Fact>
     Public Sub CancellazioneBudgetDeletesTheCompanyYear()
         Esegui(Sub()
@@ -98,14 +98,14 @@ Public Class BcoScrittureTests
         Return T
     End Function
 
-    ''' <summary>The deferral movements of K1 (RefNo, amount, month of competence, entries), as BCO-31 writes them.</summary>
+    ''' <summary>The deferral movements of K1 (RefNo, amount, month of competence, entries), as the automatic deferrals write them.</summary>
     Private Shared Function Risconti() As String
         Return Righe("Select C.RefNo, Cast(Sum(D.Amount) as Decimal(15,2)), Month(Min(D.AccrualDate)), Count(Distinct J.JournalEntryId) from DorbeVan_Net.MA_CostAccEntries as C " &
                      "inner join DorbeVan_Net.MA_CostAccEntriesDetail as D on C.EntryId = D.EntryId left join DorbeVan_Net.MA_JournalEntries as J on C.JournalEntryId = J.JournalEntryId " &
                      "where D.Notes = 'K1-" & Anno & "' Group By C.RefNo Order By C.RefNo")
     End Function
 
-    ''' <summary>BCO-44: a cost line of the company's year whose use begins the year before is listed (every company is checked in its own AnnoBco year).</summary>
+    ''' <summary>A cost line of the company's year whose use begins the year before is listed (every company is checked in its own AnnoBco year).</summary>
     <Fact>
     Public Sub ControlloDateCompetenzaListsTheLinesUsedBeforeTheYear()
         Esegui(Sub()
@@ -129,9 +129,9 @@ Public Class BcoScrittureTests
     End Sub
 
     ''' <summary>
-    ''' BCO-31 makes the deferral of the GL line (storno in March, 310/300/310 over March-May) and
-    ''' marks it; Button21 "Cancella risconti" (BCO-50) undoes it and drops the links of the entry
-    ''' and of its deferral; made again, "Cancellazione risconti errati" (BCO-42) deletes it by number.
+    ''' The automatic deferrals make the deferral of the GL line (storno in March, 310/300/310 over March-May) and
+    ''' marks it; Button21 "Cancella risconti" undoes it and drops the links of the entry
+    ''' and of its deferral; made again, "Cancellazione risconti errati" deletes it by number.
     ''' </summary>
     <Fact>
     Public Sub RiscontiMadeUndoneAndDeleted()
@@ -208,7 +208,7 @@ Public Class BcoScrittureTests
                End Sub)
     End Sub
 
-    ''' <summary>BCO-50 on line 1 leaves the link of a deferral of line 10 (RefNo "866E21-10-1").</summary>
+    ''' <summary>Cancella risconti on line 1 leaves the link of a deferral of line 10 (RefNo "866E21-10-1").</summary>
     <Fact>
     Public Sub CancellaRiscontiLeavesTheDeferralsOfOtherLines()
         Esegui(Sub()
@@ -228,7 +228,7 @@ Public Class BcoScrittureTests
                End Sub)
     End Sub
 
-    ''' <summary>BCO-36 deletes K1's link to a line gone from the ERP, and keeps K2's link to its BC movement.</summary>
+    ''' <summary>Controllo errori associazione deletes K1's link to a line gone from the ERP, and keeps K2's link to its BC movement.</summary>
     <Fact>
     Public Sub ControlloErroriAssociazioneDeletesOnlyTheOrphanLinks()
         Esegui(Sub()
@@ -250,7 +250,7 @@ Public Class BcoScrittureTests
     End Sub
 
     ''' <summary>
-    ''' BCO-39: the unlinked lines of every company are linked to the voci that fit (ERP K1 through
+    ''' The unlinked lines of every company are linked to the voci that fit (ERP K1 through
     ''' BCO_MovBudgetRDVociUniche, BC K2 through BCO_MovBudgetRDVociSingole on the job ABIDO002),
     ''' and a voce with no months gets its 12.
     ''' </summary>
@@ -278,8 +278,8 @@ Public Class BcoScrittureTests
 
     ''' <summary>
     ''' A BC company's lists (AB/SL branch): the account described from BCO_ZRiclassifica_PDC_DB, its
-    ''' industrial movement with the CoGe description to link, the list of unlinked movements
-    ''' (BCO-32), then the link and the month's actual cost.
+    ''' industrial movement with the CoGe description to link, the list of unlinked movements,
+    ''' then the link and the month's actual cost.
     ''' </summary>
     <Fact>
     Public Sub BcCompanyListsReadTheBcMovements()

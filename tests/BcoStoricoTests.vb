@@ -1,6 +1,6 @@
 Imports System.Reflection
 
-''' <summary>The archived budget window Frm_BCoStorico (issue "The budget-control windows").</summary>
+''' <summary>The archived budget window Frm_BCoStorico.</summary>
 Public Class BcoStoricoTests
 
     Private Const Dinamico As String = "17/09/2033"

@@ -1,4 +1,4 @@
-''' <summary>The budget-control window Frm_BCo and Frm_AssociaScritture (issue "The budget-control windows").</summary>
+''' <summary>The budget-control window Frm_BCo and Frm_AssociaScritture.</summary>
 Public Class BcoTests
 
     Private Const Anno As Integer = 2031
@@ -220,7 +220,7 @@ Public Class BcoTests
                End Sub)
     End Sub
 
-    ''' <summary>The list jobs of the menus (BCO-15…17, 19, 28, 32, 34, 36…38, 40, 41, 43, 48, 49): each shows its list.</summary>
+    ''' <summary>The list jobs of the menus: each shows its list.</summary>
     <Fact>
     Public Sub ListJobsShowTheirLists()
         Esegui(Sub()
@@ -260,7 +260,7 @@ Public Class BcoTests
                End Sub)
     End Sub
 
-    ''' <summary>The windows the menus open (BCO-13, 18, 30, 33, 35, 45…47, 87, 90, 91), and Fine.</summary>
+    ''' <summary>The windows the menus open, and Fine.</summary>
     <Fact>
     Public Sub MenusOpenTheirWindows()
         Esegui(Sub()
@@ -313,7 +313,7 @@ Public Class BcoTests
                End Sub)
     End Sub
 
-    ''' <summary>Frm_AssociaScritture (ASS-01, 04, 05): the company's unlinked lines, "Avanti" to the voci, "Associa".</summary>
+    ''' <summary>Frm_AssociaScritture: the company's unlinked lines, "Avanti" to the voci, "Associa".</summary>
     <Fact>
     Public Sub AssociaScritturePairsLinesWithAVoce()
         Esegui(Sub()

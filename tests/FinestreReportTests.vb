@@ -1,6 +1,5 @@
 ''' <summary>
-''' The windows written from their callers and the Mod_Stampa reports started from them (issue
-''' "The reports window Frm_ReportsBCo and the PDF reports of Mod_Stampa" §4, "The other windows").
+''' The windows written from their callers and the Mod_Stampa reports started from them.
 ''' Companies W1/W2 on the ERP database DorbeVan_Net, suppliers and accounts W9….
 ''' </summary>
 Public Class FinestreReportTests

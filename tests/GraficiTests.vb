@@ -1,6 +1,6 @@
 Imports System.Windows.Forms.DataVisualization.Charting
 
-''' <summary>The managers' charts Frm_Grafici (GR-01 … GR-04), opened by Frm_ReportsBCo's Button39 and FrmMDI's "Test grafico".</summary>
+''' <summary>The managers' charts Frm_Grafici, opened by Frm_ReportsBCo's Button39 and FrmMDI's "Test grafico".</summary>
 Public Class GraficiTests
 
     ''' <summary>
@@ -40,7 +40,7 @@ Public Class GraficiTests
         Return String.Join(" ", c.Series("Serie1").Points.Select(Function(p) p.AxisLabel & "=" & p.YValues(0) & ":" & p.Color.Name))
     End Function
 
-    ''' <summary>The charts of the window when Rispondi finds it (after the action prima), then "Fine" (GR-04) or the action chiudi.</summary>
+    ''' <summary>The charts of the window when Rispondi finds it (after the action prima), then "Fine" or the action chiudi.</summary>
     Private Shared Function Grafici(Optional ByVal prima As Action(Of Frm_Grafici) = Nothing, Optional ByVal chiudi As Action(Of Frm_Grafici) = Nothing) As List(Of Chart)
         Dim Letti As New List(Of Chart)
         Rispondi("Frm_Grafici", Sub(f)
@@ -52,7 +52,7 @@ Public Class GraficiTests
         Return Letti
     End Function
 
-    ' GR-01, opened by Frm_ReportsBCo's "Test Riepilogo commesse (grafico)".
+    ' Opened by Frm_ReportsBCo's "Test Riepilogo commesse (grafico)".
     <Fact>
     Public Sub OpeningDrawsOneChartPerManager()
         Esegui(Sub()
@@ -70,7 +70,7 @@ Public Class GraficiTests
                End Sub)
     End Sub
 
-    ' GR-01: a manager listed for the year (the list is not filtered by company) whose jobs have no rows in
+    ' A manager listed for the year (the list is not filtered by company) whose jobs have no rows in
     ' the chosen company: the window says so and draws the others (it stopped on Double.Parse of no margin).
     <Fact>
     Public Sub ManagerWithoutRowsForTheCompanyIsReportedAndSkipped()
@@ -92,7 +92,7 @@ Public Class GraficiTests
                End Sub)
     End Sub
 
-    ' GR-04, opened by FrmMDI's Cantieri › Test grafico: "Fine" closes and disposes the window, and the next
+    ' Opened by FrmMDI's Cantieri › Test grafico: "Fine" closes and disposes the window, and the next
     ' opening (closed by its title bar) reads the rows afresh.
     <Fact>
     Public Sub FineClosesAndTheMenuOpensItAfresh()
@@ -113,7 +113,7 @@ Public Class GraficiTests
                End Sub)
     End Sub
 
-    ' GR-02: "Crea grafici" (hidden in the designer) adds the three sample charts after the managers'.
+    ' "Crea grafici" (hidden in the designer) adds the three sample charts after the managers'.
     <Fact>
     Public Sub CreaGraficiAddsThreeSampleCharts()
         Esegui(Sub()
@@ -133,7 +133,7 @@ Public Class GraficiTests
                End Sub)
     End Sub
 
-    ' GR-03: "Anteprima stampa" asks for the printer, then previews all the charts on one landscape page, two columns.
+    ' "Anteprima stampa" asks for the printer, then previews all the charts on one landscape page, two columns.
     <Fact>
     Public Sub AnteprimaStampaShowsAllChartsOnOneLandscapePage()
         Esegui(Sub()

@@ -1,4 +1,4 @@
-''' <summary>FrmMDI's Cantieri › Reports and Test, Import/Export › "Importa tabella commesse" and "Gestione pagamenti extra" (issue 18).</summary>
+''' <summary>FrmMDI's Cantieri › Reports and Test, Import/Export › "Importa tabella commesse" and "Gestione pagamenti extra".</summary>
 Public Class MdiMenuTests
 
     <Fact>

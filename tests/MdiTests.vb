@@ -1,6 +1,6 @@
 Imports System.Reflection
 
-''' <summary>The main window's jobs: FrmMDI's menu items and toolbar (issue "The main window's jobs").</summary>
+''' <summary>The main window's jobs: FrmMDI's menu items and toolbar.</summary>
 Public Class MdiTests
 
     ''' <summary>Starts My.Forms' FrmMDI (as the program does), logged in as a TipoUtente 0 user.</summary>
@@ -59,7 +59,7 @@ Public Class MdiTests
         Rs.Close()
     End Function
 
-    ' MDI-19: the picked schedule gets the JournalEntryId typed in, in the ERP database; the list comes back without it.
+    ' The picked schedule gets the JournalEntryId typed in, in the ERP database; the list comes back without it.
     <Fact>
     Public Sub PaymentsWithoutJournalEntryGetTheIdTypedIn()
         Esegui(Sub()
@@ -89,7 +89,7 @@ Public Class MdiTests
         End Sub)
     End Sub
 
-    ' MDI-19, a harmless mistake: the answer 0 writes nothing and the list comes back with the row.
+    ' A harmless mistake: the answer 0 writes nothing and the list comes back with the row.
     <Fact>
     Public Sub AnswerZeroToTheJournalEntryWritesNothing()
         Esegui(Sub()
@@ -109,7 +109,7 @@ Public Class MdiTests
         End Sub)
     End Sub
 
-    ' MDI-02: two dates through ChiediData; the picked invoice gets RIF_PAGAMENTO, a refused confirmation writes nothing.
+    ' Two dates through ChiediData; the picked invoice gets RIF_PAGAMENTO, a refused confirmation writes nothing.
     <Fact>
     Public Sub InvoicesWithoutPaymentReferenceGetThePaymentDocument()
         Esegui(Sub()
@@ -140,7 +140,7 @@ Public Class MdiTests
         End Sub)
     End Sub
 
-    ' MDI-02: an empty document number (Cancel) shows the list again and writes nothing.
+    ' An empty document number (Cancel) shows the list again and writes nothing.
     <Fact>
     Public Sub InvoicesWithoutPaymentReferenceTakeAnEmptyDocumentNumber()
         Esegui(Sub()
@@ -170,7 +170,7 @@ Public Class MdiTests
         Return Letto
     End Function
 
-    ' MDI-13, MDI-14, MDI-16, MDI-17, MDI-18: the lists of XX_Partite.
+    ' The lists of XX_Partite.
     <Fact>
     Public Sub ListsOfTheOpenItems()
         Esegui(Sub()
@@ -203,7 +203,7 @@ Public Class MdiTests
         End Sub)
     End Sub
 
-    ' MDI-11, MDI-12, MDI-15, MDI-20, MDI-21, MDI-22 (also an empty result), MDI-23.
+    ' The lists of the menus (also an empty result).
     <Fact>
     Public Sub ListsOfAccountsEntriesAndBco()
         Esegui(Sub()
@@ -246,7 +246,7 @@ Public Class MdiTests
         End Sub)
     End Sub
 
-    ' MDI-26 and MDI-27: customers/suppliers of every company's ERP database; the prefix exclusions hold also without an options row.
+    ' Customers/suppliers of every company's ERP database; the prefix exclusions hold also without an options row.
     <Fact>
     Public Sub ErpCustomersWithoutCategoryOrJob()
         Esegui(Sub()
@@ -289,7 +289,7 @@ Public Class MdiTests
         Return DirectCast(f.DataGridView1.DataSource, DataTable)
     End Function
 
-    ' MDI-31 … MDI-34: the Atti tables in the grid; rows added, changed and deleted on AT_Soggetti.
+    ' The Atti tables in the grid; rows added, changed and deleted on AT_Soggetti.
     <Fact>
     Public Sub AttiTablesAreEditedInTheGrid()
         Esegui(Sub()
@@ -319,7 +319,7 @@ Public Class MdiTests
         End Sub)
     End Sub
 
-    ' MDI-04, MDI-05, MDI-10, MDI-24, MDI-25: each window opens once as a child; a second click says it is open.
+    ' Each window opens once as a child; a second click says it is open.
     <Fact>
     Public Sub SingleInstanceWindowsOpenOnce()
         Esegui(Sub()
@@ -349,7 +349,7 @@ Public Class MdiTests
         End Sub)
     End Sub
 
-    ' MDI-03, MDI-06, MDI-07, MDI-28, MDI-35, MDI-36 and Interrogazioni › BCo storico: each opens its window.
+    ' The windows of the menus and Interrogazioni › BCo storico: each opens its window.
     <Fact>
     Public Sub MenuItemsOpenTheirWindows()
         Esegui(Sub()
@@ -406,7 +406,7 @@ Public Class MdiTests
         End Sub)
     End Sub
 
-    ' MDI-01 and MDI-30 run the stored procedure through SqlClient (SQL Server's protocol): here they fail to connect.
+    ' Approvazione ordini and Approva ordini run the stored procedure through SqlClient (SQL Server's protocol): here they fail to connect.
     <Fact>
     Public Sub OrderApprovalNeedsSqlServer()
         Esegui(Sub()

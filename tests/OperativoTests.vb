@@ -2,7 +2,7 @@ Imports System.Drawing.Printing
 Imports System.Reflection
 
 ''' <summary>
-''' Building sites (issue "Building sites"): Frm_Operativo, Frm_CommesseIntercompany, Stampe_Cantieri,
+''' Building sites: Frm_Operativo, Frm_CommesseIntercompany, Stampe_Cantieri,
 ''' Frm_ControlloScadenze_US and PrintForm, through the buttons on rows written here (companies O1/O2,
 ''' jobs O10…).
 ''' </summary>
@@ -108,7 +108,7 @@ Public Class OperativoTests
     End Sub
 
     <Fact>
-    Public Sub Ope01_PerSupplierPreviewForTheJobThenItsGroup()
+    Public Sub PerSupplierPreviewForTheJobThenItsGroup()
         Esegui(Sub()
             Dati()
             Dim F = Operativo("O10A")
@@ -136,7 +136,7 @@ Public Class OperativoTests
     End Sub
 
     <Fact>
-    Public Sub Ope02_AuthorisedOrderedOfTheChosenCostCentre()
+    Public Sub AuthorisedOrderedOfTheChosenCostCentre()
         Esegui(Sub()
             Dati()
             Dim F = Operativo("O10A")
@@ -152,7 +152,7 @@ Public Class OperativoTests
     End Sub
 
     <Fact>
-    Public Sub Ope03_ProgressOfTheYearAsPdf()
+    Public Sub ProgressOfTheYearAsPdf()
         Esegui(Sub()
             Dati()
             Dim F = Operativo("O10A")
@@ -169,7 +169,7 @@ Public Class OperativoTests
     End Sub
 
     <Fact>
-    Public Sub Ope04_ActiveSideOfTheSecondCompany()
+    Public Sub ActiveSideOfTheSecondCompany()
         Esegui(Sub()
             Dati()
             Sql("Delete from DorbeVan_Net.MA_Jobs where Job like 'O10%'",
@@ -197,7 +197,7 @@ Public Class OperativoTests
     End Sub
 
     <Fact>
-    Public Sub Ope05_DocumentWithoutScheduleGetsTheIdOnlyAfterYes()
+    Public Sub DocumentWithoutScheduleGetsTheIdOnlyAfterYes()
         Esegui(Sub()
             Dati()
             Sql("Insert into Briririo_Net.MA_PurchaseDoc (PurchaseDocId, DocumentType, DocNo, DocumentDate, Supplier, CostCenter, JournalEntryId, PymtSchedId, Invoiced) Values (910010, 9830401, 'FT-O10', '2024-04-01', 'O10F1', '0O11', 1, 0, 0)",
@@ -218,7 +218,7 @@ Public Class OperativoTests
     End Sub
 
     <Fact>
-    Public Sub Ope06And07_PartiteWindowAndOpenSals()
+    Public Sub PartiteWindowAndOpenSals()
         Esegui(Sub()
             Dati()
             Sql("Delete from DW_Documenti where IdDoc = 910001",
@@ -259,7 +259,7 @@ Public Class OperativoTests
     End Sub
 
     <Fact>
-    Public Sub Ico01And04_DirectionAndClientReportsAsPdf()
+    Public Sub DirectionAndClientReportsAsPdf()
         Esegui(Sub()
             Gruppo2()
             Dim F = Finestre.Frm_CommesseIntercompany
@@ -279,7 +279,7 @@ Public Class OperativoTests
     End Sub
 
     <Fact>
-    Public Sub Ico02_ExpenseNotesOfEveryCompanyAndNoJobChosen()
+    Public Sub ExpenseNotesOfEveryCompanyAndNoJobChosen()
         Esegui(Sub()
             Gruppo2()
             Dim F = Finestre.Frm_CommesseIntercompany
@@ -329,7 +329,7 @@ Public Class OperativoTests
     End Sub
 
     <Fact>
-    Public Sub Sca01_OneMailPerOfficeFromTheMenu()
+    Public Sub OneMailPerOfficeFromTheMenu()
         Esegui(Sub()
             Dim Posta As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
             Posta.Start()

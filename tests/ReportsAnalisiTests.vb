@@ -1,7 +1,7 @@
 Imports ClosedXML.Excel
 
 ''' <summary>
-''' Frm_ReportsBCo's analyses (issue 18): archive by job, consolidated detail in Excel, account
+''' Frm_ReportsBCo's analyses: archive by job, consolidated detail in Excel, account
 ''' balances, movements and interest of the intragroup statement, customers' statements, the rate.
 ''' </summary>
 Public Class ReportsAnalisiTests

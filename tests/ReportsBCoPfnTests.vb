@@ -1,4 +1,4 @@
-''' <summary>Frm_ReportsBCo: financial receivables of the net financial position (REP-07) and the intragroup statement (REP-08).</summary>
+''' <summary>Frm_ReportsBCo: financial receivables of the net financial position and the intragroup statement.</summary>
 Public Class ReportsBCoPfnTests
 
     ''' <summary>

@@ -1,4 +1,4 @@
-''' <summary>The reports window Frm_ReportsBCo and the PDF reports its buttons run (REP-01 … REP-28).</summary>
+''' <summary>The reports window Frm_ReportsBCo and the PDF reports its buttons run.</summary>
 Public Class ReportsBCoTests
 
     ''' <summary>Companies R1/R2 on the ERP database DorbeVan_Net, their archives (budget 01/01/2019, forecast 30/06/2019) and the rate.</summary>

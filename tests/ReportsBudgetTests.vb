@@ -1,5 +1,5 @@
 ''' <summary>
-''' Frm_ReportsBCo's budget and situation comparisons (REP-11 … 15): the query each button builds
+''' Frm_ReportsBCo's budget and situation comparisons: the query each button builds
 ''' in QryElenco and StampaBudget(Tipo) that prints it.
 ''' </summary>
 Public Class ReportsBudgetTests

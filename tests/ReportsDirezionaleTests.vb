@@ -1,4 +1,4 @@
-''' <summary>The management comparisons of Frm_ReportsBCo (REP-16, REP-18, REP-23): the queries their buttons build and the PDFs.</summary>
+''' <summary>The management comparisons of Frm_ReportsBCo: the queries their buttons build and the PDFs.</summary>
 Public Class ReportsDirezionaleTests
 
     ''' <summary>

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Frm_ReportsBCo's monthly, quarterly and CEE reports (REP-19 … 22): the query each button builds
+''' Frm_ReportsBCo's monthly, quarterly and CEE reports: the query each button builds
 ''' in QryElenco and the Mod_Stampa procedure that prints it.
 ''' </summary>
 Public Class ReportsMensileTests

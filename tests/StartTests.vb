@@ -1,4 +1,4 @@
-''' <summary>The start: FrmMDI's Load, the login and the user's menu (issue "The start").</summary>
+''' <summary>The start: FrmMDI's Load, the login and the user's menu.</summary>
 Public Class StartTests
 
     Private Shared Sub Utenti()
