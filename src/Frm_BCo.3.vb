@@ -169,7 +169,7 @@ Partial Public Class Frm_BCo
 
     Private Sub Button9_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button9.Click
         Dim A As Integer
-        Dim Cosituto As Double
+        Dim TotaleVoci As Double
 
         If ListView3.SelectedItems.Count = 0 Then
             MsgBox("Selezionare la riga da modificare", MsgBoxStyle.Information, "A T T E N Z I O N E !!!")
@@ -192,7 +192,7 @@ Partial Public Class Frm_BCo
         ' SelezionaConto reloads ListView2 first, so the total below adds up the amounts that were
         ' just saved.
         SelezionaConto()
-        Cosituto = 0
+        TotaleVoci = 0
         For A = 0 To ListView2.Items.Count - 1
 
             ' A blank cell cannot be added as a number, so it counts as 0.
@@ -200,11 +200,11 @@ Partial Public Class Frm_BCo
                 ListView2.Items(A).SubItems(7).Text = 0
             End If
 
-            Cosituto = Cosituto + ListView2.Items(A).SubItems(7).Text
+            TotaleVoci = TotaleVoci + ListView2.Items(A).SubItems(7).Text
         Next
 
         ' The sum of column 7 over all lines becomes the selected account's total in column 4.
-        ListView1.SelectedItems(0).SubItems(4).Text = Format(Cosituto, "#,##0.00")
+        ListView1.SelectedItems(0).SubItems(4).Text = Format(TotaleVoci, "#,##0.00")
 
         SelezionaVoce()
 

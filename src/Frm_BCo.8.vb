@@ -34,7 +34,7 @@ Partial Public Class Frm_BCo
         Dim RigaDati As String
         Dim j As Integer
         Dim w As Integer
-        Dim UbM As Integer
+        Dim UltimoIndice As Integer
 
         Dim codpuntoope As String
         Dim codcomm As String
@@ -124,8 +124,8 @@ Partial Public Class Frm_BCo
                         ' Each "|"-separated item is either one account or a range written as
                         ' from..to.
                         Dim mat_Array_Conti() As String = Split(Array_Conti, "|")
-                        UbM = UBound(mat_Array_Conti)
-                        For i As Integer = 0 To UbM
+                        UltimoIndice = UBound(mat_Array_Conti)
+                        For i As Integer = 0 To UltimoIndice
                             If mat_Array_Conti(i).IndexOf("..") <> -1 Then
                                 Dim mat_Conti() As String = Split(mat_Array_Conti(i), "..")
 
@@ -144,16 +144,16 @@ Partial Public Class Frm_BCo
                         Next
                     Else
                         Dim mat_ParModBco() As String = Split(RModPar_Bco, "|")
-                        UbM = UBound(mat_ParModBco)
-                        ' UbM = 0 means column P holds a single item.
-                        If UbM = 0 Then
+                        UltimoIndice = UBound(mat_ParModBco)
+                        ' UltimoIndice = 0 means column P holds a single item.
+                        If UltimoIndice = 0 Then
                             ' A 4-character code is stored as a range with both ends equal. Any
                             ' other value is split on "..", and a value without ".." is also
                             ' stored with both ends equal.
                             If RModPar_Bco.Length = 4 Then
                                 Dim mat_Array_Conti() As String = Split(Array_Conti, "|")
-                                UbM = UBound(mat_Array_Conti)
-                                For i As Integer = 0 To UbM
+                                UltimoIndice = UBound(mat_Array_Conti)
+                                For i As Integer = 0 To UltimoIndice
                                     If mat_Array_Conti(i).IndexOf("..") <> -1 Then
                                         Dim mat_Conti() As String = Split(mat_Array_Conti(i), "..")
 
@@ -168,10 +168,10 @@ Partial Public Class Frm_BCo
                                 Next
                             Else
                                 Dim mat_Array_Conti() As String = Split(Array_Conti, "|")
-                                UbM = UBound(mat_Array_Conti)
+                                UltimoIndice = UBound(mat_Array_Conti)
                                 Dim Mat_ContiBco() As String = Split(mat_ParModBco(0), "..")
                                 If UBound(Mat_ContiBco) = 0 Then Mat_ContiBco = {Mat_ContiBco(0), Mat_ContiBco(0)}
-                                For i As Integer = 0 To UbM
+                                For i As Integer = 0 To UltimoIndice
                                     If mat_Array_Conti(i).IndexOf("..") <> -1 Then
                                         Dim mat_Conti() As String = Split(mat_Array_Conti(i), "..")
 
@@ -186,15 +186,15 @@ Partial Public Class Frm_BCo
                                 Next
                             End If
                         Else
-                            ' The For bound is read once on entry, so reassigning UbM to the
+                            ' The For bound is read once on entry, so reassigning UltimoIndice to the
                             ' account count inside the loop does not change how many codes are
                             ' walked. Each code gets its own copy of every account row: two codes
                             ' and three accounts give six rows.
-                            For j = 0 To UbM
+                            For j = 0 To UltimoIndice
                                 If mat_ParModBco(j).Length = 4 Then
                                     Dim mat_Array_Conti() As String = Split(Array_Conti, "|")
-                                    UbM = UBound(mat_Array_Conti)
-                                    For i As Integer = 0 To UbM
+                                    UltimoIndice = UBound(mat_Array_Conti)
+                                    For i As Integer = 0 To UltimoIndice
                                         If mat_Array_Conti(i).IndexOf("..") <> -1 Then
                                             Dim mat_Conti() As String = Split(mat_Array_Conti(i), "..")
 
@@ -209,10 +209,10 @@ Partial Public Class Frm_BCo
                                     Next
                                 Else
                                     Dim mat_Array_Conti() As String = Split(Array_Conti, "|")
-                                    UbM = UBound(mat_Array_Conti)
+                                    UltimoIndice = UBound(mat_Array_Conti)
                                     Dim Mat_ContiBco() As String = Split(mat_ParModBco(j), "..")
                                     If UBound(Mat_ContiBco) = 0 Then Mat_ContiBco = {Mat_ContiBco(0), Mat_ContiBco(0)}
-                                    For i As Integer = 0 To UbM
+                                    For i As Integer = 0 To UltimoIndice
                                         If mat_Array_Conti(i).IndexOf("..") <> -1 Then
                                             Dim mat_Conti() As String = Split(mat_Array_Conti(i), "..")
 

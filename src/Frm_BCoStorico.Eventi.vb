@@ -117,7 +117,7 @@ Partial Public Class Frm_BCoStorico
 
     ''' <summary>Nuovo importo del mese scelto della voce, nell'archivio; ricalcola il totale del conto.</summary>
     Private Sub Button9_Click(sender As Object, e As EventArgs) Handles Button9.Click
-        Dim Costituto As Double
+        Dim TotaleVoci As Double
 
         If ListView3.SelectedItems.Count = 0 Then
             MsgBox("Selezionare la riga da modificare", MsgBoxStyle.Information, "A T T E N Z I O N E !!!")
@@ -133,9 +133,9 @@ Partial Public Class Frm_BCoStorico
 
         SelezionaConto()
         For Each Voce As ListViewItem In ListView2.Items
-            Costituto += CDbl(Voce.SubItems(2).Text)
+            TotaleVoci += CDbl(Voce.SubItems(2).Text)
         Next
-        ListView1.SelectedItems(0).SubItems(3).Text = Format(Costituto, "#,##0.00")
+        ListView1.SelectedItems(0).SubItems(3).Text = Format(TotaleVoci, "#,##0.00")
 
         SelezionaVoce()
         If UltimoMese < ListView3.Items.Count Then

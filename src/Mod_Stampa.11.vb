@@ -71,12 +71,12 @@ Partial Module Mod_Stampa
         ' to 880.
         lungColonne = (Dt.Columns.Count - 4) * 60 + 60
 
-        Dim River As Integer = 0
-        While River < Dt.Rows.Count
+        Dim IndiceRiga As Integer = 0
+        While IndiceRiga < Dt.Rows.Count
 
             ' A change of Liv0 closes the previous group. titolo still holds that group's
             ' DescriLivo, and TotCol is cleared as it is printed.
-            If Dt.Rows.Item(River).Item("Liv0").ToString <> rigaPrecedente And Not FineTabella Then
+            If Dt.Rows.Item(IndiceRiga).Item("Liv0").ToString <> rigaPrecedente And Not FineTabella Then
                 Riga = Riga + 5
 
                 gfx.DrawLine(PenGrigio, 280, Riga - 10, 280 + lungColonne, Riga - 10)
@@ -106,7 +106,7 @@ Partial Module Mod_Stampa
                 Riga = Riga + 10
                 ' The level subtotal is printed only when DescriLiv also changes. DescrLiv still
                 ' names the previous level here.
-                If Dt.Rows.Item(River).Item("DescriLiv").ToString <> DescrLiv Then
+                If Dt.Rows.Item(IndiceRiga).Item("DescriLiv").ToString <> DescrLiv Then
                     Riga = Riga + 5
                     ScriviStringa(gfx, pagina, DescrLiv, Fnt1, XBrushes.Black, ColX(1), Riga, 200, "S", True, False, 0, 0.2, False)
                     ScriviStringa(gfx, pagina, "   ", Fnt1, XBrushes.Black, ColX(2), Riga, lungColonne, "S", True, False, 0, 0.2, False)
@@ -170,17 +170,17 @@ Partial Module Mod_Stampa
                 Riga = Riga + 20
             End If
             ' rigaPrecedente starts empty, so the first row always gets its group heading.
-            If rigaPrecedente <> Dt.Rows.Item(River).Item("Liv0").ToString Then
+            If rigaPrecedente <> Dt.Rows.Item(IndiceRiga).Item("Liv0").ToString Then
                 Riga = Riga + 5
-                gfx.DrawString(Dt.Rows.Item(River).Item("DescriLivo").ToString, Fnt, XBrushes.Blue, ColX(0), Riga)
+                gfx.DrawString(Dt.Rows.Item(IndiceRiga).Item("DescriLivo").ToString, Fnt, XBrushes.Blue, ColX(0), Riga)
                 Riga = Riga + 13
             End If
-            gfx.DrawString(Dt.Rows.Item(River).Item("Descri").ToString, Fnt, XBrushes.Black, ColX(1), Riga)
+            gfx.DrawString(Dt.Rows.Item(IndiceRiga).Item("Descri").ToString, Fnt, XBrushes.Black, ColX(1), Riga)
             X = 0
             For i = 4 To Dt.Columns.Count - 1
                 ' Null cells count as 0. Other values are parsed with the current culture.
-                If Dt.Rows.Item(River).IsNull(i) = False Then
-                    Valore = Double.Parse(Dt.Rows.Item(River).Item(i).ToString)
+                If Dt.Rows.Item(IndiceRiga).IsNull(i) = False Then
+                    Valore = Double.Parse(Dt.Rows.Item(IndiceRiga).Item(i).ToString)
                 Else
                     Valore = 0
                 End If
@@ -204,12 +204,12 @@ Partial Module Mod_Stampa
             Riga = Riga + 12
             ' Saved after drawing, so the next row compares against this one and group totals use
             ' its descriptions.
-            rigaPrecedente = Dt.Rows.Item(River).Item("Liv0").ToString
-            titolo = Dt.Rows.Item(River).Item("DescriLivo").ToString
-            DescrLiv = Dt.Rows.Item(River).Item("DescriLiv").ToString
+            rigaPrecedente = Dt.Rows.Item(IndiceRiga).Item("Liv0").ToString
+            titolo = Dt.Rows.Item(IndiceRiga).Item("DescriLivo").ToString
+            DescrLiv = Dt.Rows.Item(IndiceRiga).Item("DescriLiv").ToString
 
             FineTabella = False
-            River = River + 1
+            IndiceRiga = IndiceRiga + 1
         End While
         ' After the last row the final group total and level subtotal are printed unconditionally,
         ' because no later row triggers the break.

@@ -23,9 +23,9 @@ Partial Module Mod_Stampa
         Dim rsA As New ADODB.Recordset
         Dim Stampato As Boolean
         Dim Colonna As Integer
-        Dim RiCla As String
-        Dim DesRi As String
-        Dim NStrutt As String = ""
+        Dim RiclassificaCorrente As String
+        Dim DescrizioneLivello As String
+        Dim RiclassificaPrecedente As String = ""
         Dim Inizio As Boolean = True
         Dim Totale(40) As Double
 
@@ -37,7 +37,7 @@ Partial Module Mod_Stampa
         Dim xFontStandardBold As New PdfSharp.Drawing.XFont("Calibri", 10, XFontStyle.Bold)
         Dim xFontTiltBold As New PdfSharp.Drawing.XFont("Calibri", 15, XFontStyle.Bold)
         Dim xFontTilt As New PdfSharp.Drawing.XFont("Calibri", 12)
-        Dim Rga As Double
+        Dim PosizioneY As Double
         Dim pdfDocument As New PdfSharp.Pdf.PdfDocument
         pdfDocument.Info.Title = "Forecast YTD"
         Dim PdfPage = pdfDocument.AddPage
@@ -65,12 +65,12 @@ Partial Module Mod_Stampa
         rs.Open(QryElenco, Db, 3, 1)
 
 
-        Rga = 10
+        PosizioneY = 10
 
         Stampato = True
-        RiCla = ""
+        RiclassificaCorrente = ""
         Inizio = True
-        Dim MRgf As String
+        Dim DescrizioneLivelloPrecedente As String
 
         Dim Col(3) As Integer
 
@@ -89,8 +89,8 @@ Partial Module Mod_Stampa
             ' Starts a new page when this pass, which can advance up to about 95 points with a
             ' group total and a section line, would come within 50 points of the bottom.
             ' Stampato then redraws the header.
-            If Rga + 95 + 50 > PdfPage.Height Then
-                Rga = 30
+            If PosizioneY + 95 + 50 > PdfPage.Height Then
+                PosizioneY = 30
                 PdfPage = pdfDocument.AddPage
                 PdfPage.Orientation = PageOrientation.Portrait
                 PdfPage.Size = PageSize.A4
@@ -99,71 +99,71 @@ Partial Module Mod_Stampa
             End If
 
             If Stampato Then
-                Rga = 50
+                PosizioneY = 50
                 Dim LarghezzaPagina As Integer = CInt(PdfPage.Width)
                 Dim xFontIntestazione As New PdfSharp.Drawing.XFont("Calibri", 12, XFontStyle.Bold)
                 'stampa ragione sociale azienda
                 rsA.Open("Select * From AA_Aziende where Codice = '" & Frm_ReportsBCo.ComboBox1.Text.Substring(0, 2).Replace("'", "''") & "'", Db, 3, 1)
-                ScriviStringa(gfx, PdfPage, rsA.Fields("RagSociale").Value, xFontIntestazione, XBrushes.Black, 30, Rga - 20, gfx.PageSize.Width - 60, "C", True, True, 0, 0.2, False)
+                ScriviStringa(gfx, PdfPage, rsA.Fields("RagSociale").Value, xFontIntestazione, XBrushes.Black, 30, PosizioneY - 20, gfx.PageSize.Width - 60, "C", True, True, 0, 0.2, False)
                 rsA.Close()
-                Rga = Rga - 10
-                gfx.DrawLine(pennaBordi, 30, Rga, gfx.PageSize.Width - 30, Rga)
-                Rga = Rga + 50
+                PosizioneY = PosizioneY - 10
+                gfx.DrawLine(pennaBordi, 30, PosizioneY, gfx.PageSize.Width - 30, PosizioneY)
+                PosizioneY = PosizioneY + 50
                 'stampa Titolo Stampa
-                ScriviStringa(gfx, PdfPage, "FORECAST ECONOMICO CEE", xFontIntestazione, XBrushes.DarkBlue, (LarghezzaPagina / 2) - 150, Rga - 20, 300, "C", True, True, 1, 1, False)
-                ScriviStringa(gfx, PdfPage, Frm_ReportsBCo.ComboAnnoBudget.Text, xFontIntestazione, XBrushes.DarkBlue, ((LarghezzaPagina / 2) - 150) + 300 + 20, Rga - 20, 40, "C", True, True, 1, 1, False)
+                ScriviStringa(gfx, PdfPage, "FORECAST ECONOMICO CEE", xFontIntestazione, XBrushes.DarkBlue, (LarghezzaPagina / 2) - 150, PosizioneY - 20, 300, "C", True, True, 1, 1, False)
+                ScriviStringa(gfx, PdfPage, Frm_ReportsBCo.ComboAnnoBudget.Text, xFontIntestazione, XBrushes.DarkBlue, ((LarghezzaPagina / 2) - 150) + 300 + 20, PosizioneY - 20, 40, "C", True, True, 1, 1, False)
 
-                Rga = Rga - 10
-                gfx.DrawLine(pennaBordi, 30, Rga, gfx.PageSize.Width - 30, Rga)
+                PosizioneY = PosizioneY - 10
+                gfx.DrawLine(pennaBordi, 30, PosizioneY, gfx.PageSize.Width - 30, PosizioneY)
                 Stampato = False
 
-                Rga = Rga + 40
+                PosizioneY = PosizioneY + 40
             End If
 
             Colonna = 0
 
-            ' At end of data RiCla becomes "", so it differs from the previous group and forces
+            ' At end of data RiclassificaCorrente becomes "", so it differs from the previous group and forces
             ' its total to print.
             If rs.EOF Then
-                RiCla = ""
-                DesRi = ""
+                RiclassificaCorrente = ""
+                DescrizioneLivello = ""
             Else
-                RiCla = rs("Riclassifica").Value
-                DesRi = rs("DescriLiv").Value
+                RiclassificaCorrente = rs("Riclassifica").Value
+                DescrizioneLivello = rs("DescriLiv").Value
             End If
 
             '***LIVELLI TOTALI 
-            If RiCla <> NStrutt Then
+            If RiclassificaCorrente <> RiclassificaPrecedente Then
                 If Not Inizio Then
-                    Rga = Rga + 14
+                    PosizioneY = PosizioneY + 14
 
-                    ScriviStringa(gfx, PdfPage, "Totale", xFontStandardBold, XBrushes.Black, Col(1), Rga, Col(2) - Col(1), "D", False, False, 0, 1, False)
+                    ScriviStringa(gfx, PdfPage, "Totale", xFontStandardBold, XBrushes.Black, Col(1), PosizioneY, Col(2) - Col(1), "D", False, False, 0, 1, False)
                     ' Negatives print in parentheses: -1234.4 shows as (1,234), 5000 as 5,000.
-                    ScriviStringa(gfx, PdfPage, Format(Totale(Colonna), "#,##0;(#,##0)"), xFontStandardBold, XBrushes.Black, Col(2), Rga, 80, "D", False, False, 0, 1, False)
+                    ScriviStringa(gfx, PdfPage, Format(Totale(Colonna), "#,##0;(#,##0)"), xFontStandardBold, XBrushes.Black, Col(2), PosizioneY, 80, "D", False, False, 0, 1, False)
 
                     ' TotaleProgressivo is never reset. Each section line shows the cumulative sum
                     ' of every group printed so far.
                     TotaleProgressivo(Colonna) += Totale(Colonna)
 
                     Totale(Colonna) = 0
-                    Rga = Rga + 20
+                    PosizioneY = PosizioneY + 20
 
                     ' A section line prints only when the level description changes. At end of
-                    ' data DesRi is "", so the last section prints unless its own description is
+                    ' data DescrizioneLivello is "", so the last section prints unless its own description is
                     ' empty.
-                    If MRgf <> DesRi Then
-                        Rga = Rga + 15
+                    If DescrizioneLivelloPrecedente <> DescrizioneLivello Then
+                        PosizioneY = PosizioneY + 15
 
-                        gfx.DrawLine(pennaTratLine, 30, Rga - 12, gfx.PageSize.Width - 30, Rga - 12)
-                        ScriviStringa(gfx, PdfPage, MRgf, xFontTilt, XBrushes.Black, Col(1), Rga, Col(2) - Col(1), "D", False, False, 0, 1, False)
-                        ScriviStringa(gfx, PdfPage, Format(TotaleProgressivo(Colonna), "#,##0;(#,##0)"), xFontTilt, XBrushes.Black, Col(2), Rga, 80, "D", False, False, 0, 1, False)
+                        gfx.DrawLine(pennaTratLine, 30, PosizioneY - 12, gfx.PageSize.Width - 30, PosizioneY - 12)
+                        ScriviStringa(gfx, PdfPage, DescrizioneLivelloPrecedente, xFontTilt, XBrushes.Black, Col(1), PosizioneY, Col(2) - Col(1), "D", False, False, 0, 1, False)
+                        ScriviStringa(gfx, PdfPage, Format(TotaleProgressivo(Colonna), "#,##0;(#,##0)"), xFontTilt, XBrushes.Black, Col(2), PosizioneY, 80, "D", False, False, 0, 1, False)
 
-                        Rga = Rga + 15
-                        gfx.DrawLine(pennaTratLine, 30, Rga - 12, gfx.PageSize.Width - 30, Rga - 12)
+                        PosizioneY = PosizioneY + 15
+                        gfx.DrawLine(pennaTratLine, 30, PosizioneY - 12, gfx.PageSize.Width - 30, PosizioneY - 12)
                     Else
                         ' With no section change, this takes back the 20 points added above, so
                         ' the next group follows closely.
-                        Rga = Rga - 20
+                        PosizioneY = PosizioneY - 20
                     End If
 
                     ' Leaving here keeps the record reads below from running on an exhausted
@@ -175,24 +175,24 @@ Partial Module Mod_Stampa
                 End If
 
                 If Inizio = False Then
-                    Rga = Rga + 15
+                    PosizioneY = PosizioneY + 15
                 End If
 
-                ScriviStringa(gfx, PdfPage, RiCla, xFontTilt, XBrushes.Black, 60, Rga, 200, "S", False, False, 0, 1, False)
+                ScriviStringa(gfx, PdfPage, RiclassificaCorrente, xFontTilt, XBrushes.Black, 60, PosizioneY, 200, "S", False, False, 0, 1, False)
 
             End If
 
-            Rga = Rga + 15
+            PosizioneY = PosizioneY + 15
 
-            ScriviStringa(gfx, PdfPage, rs("Cod").Value, xFontStandard, XBrushes.Black, Col(0), Rga, Col(1) - Col(0), "S", False, False, 0, 1, False)
-            ScriviStringa(gfx, PdfPage, rs("Descri_1").Value, xFontStandard, XBrushes.Black, Col(1), Rga, Col(2) - Col(1), "S", False, False, 0, 1, False)
-            ScriviStringa(gfx, PdfPage, Format(rs("Importo").Value, "#,##0;(#,##0)"), xFontStandard, XBrushes.Black, Col(2), Rga, 80, "D", False, False, 0, 1, False)
+            ScriviStringa(gfx, PdfPage, rs("Cod").Value, xFontStandard, XBrushes.Black, Col(0), PosizioneY, Col(1) - Col(0), "S", False, False, 0, 1, False)
+            ScriviStringa(gfx, PdfPage, rs("Descri_1").Value, xFontStandard, XBrushes.Black, Col(1), PosizioneY, Col(2) - Col(1), "S", False, False, 0, 1, False)
+            ScriviStringa(gfx, PdfPage, Format(rs("Importo").Value, "#,##0;(#,##0)"), xFontStandard, XBrushes.Black, Col(2), PosizioneY, 80, "D", False, False, 0, 1, False)
             Totale(Colonna) += rs("Importo").Value
 
 
             ' Keeps this record's group and level so the next pass can detect a change.
-            NStrutt = rs("Riclassifica").Value
-            MRgf = rs("DescriLiv").Value
+            RiclassificaPrecedente = rs("Riclassifica").Value
+            DescrizioneLivelloPrecedente = rs("DescriLiv").Value
 
             Inizio = False
 

@@ -92,7 +92,7 @@ Partial Module Mod_Stampa
             Dim CodCEE, DescCEE3 As String
             If iPrimaVolta Then
                 YRecord = 50
-                Dim Wpag As Integer = CInt(PAGINA.Width)
+                Dim LarghezzaPagina As Integer = CInt(PAGINA.Width)
                 Dim Fonttitolo0 As New XFont("Calibri", 12, XFontStyle.Bold)
                 ' The first two characters of the company combo text are the company code, so the
                 ' text needs at least two characters. Quotes are doubled to keep the SQL literal
@@ -110,7 +110,7 @@ Partial Module Mod_Stampa
                 Dim larghezza As Double = Misura.Width + 20
                 ' Centres the boxed title. For example, on a 595-point-wide page with text 180
                 ' wide, the box is 200 wide and starts at 197.5.
-                ScriviStringa(gfx, PAGINA, ModVariabili.TitoloStampa, Fonttitolo0, XBrushes.DarkBlue, (Wpag / 2 - larghezza / 2), YRecord - 20, larghezza, "C", True, True, 1, 1.0, False)
+                ScriviStringa(gfx, PAGINA, ModVariabili.TitoloStampa, Fonttitolo0, XBrushes.DarkBlue, (LarghezzaPagina / 2 - larghezza / 2), YRecord - 20, larghezza, "C", True, True, 1, 1.0, False)
                 YRecord = YRecord - 10
                 gfx.DrawLine(PenColore, 30, YRecord, gfx.PageSize.Width - 30, YRecord)
                 iPrimaVolta = False

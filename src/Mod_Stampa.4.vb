@@ -146,7 +146,7 @@ Partial Module Mod_Stampa
 
         Dim YBox As Integer, YFineBox As Integer
         Dim OrdPrec As String = ""
-        Dim NRR As Integer
+        Dim RigheOrdine As Integer
         Dim TotOrdStampati As Double
         Dim TotOrdinato(10) As Double
         Dim Testo As String
@@ -160,18 +160,18 @@ Partial Module Mod_Stampa
         While Not Rs.EOF
             ' Rows of one order must arrive consecutively from QryElenco; a change of
             ' InternalOrdNo closes the previous order, so scattered rows would split its subtotal.
-            ' On the first row OrdPrec is "" and NRR is 0, so only the separator is drawn.
+            ' On the first row OrdPrec is "" and RigheOrdine is 0, so only the separator is drawn.
             If Rs.Fields("InternalOrdNo").Value <> OrdPrec Then
                 ' The order subtotal of Ordinato is printed only when the order had more than one
                 ' row, under the Autorizzato column.
-                If NRR > 1 Then
+                If RigheOrdine > 1 Then
                     gfx.DrawLine(BoxPen, XX(4) + 5, XOrd + 2 - 12, XX(5) - 2, (XOrd + 2 - 12))
                     ScriviStringa(gfx, page, Format(TotOrdStampati, "#,##0.00"), ArFont, XBrushes.Black, XX(4), XOrd, XX(5) - XX(4), "D", False, False, 0, 1, False)
                     XOrd = XOrd + 12
                 End If
                 gfx.DrawLine(RigaPen, 50, XOrd + 2 - 10, 810, XOrd + 2 - 10)
 
-                NRR = 0
+                RigheOrdine = 0
                 TotOrdStampati = 0
             End If
 
@@ -263,7 +263,7 @@ Partial Module Mod_Stampa
             XOrd = XOrd + 12
 
             OrdPrec = Rs.Fields("InternalOrdNo").Value
-            NRR = NRR + 1
+            RigheOrdine = RigheOrdine + 1
 
             Rs.MoveNext()
         End While

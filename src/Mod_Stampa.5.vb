@@ -9,7 +9,7 @@ Partial Module Mod_Stampa
     ''' Tipo = 2 only adds "Situazione direzionale" to the title. If the query returns no rows, no
     ''' logo or header is drawn and all totals print as 0.00.
     ''' </summary>
-    Public Sub SituazioneOrdiniServizioSistetica(Tipo As Integer)
+    Public Sub SituazioneOrdiniServizioSintetica(Tipo As Integer)
         Dim Rec As New ADODB.Recordset
         Dim doc As New PdfDocument
         doc.Info.Title = "Stampa situazione ordini servizi JALTAVEL"

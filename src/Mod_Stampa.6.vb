@@ -64,7 +64,7 @@ Partial Module Mod_Stampa
         Dim Font As New PdfSharp.Drawing.XFont("Calibri", 10, PdfSharp.Drawing.XFontStyle.Regular)
         Dim y As Double = 20
 
-        Dim MVar As String
+        Dim Titolo As String
         Dim Importo As Double
         Dim iFine As Integer
 
@@ -103,8 +103,8 @@ Partial Module Mod_Stampa
                     NumeroPagina = NumeroPagina + 1
 
                     Font = New PdfSharp.Drawing.XFont("Calibri", 12, PdfSharp.Drawing.XFontStyle.Regular)
-                    MVar = "Analisi autorizzazione numero " & rs("InternalOrdNo").Value & " del " & Convert.ToDateTime(rs("OrderDate").Value).ToString("dd/MM/yyyy") & " al " & Oggi()
-                    g.DrawString(MVar, Font, PdfSharp.Drawing.XBrushes.Black, 50, y)
+                    Titolo = "Analisi autorizzazione numero " & rs("InternalOrdNo").Value & " del " & Convert.ToDateTime(rs("OrderDate").Value).ToString("dd/MM/yyyy") & " al " & Oggi()
+                    g.DrawString(Titolo, Font, PdfSharp.Drawing.XBrushes.Black, 50, y)
                     y = y + 20
 
                     Font = New PdfSharp.Drawing.XFont("Calibri", 8, PdfSharp.Drawing.XFontStyle.Regular)
@@ -348,9 +348,9 @@ Partial Module Mod_Stampa
                     NumeroPagina = NumeroPagina + 1
 
                     Font = New PdfSharp.Drawing.XFont("Calibri", 12, PdfSharp.Drawing.XFontStyle.Regular)
-                    MVar = "Analisi autorizzazione numero " & rs("InternalOrdNo").Value & " del " & Convert.ToDateTime(rs("OrderDate").Value).ToString("dd/MM/yyyy") & " al " & Oggi() & " - situazione bolle/fatture"
+                    Titolo = "Analisi autorizzazione numero " & rs("InternalOrdNo").Value & " del " & Convert.ToDateTime(rs("OrderDate").Value).ToString("dd/MM/yyyy") & " al " & Oggi() & " - situazione bolle/fatture"
 
-                    g.DrawString(MVar, Font, PdfSharp.Drawing.XBrushes.Black, 50, y)
+                    g.DrawString(Titolo, Font, PdfSharp.Drawing.XBrushes.Black, 50, y)
                     y = y + 20
 
                     Font = New PdfSharp.Drawing.XFont("Calibri", 8, PdfSharp.Drawing.XFontStyle.Regular)

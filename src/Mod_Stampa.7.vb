@@ -286,10 +286,10 @@ Partial Module Mod_Stampa
                             End If
                             Campo = 0
 
-                            Dim Apare As Integer = 1
+                            Dim PrimaColonna As Integer = 1
 
                             If TipoStampa = 3 Then
-                                Apare = TotColonneS
+                                PrimaColonna = TotColonneS
                                 TotColonne = TotColonneS
                             End If
 
@@ -300,7 +300,7 @@ Partial Module Mod_Stampa
                             ' TotColonneS - 1, so the body is skipped, Col stays at TotColonneS
                             ' and Campo stays 0. The lines after the loop then print the aggregate
                             ' from ValCorr(1) and ValCorr(2).
-                            For Col = Apare To TotColonne - XX
+                            For Col = PrimaColonna To TotColonne - XX
                                 Campo += 1
                                 If ValCorr(Campo) >= 0 Then
                                     ScriviStringa(gfx, page, Format(ValCorr(Campo), "#,##0"), Font8, XBrushes.Black, 170 + ((Col - 1) * 100), PosizioneY - 25, 45, "D")
@@ -558,17 +558,17 @@ Partial Module Mod_Stampa
             'stampa net income
             Campo = 0
 
-            Dim Apare1 As Integer = 1
+            Dim PrimaColonnaTotali As Integer = 1
 
             If TipoStampa = 3 Then
-                Apare1 = TotColonneS
+                PrimaColonnaTotali = TotColonneS
                 TotColonne = TotColonneS
             End If
 
             Dim XX2 As Integer = 0
             If TipoStampa = 3 Then XX2 = 1
 
-            For Col = Apare1 To TotColonne - XX2
+            For Col = PrimaColonnaTotali To TotColonne - XX2
                 Campo += 1
                 If ValCorr(Campo) >= 0 Then
                     ScriviStringa(gfx, page, Format(ValCorr(Campo), "#,##0"), Font8, XBrushes.Black, 170 + ((Col - 1) * 100), PosizioneY - 25, 45, "D")

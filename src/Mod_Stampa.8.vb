@@ -104,8 +104,8 @@ Partial Module Mod_Stampa
             If PrimoGiro = True Then
                 ' Header text is written at YVerticale - 20, i.e. 30 from the top.
                 YVerticale = 50
-                Dim wI As Integer
-                wI = page.Width
+                Dim LarghezzaPagina As Integer
+                LarghezzaPagina = page.Width
                 Dim Intestazione As XFont = New XFont("Calibri", 12, XFontStyle.Bold)
 
                 ' ComboBox1 text must have at least two characters. Its first two are the company
@@ -116,8 +116,8 @@ Partial Module Mod_Stampa
 
                 ' A 300 wide box at half the page width minus 150 centres the title. The year sits
                 ' in a 40 wide box 20 points to its right.
-                ScriviStringa(gfx, page, "FORECAST YEAR TO DATE", Intestazione, XBrushes.DarkBlue, ((wI) / 2) - 150, YVerticale - 20, 300, "C", True, True, 1)
-                ScriviStringa(gfx, page, Frm_ReportsBCo.ComboAnnoBudget.Text, Intestazione, XBrushes.DarkBlue, ((wI) / 2) - 150 + 300 + 20, YVerticale - 20, 40, "C", True, True, 1)
+                ScriviStringa(gfx, page, "FORECAST YEAR TO DATE", Intestazione, XBrushes.DarkBlue, ((LarghezzaPagina) / 2) - 150, YVerticale - 20, 300, "C", True, True, 1)
+                ScriviStringa(gfx, page, Frm_ReportsBCo.ComboAnnoBudget.Text, Intestazione, XBrushes.DarkBlue, ((LarghezzaPagina) / 2) - 150 + 300 + 20, YVerticale - 20, 40, "C", True, True, 1)
 
 
                 YVerticale = YVerticale + 10

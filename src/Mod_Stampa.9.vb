@@ -227,7 +227,7 @@ GeneraDocumento:
     Public Function StampaMultilinea(ByVal gfx As PdfSharp.Drawing.XGraphics, ByVal Pagina As PdfSharp.Pdf.PdfPage, ByVal Testo As String, ByVal Carattere As PdfSharp.Drawing.XFont, ByVal X As Double, ByVal Y As Double, ByVal L As Double, Optional ByVal StampaCornice As Boolean = False, Optional ByVal ombreggiato As Boolean = False) As Double
 
         Dim Yold As Double
-        Dim Firs As Boolean = True
+        Dim PrimaRiga As Boolean = True
 
         Dim y1 As Integer
         Dim sizee As PdfSharp.Drawing.XSize
@@ -238,48 +238,48 @@ GeneraDocumento:
         ' than L is drawn as it is, and a wider one is wrapped at spaces.
         If Testo = "" Then Testo = " "
 
-        Dim array As Object = Testo.Split(Chr(10))
+        Dim Righe As Object = Testo.Split(Chr(10))
         Yold = Y
-        For y1 = 0 To UBound(array)
-            Testo = array(y1)
+        For y1 = 0 To UBound(Righe)
+            Testo = Righe(y1)
             If Testo.ToString.Length <> 0 Then
                 sizee = gfx.MeasureString(Testo, Carattere)
                 If sizee.Width < L Then
 
-                    If Firs = False Then
+                    If PrimaRiga = False Then
                         Y = Y + sizee.Height
                     End If
-                    Firs = False
+                    PrimaRiga = False
                     gfx.DrawString(Testo, Carattere, PdfSharp.Drawing.XBrushes.Black, X, Y)
 
                 Else
                     Dim a1 As Integer
-                    Dim ab As Object = Testo.Split(Chr(32))
-                    Dim uhy As String = ""
-                    For a1 = 0 To UBound(ab)
-                        sizee = gfx.MeasureString(uhy & ab(a1), Carattere)
+                    Dim Parole As Object = Testo.Split(Chr(32))
+                    Dim RigaCorrente As String = ""
+                    For a1 = 0 To UBound(Parole)
+                        sizee = gfx.MeasureString(RigaCorrente & Parole(a1), Carattere)
 
                         If sizee.Width < L Then
 
-                            uhy = uhy & ab(a1) & " "
+                            RigaCorrente = RigaCorrente & Parole(a1) & " "
 
                         Else
-                            If uhy <> Nothing Then
-                                gfx.DrawString(uhy, Carattere, PdfSharp.Drawing.XBrushes.Black, X, Y)
+                            If RigaCorrente <> Nothing Then
+                                gfx.DrawString(RigaCorrente, Carattere, PdfSharp.Drawing.XBrushes.Black, X, Y)
                                 ' Y moves down by the height of the last measured string before
                                 ' the next segment.
                                 Y = Y + sizee.Height
-                                uhy = ab(a1) & " "
+                                RigaCorrente = Parole(a1) & " "
                             End If
                         End If
 
                     Next a1
-                    If uhy <> "" Then
-                        If Firs = False Then
+                    If RigaCorrente <> "" Then
+                        If PrimaRiga = False Then
                             Y = Y + sizee.Height
                         End If
-                        Firs = False
-                        gfx.DrawString(uhy, Carattere, PdfSharp.Drawing.XBrushes.Black, X, Y)
+                        PrimaRiga = False
+                        gfx.DrawString(RigaCorrente, Carattere, PdfSharp.Drawing.XBrushes.Black, X, Y)
                     End If
                 End If
             End If

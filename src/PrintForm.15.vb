@@ -229,36 +229,36 @@ PrintPage:
 
         CurrentY += (TextMeasurement.Height + 10)
         CurrentX = 50
-        Dim Sfal As Integer
+        Dim ColonnaExtra As Integer
         Dim Div As Integer
-        Sfal = 0
+        ColonnaExtra = 0
         Div = 1
         ' TipoStampa 1006 prints months only, at full value. Any other value adds the "Anno -1"
-        ' column at 3, shifts months and total one column right (Sfal = 1) and shows amounts in
+        ' column at 3, shifts months and total one column right (ColonnaExtra = 1) and shows amounts in
         ' thousands (Div = 1000).
         If TipoStampa = 1006 Then
         Else
-            Sfal = 1
+            ColonnaExtra = 1
             Stampa(e, 3, 0, _Font, _defaultBrush, "D", "Anno -1", CurrentY, False, Nothing, False)
             Div = 1000
         End If
 
         Stampa(e, 1, 0, _Font, _defaultBrush, "S", "Centro", CurrentY, False, Nothing, False)
         Stampa(e, 2, 0, _Font, _defaultBrush, "S", "Descrizione Centro", CurrentY, False, Nothing, False)
-        Stampa(e, 3 + Sfal, 0, _Font, _defaultBrush, "D", "Gennaio", CurrentY, False, Nothing, False)
-        Stampa(e, 4 + Sfal, 0, _Font, _defaultBrush, "D", "Febbraio", CurrentY, False, Nothing, False)
-        Stampa(e, 5 + Sfal, 0, _Font, _defaultBrush, "D", "Marzo", CurrentY, False, Nothing, False)
-        Stampa(e, 6 + Sfal, 0, _Font, _defaultBrush, "D", "Aprile", CurrentY, False, Nothing, False)
-        Stampa(e, 7 + Sfal, 0, _Font, _defaultBrush, "D", "Maggio", CurrentY, False, Nothing, False)
-        Stampa(e, 8 + Sfal, 0, _Font, _defaultBrush, "D", "Giugno", CurrentY, False, Nothing, False)
-        Stampa(e, 9 + Sfal, 0, _Font, _defaultBrush, "D", "Luglio", CurrentY, False, Nothing, False)
-        Stampa(e, 10 + Sfal, 0, _Font, _defaultBrush, "D", "Agosto", CurrentY, False, Nothing, False)
-        Stampa(e, 11 + Sfal, 0, _Font, _defaultBrush, "D", "Settembre", CurrentY, False, Nothing, False)
-        Stampa(e, 12 + Sfal, 0, _Font, _defaultBrush, "D", "Ottobre", CurrentY, False, Nothing, False)
-        Stampa(e, 13 + Sfal, 0, _Font, _defaultBrush, "D", "Novembre", CurrentY, False, Nothing, False)
-        Stampa(e, 14 + Sfal, 0, _Font, _defaultBrush, "D", "Dicembre", CurrentY, False, Nothing, False)
+        Stampa(e, 3 + ColonnaExtra, 0, _Font, _defaultBrush, "D", "Gennaio", CurrentY, False, Nothing, False)
+        Stampa(e, 4 + ColonnaExtra, 0, _Font, _defaultBrush, "D", "Febbraio", CurrentY, False, Nothing, False)
+        Stampa(e, 5 + ColonnaExtra, 0, _Font, _defaultBrush, "D", "Marzo", CurrentY, False, Nothing, False)
+        Stampa(e, 6 + ColonnaExtra, 0, _Font, _defaultBrush, "D", "Aprile", CurrentY, False, Nothing, False)
+        Stampa(e, 7 + ColonnaExtra, 0, _Font, _defaultBrush, "D", "Maggio", CurrentY, False, Nothing, False)
+        Stampa(e, 8 + ColonnaExtra, 0, _Font, _defaultBrush, "D", "Giugno", CurrentY, False, Nothing, False)
+        Stampa(e, 9 + ColonnaExtra, 0, _Font, _defaultBrush, "D", "Luglio", CurrentY, False, Nothing, False)
+        Stampa(e, 10 + ColonnaExtra, 0, _Font, _defaultBrush, "D", "Agosto", CurrentY, False, Nothing, False)
+        Stampa(e, 11 + ColonnaExtra, 0, _Font, _defaultBrush, "D", "Settembre", CurrentY, False, Nothing, False)
+        Stampa(e, 12 + ColonnaExtra, 0, _Font, _defaultBrush, "D", "Ottobre", CurrentY, False, Nothing, False)
+        Stampa(e, 13 + ColonnaExtra, 0, _Font, _defaultBrush, "D", "Novembre", CurrentY, False, Nothing, False)
+        Stampa(e, 14 + ColonnaExtra, 0, _Font, _defaultBrush, "D", "Dicembre", CurrentY, False, Nothing, False)
         ' The total column is offset by 10, matching the offset of the total figures below.
-        Stampa(e, 15 + Sfal, 10, _Font, _defaultBrush, "D", "TOTALE", CurrentY, True, Nothing, False)
+        Stampa(e, 15 + ColonnaExtra, 10, _Font, _defaultBrush, "D", "TOTALE", CurrentY, True, Nothing, False)
 
         e.Graphics.DrawLine(Pens.Black, 45, Y1 + 40, 1150, Y1 + 40)
         YTesta = Y1 + 40
@@ -293,7 +293,7 @@ PrintPage:
                     TotCommessa(3) = 0
                 End If
                 StampaIntestazione(e, 50, 200, _Font, _defaultBrush, "S", "TOT.COSTI COMMESSA " & NCommessa, CurrentY, False, Nothing, False)
-                For i = 3 + Sfal To 15 + Sfal
+                For i = 3 + ColonnaExtra To 15 + ColonnaExtra
                     Stampa(e, i, 0, _Font, _defaultBrush, "D", Format(TotCommessa(i) / Div, "#,##0.00;(#,##0.00)"), CurrentY, False, Nothing, False)
                     TotFornitore(i) = TotFornitore(i) + TotCommessa(i) * k
                     TotCommessa(i) = 0
@@ -329,16 +329,16 @@ PrintPage:
             End If
 
             ' Fields 2 to 13 are January to December. They map to columns 3 to 14, or to 4 to 15
-            ' when Sfal = 1.
+            ' when ColonnaExtra = 1.
             For i = 2 To 13
-                Stampa(e, i + 1 + Sfal, 0, _Font, _defaultBrush, "D", Format(RS.Fields(i).Value / Div, "#,##0.00;(#,##0.00)"), CurrentY, False, Nothing, False)
-                TotOrdine(i + 1 + Sfal) += RS.Fields(i).Value
-                TotCommessa(i + 1 + Sfal) += RS.Fields(i).Value
+                Stampa(e, i + 1 + ColonnaExtra, 0, _Font, _defaultBrush, "D", Format(RS.Fields(i).Value / Div, "#,##0.00;(#,##0.00)"), CurrentY, False, Nothing, False)
+                TotOrdine(i + 1 + ColonnaExtra) += RS.Fields(i).Value
+                TotCommessa(i + 1 + ColonnaExtra) += RS.Fields(i).Value
                 Totale += RS.Fields(i).Value
             Next
-            Stampa(e, 15 + Sfal, 0, _Font, _defaultBrush, "D", Format(Totale / Div, "#,##0.00;(#,##0.00)"), CurrentY, False, Nothing, False)
-            TotCommessa(15 + Sfal) += Totale
-            TotOrdine(15 + Sfal) += Totale
+            Stampa(e, 15 + ColonnaExtra, 0, _Font, _defaultBrush, "D", Format(Totale / Div, "#,##0.00;(#,##0.00)"), CurrentY, False, Nothing, False)
+            TotCommessa(15 + ColonnaExtra) += Totale
+            TotOrdine(15 + ColonnaExtra) += Totale
 
             ' Remembered before MoveNext so the next row and the end-of-page checks can detect a
             ' job change.
@@ -364,7 +364,7 @@ PrintPage:
                 TotCommessa(3) = 0
             End If
 
-            For i = 3 + Sfal To 15 + Sfal
+            For i = 3 + ColonnaExtra To 15 + ColonnaExtra
                 Stampa(e, i, 0, _Font, _defaultBrush, "D", Format(TotCommessa(i) / Div, "#,##0.00;(#,##0.00)"), CurrentY, False, Nothing, False)
                 TotFornitore(i) = TotFornitore(i) + TotCommessa(i) * k
                 TotCommessa(i) = 0
@@ -384,10 +384,10 @@ PrintPage:
                 Stampa(e, 3, 0, _Font, _defaultBrush, "D", Format(TotFornitore(3) / Div, "#,##0.00;(#,##0.00)"), CurrentY, True, Color.LightYellow, False)
             End If
 
-            For i = 3 + Sfal To 14 + Sfal
+            For i = 3 + ColonnaExtra To 14 + ColonnaExtra
                 Stampa(e, i, 0, _Font, _defaultBrush, "D", Format(TotFornitore(i) / Div, "#,##0.00;(#,##0.00)"), CurrentY, True, Color.LightYellow, False)
             Next
-            Stampa(e, 15 + Sfal, 10, _Font, _defaultBrush, "D", Format(TotFornitore(15 + Sfal) / Div, "#,##0.00;(#,##0.00)"), CurrentY, True, Color.LightYellow, False)
+            Stampa(e, 15 + ColonnaExtra, 10, _Font, _defaultBrush, "D", Format(TotFornitore(15 + ColonnaExtra) / Div, "#,##0.00;(#,##0.00)"), CurrentY, True, Color.LightYellow, False)
 
             CurrentY += 20
 
@@ -403,10 +403,10 @@ PrintPage:
                 Stampa(e, 3, 0, _Font, _defaultBrush, "D", Format((TotFornitore(3) - TotOrdine(3)) / Div, "#,##0.00;(#,##0.00)"), CurrentY, True, Color.LightGreen, False)
             End If
 
-            For i = 3 + Sfal To 14 + Sfal
+            For i = 3 + ColonnaExtra To 14 + ColonnaExtra
                 Stampa(e, i, 0, _Font, _defaultBrush, "D", Format((TotFornitore(i) - TotOrdine(i)) / Div, "#,##0.00;(#,##0.00)"), CurrentY, True, Color.LightGreen, False)
             Next
-            Stampa(e, 15 + Sfal, 10, _Font, _defaultBrush, "D", Format((TotFornitore(15 + Sfal) - TotOrdine(15 + Sfal)) / Div, "#,##0.00;(#,##0.00)"), CurrentY, True, Color.LightGreen, False)
+            Stampa(e, 15 + ColonnaExtra, 10, _Font, _defaultBrush, "D", Format((TotFornitore(15 + ColonnaExtra) - TotOrdine(15 + ColonnaExtra)) / Div, "#,##0.00;(#,##0.00)"), CurrentY, True, Color.LightGreen, False)
 
         Else
             ' The next row starts a new job, so the finished job's subtotal goes on this page, and
@@ -423,7 +423,7 @@ PrintPage:
                     TotCommessa(3) = 0
                 End If
 
-                For i = 3 + Sfal To 15 + Sfal
+                For i = 3 + ColonnaExtra To 15 + ColonnaExtra
                     Stampa(e, i, 0, _Font, _defaultBrush, "D", Format(TotCommessa(i) / Div, "#,##0.00;(#,##0.00)"), CurrentY, False, Nothing, False)
                     TotFornitore(i) = TotFornitore(i) + TotCommessa(i) * k
                     TotCommessa(i) = 0

@@ -286,17 +286,17 @@ Partial Public Class PrintForm
 
     Private Sub PopulateInstalledPrintersCombo()
         ' Add list of installed printers found to the combo box.
-        ' The pkInstalledPrinters string will be used to provide the display string.
+        ' The NomeStampante string will be used to provide the display string.
         Dim i As Integer
-        Dim pkInstalledPrinters As String
+        Dim NomeStampante As String
 
-        Dim Je As Integer = PrinterSettings.InstalledPrinters.Count - 1
-        For i = 0 To Je
-            pkInstalledPrinters = PrinterSettings.InstalledPrinters.Item(i)
+        Dim UltimaStampante As Integer = PrinterSettings.InstalledPrinters.Count - 1
+        For i = 0 To UltimaStampante
+            NomeStampante = PrinterSettings.InstalledPrinters.Item(i)
             ' Printers whose name contains StampanteDW are left out of the list.
-            If InStr(pkInstalledPrinters, StampanteDW) = 0 Then
+            If InStr(NomeStampante, StampanteDW) = 0 Then
 
-                Combo2.Items.Add(pkInstalledPrinters)
+                Combo2.Items.Add(NomeStampante)
                 ' Set the combobox text to the default printer configured for the OS
 
                 If _PDoc.PrinterSettings.IsDefaultPrinter Then

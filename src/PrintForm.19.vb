@@ -88,14 +88,14 @@ Partial Public Class PrintForm
         End If
 
         ' Scrivo gruppo commessa
-        Dim GRX As String = ""
+        Dim DescrizioneGruppo As String = ""
         If Gruppo <> "" Then
             ' The quote doubling keeps an apostrophe in the code from ending the SQL literal.
             ' Cursor 3 and lock 1 are ADODB's static cursor and read-only lock.
             RSAux.Open("Select * from " & NDataBase & ".dbo.MA_JobGroups where GroupCode = '" & Replace(Gruppo, "'", "''") & "'", Db, 3, 1)
             ' Gruppo must match a row in MA_JobGroups. On an empty result, reading Fields raises
             ' an error.
-            GRX = RSAux.Fields("Description").Value
+            DescrizioneGruppo = RSAux.Fields("Description").Value
             RSAux.Close()
         End If
 
@@ -108,9 +108,9 @@ Partial Public Class PrintForm
             CurrentX_D = 1130 - TextMeasurement.Width
             e.Graphics.DrawString(Frm_Operativo.ComboBox1.Text, _Font, _defaultBrush, CurrentX_D, 50)
         Else
-            TextMeasurement = e.Graphics.MeasureString(Gruppo & " - " & GRX, _Font)
+            TextMeasurement = e.Graphics.MeasureString(Gruppo & " - " & DescrizioneGruppo, _Font)
             CurrentX_D = 1130 - TextMeasurement.Width
-            e.Graphics.DrawString(Gruppo & " - " & GRX, _Font, _defaultBrush, CurrentX_D, 50)
+            e.Graphics.DrawString(Gruppo & " - " & DescrizioneGruppo, _Font, _defaultBrush, CurrentX_D, 50)
         End If
 
         TextMeasurement = e.Graphics.MeasureString(Frm_Operativo.ComboBox1.Text, _Font)

@@ -473,7 +473,7 @@ Partial Public Class PrintForm
                 QuerySet()
             Case 8100
                 '*****************************************************************
-                Dim StreamLettera As ADODB.Stream = NewMethod()
+                Dim StreamLettera As ADODB.Stream = New ADODB.Stream
                 StreamLettera.Type = StreamTypeEnum.adTypeBinary
                 StreamLettera.Open()
                 CartaAzienda = Frm_RichiestaFatture.ComboBox1.Text.Substring(0, 2)
@@ -518,14 +518,5 @@ Partial Public Class PrintForm
                 QuerySet()
         End Select
     End Sub
-
-    ''' <summary>
-    ''' Returns a new, closed ADODB.Stream. Case 8100 sets its type and opens it in the same way as
-    ''' the other letterhead cases.
-    ''' </summary>
-    Private Shared Function NewMethod() As ADODB.Stream
-        Dim NuovoStream As ADODB.Stream = New ADODB.Stream
-        Return NuovoStream
-    End Function
 
 End Class

@@ -108,7 +108,7 @@ Partial Public Class PrintForm
         RSlogo.Open("Select Logo from AA_Aziende where Codice = '" & Replace(Azienda4, "'", "''") & "'", Db, 3, 1)
 
         Dim TemplateCashFlow As Integer = 0
-        Dim contash As Integer = 0
+        Dim NumeroLogo As Integer = 0
         Dim bImage As Byte()
         Dim s As New ADODB.Stream
         ' The stream must be binary before the Logo byte field is written into it.
@@ -118,20 +118,20 @@ Partial Public Class PrintForm
         RSlogo.Close()
 ww:
         Try
-            s.SaveToFile("C:\windows\temp\Logo_" & Format(contash, "000") & ".jpg", ADODB.SaveOptionsEnum.adSaveCreateOverWrite)
+            s.SaveToFile("C:\windows\temp\Logo_" & Format(NumeroLogo, "000") & ".jpg", ADODB.SaveOptionsEnum.adSaveCreateOverWrite)
         Catch ex As Exception
-            If Not File.Exists("C:\windows\temp\Logo_" & Format(contash, "000") & ".jpg") Then
+            If Not File.Exists("C:\windows\temp\Logo_" & Format(NumeroLogo, "000") & ".jpg") Then
                 s.Close()
                 Throw
             End If
-            contash = contash + 1
+            NumeroLogo = NumeroLogo + 1
             GoTo ww
         End Try
         s.Close()
         ' The image is loaded from the same numbered file that was just written. Bitmap.FromFile
         ' keeps that file open for as long as the image lives.
         If PictureBox9.Image IsNot Nothing Then PictureBox9.Image.Dispose()
-        PictureBox9.Image = Drawing.Bitmap.FromFile("C:\windows\temp\Logo_" & Format(contash, "000") & ".jpg")
+        PictureBox9.Image = Drawing.Bitmap.FromFile("C:\windows\temp\Logo_" & Format(NumeroLogo, "000") & ".jpg")
         e.Graphics.DrawImage(PictureBox9.Image, 50, 30, 133, 54)
         ' The border sits 2 units outside the logo on every side: the logo is 133x54 at (50,30),
         ' and the border is 137x58 at (48,28).
