@@ -106,7 +106,7 @@ Module DBase
     Public Sub GeneraRisconti(Azienda As String, dbName As String, JournalEntryId As Long, SubId As Integer, Descrizione As String)
         Dim Rs As New ADODB.Recordset
         Dim Rif As String = Hex(JournalEntryId) & "-" & SubId
-        Rs.Open(Comando("Select StartingOfUseDate, EndingOfUseDate, PostingDate from " & dbName & ".dbo.MA_JournalEntriesGLDetail where JournalEntryId = ? and SubId = ?", JournalEntryId, SubId), , 3, 1)
+        Rs.Open(Comando("Select StartingOfUseDate, EndingOfUseDate, PostingDate from " & dbName & ".dbo.MA_JournalEntriesGLDetail where JournalEntryId = ? and SubId = ?", JournalEntryId, SubId), , ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
         If Rs.EOF Then
             Rs.Close()
             Exit Sub
@@ -196,7 +196,7 @@ Module DBase
     Private Function TabellaCon(Cmd As ADODB.Command) As DataTable
         Dim Rs As New ADODB.Recordset
         Dim Tabella As New DataTable
-        Rs.Open(Cmd, , 3, 1)
+        Rs.Open(Cmd, , ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
         For i As Integer = 0 To Rs.Fields.Count - 1
             Tabella.Columns.Add(Rs.Fields(i).Name, GetType(Object))
         Next
@@ -214,7 +214,7 @@ Module DBase
 
     Private Function ProssimoId(Tabella As String, Colonna As String) As Long
         Dim Rs As New ADODB.Recordset
-        Rs.Open("Select IsNull(Max(" & Colonna & "), 0) + 1 as Id from " & Tabella, Db, 3, 1)
+        Rs.Open("Select IsNull(Max(" & Colonna & "), 0) + 1 as Id from " & Tabella, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
         ProssimoId = CLng(Rs("Id").Value)
         Rs.Close()
     End Function

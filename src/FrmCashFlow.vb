@@ -8,7 +8,7 @@ Public Class FrmCashFlow
         ' The reports take the first two characters of ComboBox1 as the company code (AA_Aziende.Codice).
         ' The blank entry prints the group (PrintForm.5.vb).
         ComboBox1.Items.Add("")
-        rs.Open("Select Codice, Descrizione from AA_Aziende where Attiva = 1 order By Codice", Db, 3, 1)
+        rs.Open("Select Codice, Descrizione from AA_Aziende where Attiva = 1 order By Codice", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         Do While Not rs.EOF
             ComboBox1.Items.Add(rs!Codice & " - " & rs!Descrizione)
             rs.MoveNext()

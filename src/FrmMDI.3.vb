@@ -131,7 +131,7 @@ Partial Public Class FrmMDI
             strSQL = "Select Job, CostCenter, ISNULL(Sum(Amount),0) as Budget, Commessa, CentroDiCosto FROM Briririo_Net.dbo.MA_CostAccEntriesDetail as TblA Left Join "
             strSQL = strSQL & "(Select * from CC_BudgetStorico_CC) as TblB on TblA.Job = TblB.Commessa and TblA.CostCenter = TblB.CentroDiCosto where CodeType = 7995392 "
             strSQL = strSQL & "and Commessa Is Null Group By CostCenter, Job, Commessa, CentroDiCosto Order By Job, CostCenter"
-            RSElenco.Open(strSQL, Db, 3, 1)
+            RSElenco.Open(strSQL, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             Do Until RSElenco.EOF
                 Dim sql As String = "Insert into CC_BudgetStorico_CC Values('" & Replace(RSElenco.Fields("Job").Value & "", "'", "''") & "', '" & Replace(RSElenco.Fields("CostCenter").Value & "", "'", "''") & "', 0)"
                 Db.Execute(sql)
@@ -142,7 +142,7 @@ Partial Public Class FrmMDI
             strSQL = "Select Job, CostCenter, ISNULL(Sum(Amount),0) as Budget, Commessa, CentroDiCosto FROM DorbeVan_Net.dbo.MA_CostAccEntriesDetail as TblA Left Join "
             strSQL = strSQL & "(Select * from CC_BudgetStorico_IE) as TblB on TblA.Job = TblB.Commessa and TblA.CostCenter = TblB.CentroDiCosto where CodeType = 7995392 "
             strSQL = strSQL & "and Commessa Is Null Group By CostCenter, Job, Commessa, CentroDiCosto Order By Job, CostCenter"
-            RSElenco.Open(strSQL, Db, 3, 1)
+            RSElenco.Open(strSQL, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             Do Until RSElenco.EOF
                 Dim sql As String = "Insert into CC_BudgetStorico_IE Values('" & Replace(RSElenco.Fields("Job").Value & "", "'", "''") & "', '" & Replace(RSElenco.Fields("CostCenter").Value & "", "'", "''") & "', 0)"
                 Db.Execute(sql)
@@ -175,7 +175,7 @@ Partial Public Class FrmMDI
             Dim RS As New Recordset
             strSQL = "Select * from Briririo_Net.dbo.MA_PurchaseOrdDetails as A Left Join Briririo_Net.dbo.MA_PurchaseOrd as B on A.PurchaseOrdId = B.PurchaseOrdId where B.CostCenter < '700' and B.CostCenter <> '' and B.Job = '' and Year(A.OrderDate) > 2020 " & _
                      " and (Left(OffSet,2) = 'CB' or OffSet = 'BD0602020010' or OffSet = 'AB0204010010' or OffSet = 'AB0201070010' or OffSet = 'AB0203010010' or OffSet = 'AB0204020010')"
-            RS.Open(strSQL, Db, 3, 1)
+            RS.Open(strSQL, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             Do Until RS.EOF
                 MsgBox("Ordine Cantieri numero " & RS.Fields("InternalOrdNo").Value & " privo di commessa")
                 RS.MoveNext()
@@ -183,7 +183,7 @@ Partial Public Class FrmMDI
             RS.Close()
             strSQL = "Select * from Briririo_Net.dbo.MA_PurchaseOrdDetails as A Left Join Briririo_Net.dbo.MA_PurchaseOrd as B on A.PurchaseOrdId = B.PurchaseOrdId where A.CostCenter < '700' and A.CostCenter <> '' and A.Job = '' and Year(A.OrderDate) > 2020 " & _
                     "and (Left(OffSet,2) = 'CB' or OffSet = 'BD0602020010' or OffSet = 'AB0204010010' or OffSet = 'AB0201070010' or OffSet = 'AB0203010010' or OffSet = 'AB0204020010')"
-            RS.Open(strSQL, Db, 3, 1)
+            RS.Open(strSQL, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             Do Until RS.EOF
                 MsgBox("Ordine Cantieri numero " & RS.Fields("InternalOrdNo").Value & "/" & RS.Fields("Item").Value & " privo di commessa")
                 RS.MoveNext()
@@ -191,7 +191,7 @@ Partial Public Class FrmMDI
             RS.Close()
             strSQL = "Select * from Briririo_Net.dbo.MA_PurchaseOrdDetails as A Left Join Briririo_Net.dbo.MA_PurchaseOrd as B on A.PurchaseOrdId = B.PurchaseOrdId where B.Job <> 'GENER001' and B.Job <> '' and B.CostCenter = '' and Year(A.OrderDate) > 2020 " & _
                     "and (Left(OffSet,2) = 'CB' or OffSet = 'BD0602020010' or OffSet = 'AB0204010010' or OffSet = 'AB0201070010' or OffSet = 'AB0203010010' or OffSet = 'AB0204020010')"
-            RS.Open(strSQL, Db, 3, 1)
+            RS.Open(strSQL, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             Do Until RS.EOF
                 MsgBox("Ordine Cantieri numero " & RS.Fields("InternalOrdNo").Value & " privo di centro di costo")
                 RS.MoveNext()
@@ -199,7 +199,7 @@ Partial Public Class FrmMDI
             RS.Close()
             strSQL = "Select * from Briririo_Net.dbo.MA_PurchaseOrdDetails as A Left Join Briririo_Net.dbo.MA_PurchaseOrd as B on A.PurchaseOrdId = B.PurchaseOrdId where A.Job <> 'GENER001' and A.Job <> '' and A.CostCenter = '' and Year(A.OrderDate) > 2020 " & _
                     "and (Left(OffSet,2) = 'CB' or OffSet = 'BD0602020010' or OffSet = 'AB0204010010' or OffSet = 'AB0201070010' or OffSet = 'AB0203010010' or OffSet = 'AB0204020010')"
-            RS.Open(strSQL, Db, 3, 1)
+            RS.Open(strSQL, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             Do Until RS.EOF
                 MsgBox("Ordine Cantieri numero " & RS.Fields("InternalOrdNo").Value & "/" & RS.Fields("Item").Value & " privo di centro di costo")
                 RS.MoveNext()
@@ -208,7 +208,7 @@ Partial Public Class FrmMDI
 
             strSQL = "Select * from Briririo_Net.dbo.MA_PurchaseOrdDetails as A Left Join Briririo_Net.dbo.MA_PurchaseOrd as B on A.PurchaseOrdId = B.PurchaseOrdId where A.SuppQuotaId = 0 and B.Job <> 'GENER001' and B.Job <> '' and B.CostCenter < '700' and Year(A.OrderDate) > 2020 " & _
              "and (Left(OffSet,2) = 'CB' or OffSet = 'BD0602020010' or OffSet = 'AB0204010010' or OffSet = 'AB0201070010' or OffSet = 'AB0203010010' or OffSet = 'AB0204020010')"
-            RS.Open(strSQL, Db, 3, 1)
+            RS.Open(strSQL, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             Do Until RS.EOF
                 MsgBox("Ordine Cantieri numero " & RS.Fields("InternalOrdNo").Value & "/" & RS.Fields("Item").Value & " privo di riferimento all'offerta")
                 RS.MoveNext()
@@ -217,7 +217,7 @@ Partial Public Class FrmMDI
 
             strSQL = "Select * from Briririo_Net.dbo.MA_PurchaseDocDetail as A Left Join Briririo_Net.dbo.MA_PurchaseDoc as B on A.PurchaseDocId = B.PurchaseDocId where B.CostCenter < '700' and B.CostCenter <> '' and B.Job = '' and Year(A.DocumentDate) > 2020 " & _
                     " and (Left(OffSet,2) = 'CB' or OffSet = 'BD0602020010' or OffSet = 'AB0204010010' or OffSet = 'AB0201070010' or OffSet = 'AB0203010010' or OffSet = 'AB0204020010')"
-            RS.Open(strSQL, Db, 3, 1)
+            RS.Open(strSQL, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             Do Until RS.EOF
                 MsgBox("Documento acquisto Cantieri numero " & RS.Fields("DocNo").Value & " privo di commessa")
                 RS.MoveNext()
@@ -225,7 +225,7 @@ Partial Public Class FrmMDI
             RS.Close()
             strSQL = "Select * from Briririo_Net.dbo.MA_PurchaseDocDetail as A Left Join Briririo_Net.dbo.MA_PurchaseDoc as B on A.PurchaseDocId = B.PurchaseDocId where A.CostCenter < '700' and A.CostCenter <> '' and A.Job = '' and Year(A.DocumentDate) > 2020 " & _
                      "and (Left(OffSet,2) = 'CB' or OffSet = 'BD0602020010' or OffSet = 'AB0204010010' or OffSet = 'AB0201070010' or OffSet = 'AB0203010010' or OffSet = 'AB0204020010')"
-            RS.Open(strSQL, Db, 3, 1)
+            RS.Open(strSQL, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             Do Until RS.EOF
                 MsgBox("Documento acquisto Cantieri numero " & RS.Fields("DocNo").Value & "/" & RS.Fields("Item").Value & " privo di commessa")
                 RS.MoveNext()
@@ -233,7 +233,7 @@ Partial Public Class FrmMDI
             RS.Close()
             strSQL = "Select * from Briririo_Net.dbo.MA_PurchaseDocDetail as A Left Join Briririo_Net.dbo.MA_PurchaseDoc as B on A.PurchaseDocId = B.PurchaseDocId where B.Job <> 'GENER001' and B.Job <> '' and B.CostCenter = '' and Year(A.DocumentDate) > 2020 " & _
                      "and (Left(OffSet,2) = 'CB' or OffSet = 'BD0602020010' or OffSet = 'AB0204010010' or OffSet = 'AB0201070010' or OffSet = 'AB0203010010' or OffSet = 'AB0204020010')"
-            RS.Open(strSQL, Db, 3, 1)
+            RS.Open(strSQL, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             Do Until RS.EOF
                 MsgBox("Documento acquisto Cantieri numero " & RS.Fields("DocNo").Value & " privo di centro di costo")
                 RS.MoveNext()
@@ -241,7 +241,7 @@ Partial Public Class FrmMDI
             RS.Close()
             strSQL = "Select * from Briririo_Net.dbo.MA_PurchaseDocDetail as A Left Join Briririo_Net.dbo.MA_PurchaseDoc as B on A.PurchaseDocId = B.PurchaseDocId where A.Job <> 'GENER001' and A.Job <> '' and A.CostCenter = '' and Year(A.DocumentDate) > 2020 " & _
                     "and (Left(OffSet,2) = 'CB' or OffSet = 'BD0602020010' or OffSet = 'AB0204010010' or OffSet = 'AB0201070010' or OffSet = 'AB0203010010' or OffSet = 'AB0204020010')"
-            RS.Open(strSQL, Db, 3, 1)
+            RS.Open(strSQL, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             Do Until RS.EOF
                 MsgBox("Documento acquisto Cantieri numero " & RS.Fields("DocNo").Value & "/" & RS.Fields("Item").Value & " privo di centro di costo")
                 RS.MoveNext()
@@ -251,7 +251,7 @@ Partial Public Class FrmMDI
             strSQL = "Select * from Briririo_Net.dbo.MA_PurchaseDocDetail as A Left Join Briririo_Net.dbo.MA_PurchaseDoc as B on A.PurchaseDocId = B.PurchaseDocId where A.PurchaseOrdId = 0 and B.Job <> 'GENER001' and B.Job <> '' and B.CostCenter < '700' and Year(A.DocumentDate) > 2020 " & _
                      "and (Left(OffSet,2) = 'CB' or OffSet = 'BD0602020010' or OffSet = 'AB0204010010' or OffSet = 'AB0201070010' or OffSet = 'AB0203010010' or OffSet = 'AB0204020010')" & _
                      " and A.DocumentType <> 9830400 and BillOfLadingId <> 99999 and A.Notes <> ''"
-            RS.Open(strSQL, Db, 3, 1)
+            RS.Open(strSQL, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             Do Until RS.EOF
                 MsgBox("Documento acquisto Cantieri numero " & RS.Fields("DocNo").Value & "/" & Year(RS.Fields("DocumentDate").Value) & "/" & RS.Fields("Item").Value & " privo di riferimento all'ordine")
                 RS.MoveNext()
@@ -259,7 +259,7 @@ Partial Public Class FrmMDI
             RS.Close()
 
             strSQL = "Select A.GroupCode from DorbeVan_Net.dbo.MA_Jobs as A left Join DorbeVan_Net.dbo.MA_JobGroups as B on A.GroupCode = B.GroupCode where A.GroupCode <> '' and B.GroupCode is Null"
-            RS.Open(strSQL, Db, 3, 1)
+            RS.Open(strSQL, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             Do Until RS.EOF
                 MsgBox("Gruppo commesse " & RS.Fields("GroupCode").Value & " non trovato in DorbeVan")
                 RS.MoveNext()
@@ -267,7 +267,7 @@ Partial Public Class FrmMDI
             RS.Close()
 
             strSQL = "Select A.GroupCode from Briririo_Net.dbo.MA_Jobs as A left Join Briririo_Net.dbo.MA_JobGroups as B on A.GroupCode = B.GroupCode where A.GroupCode <> '' and B.GroupCode is Null"
-            RS.Open(strSQL, Db, 3, 1)
+            RS.Open(strSQL, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             Do Until RS.EOF
                 MsgBox("Gruppo commesse " & RS.Fields("GroupCode").Value & " non trovato in Cantieri")
                 RS.MoveNext()
@@ -280,7 +280,7 @@ Partial Public Class FrmMDI
             strSQL = "Select * from Briririo_Net.dbo.MA_PurchaseDocDetail as A Left Join Briririo_Net.dbo.MA_PurchaseDoc as B on A.PurchaseDocId = B.PurchaseDocId where B.JournalEntryId = 0 and B.Job <> 'GENER001' and B.Job <> '' and B.CostCenter < '700' and Year(A.DocumentDate) > 2020 " & _
                     "and (Left(OffSet,2) = 'CB' or OffSet = 'BD0602020010' or OffSet = 'AB0204010010' or OffSet = 'AB0201070010' or OffSet = 'AB0203010010' or OffSet = 'AB0204020010')" & _
                     " and A.DocumentType <> 9830400 and BillOfLadingId <> 99999 and A.Notes <> ''"
-            RS.Open(strSQL, Db, 3, 1)
+            RS.Open(strSQL, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             Do Until RS.EOF
                 MsgBox("Documento acquisto Cantieri numero " & RS.Fields("DocNo").Value & "/" & Year(RS.Fields("DocumentDate").Value) & "/" & RS.Fields("Item").Value & " privo di riferimento alla primanota")
                 RS.MoveNext()
@@ -290,7 +290,7 @@ Partial Public Class FrmMDI
             strSQL = "Select * from DorbeVan_Net.dbo.MA_PurchaseDocDetail as A Left Join DorbeVan_Net.dbo.MA_PurchaseDoc as B on A.PurchaseDocId = B.PurchaseDocId where B.JournalEntryId = 0 and B.Job <> 'GENER001' and B.Job <> '' and B.CostCenter < '700' and Year(A.DocumentDate) > 2020 " & _
                      "and (Left(OffSet,2) = 'CB' or OffSet = 'BD0602020010' or OffSet = 'AB0204010010' or OffSet = 'AB0201070010' or OffSet = 'AB0203010010' or OffSet = 'AB0204020010')" & _
                     " and A.DocumentType <> 9830400 and BillOfLadingId <> 99999 and A.Notes <> ''"
-            RS.Open(strSQL, Db, 3, 1)
+            RS.Open(strSQL, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             Do Until RS.EOF
                 MsgBox("Documento acquisto DorbeVan numero " & RS.Fields("DocNo").Value & "/" & Year(RS.Fields("DocumentDate").Value) & "/" & RS.Fields("Item").Value & " privo di riferimento alla primanota")
                 RS.MoveNext()

@@ -44,7 +44,7 @@ Partial Public Class FrmMDI
     ''' </summary>
     Private Sub ReportSituazioneCommesseOperativeToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ReportSituazioneCommesseOperativeToolStripMenuItem.Click
         Dim Rs As New Recordset
-        Rs.Open("Select * from AA_Queries where Id = 11", Db, 3, 1)
+        Rs.Open("Select * from AA_Queries where Id = 11", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         QryElenco = Replace(Replace(Rs!Query.Value, vbCrLf, " "), vbTab, " ")
         Rs.Close()
         StampaReportCommesseOperative()

@@ -22,7 +22,7 @@ Partial Public Class Frm_AssociaScritture
             Dim SenzaMesi As Boolean = (Rs("N").Value = 0)
             Rs.Close()
             If SenzaMesi Then
-                Rs.Open("Select Coalesce(Max(IdMovTempi), 0) as IdMovTempi from BCO_MovBudgetRDVociTempi", Db, 3, 1)
+                Rs.Open("Select Coalesce(Max(IdMovTempi), 0) as IdMovTempi from BCO_MovBudgetRDVociTempi", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
                 Dim T As Long = Rs("IdMovTempi").Value
                 Rs.Close()
                 For Mese As Integer = 1 To 12

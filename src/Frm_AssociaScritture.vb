@@ -26,7 +26,7 @@ Public Class Frm_AssociaScritture
 
         ' The blank first entry lets the selection be cleared. The change handler ignores it.
         ComboBox1.Items.Add("")
-        rs.Open("Select Codice, Descrizione from AA_Aziende where Attiva = 1", Db, 3, 1)
+        rs.Open("Select Codice, Descrizione from AA_Aziende where Attiva = 1", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         Do While Not rs.EOF
             ComboBox1.Items.Add(rs!Codice & " - " & rs!Descrizione)
             rs.MoveNext()
@@ -97,7 +97,7 @@ Public Class Frm_AssociaScritture
         ' not only the selected lines. For example, accounts A, A, B give 2 groups, and the
         ' selection is rejected.
         Query = "Select Count(*) as N from (Select Count(*) as N from " & NDataBase & ".dbo.MA_CostAccEntriesDetail where EntryId in " & IN_Scritture & " Group By Account, Job) as Tbl"
-        rs.Open(Query, Db, 3, 1)
+        rs.Open(Query, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         If rs!N <> 1 Then
             rs.Close()
             MsgBox("Scelta registrazioni errata...... sono presenti più conti o più commesse!")
@@ -109,7 +109,7 @@ Public Class Frm_AssociaScritture
         Query = "Select * from BCO_MovBudgetRDVoci where Azienda = '" & ComboBox1.Text.Substring(0, 2).Replace("'", "''") & "' and Anno = " & Anno & " and Pdc = '" & XConto.Replace("'", "''") & "' and Commessa = '" & XCommessa.Replace("'", "''") & "'"
         QryElenco = Query
         ' RSElenco is closed right after the fill, so the fill must read it before then.
-        RSElenco.Open(Query, Db, 3, 1)
+        RSElenco.Open(Query, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         riempio_elenco_Fisso(Me, "", Me.ListView2, "", 0L, 0L, False, Nothing, 0, False)
         RSElenco.Close()
 
@@ -126,7 +126,7 @@ Public Class Frm_AssociaScritture
         Dim rs As New Recordset
         Dim Query As String
 
-        rs.Open("Select * from AA_Aziende where Codice = '" & Azienda & "'", Db, 3, 1)
+        rs.Open("Select * from AA_Aziende where Codice = '" & Azienda & "'", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         ' NDataBase is embedded unquoted as the database name in every later query.
         NDataBase = rs!DatabaseName
         rs.Close()
@@ -135,13 +135,13 @@ Public Class Frm_AssociaScritture
 
 
         Query = "Select * from AA_Aziende where Codice = '" & ComboBox1.Text.Substring(0, 2).Replace("'", "''") & "'"
-        rs.Open(Query, Db, 3, 1)
+        rs.Open(Query, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         ' Anno stays 0 until a company is chosen. Button15 relies on this having run.
         Anno = rs!AnnoBco
         rs.Close()
 
         Query = "Select * from AA_Aziende where BC = 0 order By Codice"
-        rs.Open(Query, Db, 3, 1)
+        rs.Open(Query, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
 
         ' The outer GROUP BY on every column collapses duplicate rows produced when the budget
         ' joins match more than once.
@@ -290,7 +290,7 @@ Public Class Frm_AssociaScritture
             Query = "Select Account, Description from (" & Query & ") as X Group By Account, Description Order By Account"
             ComboBox2.Items.Clear()
             ComboBox2.Items.Add("")
-            rs.Open(Query, Db, 3, 1)
+            rs.Open(Query, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             Do While Not rs.EOF
                 ComboBox2.Items.Add(rs(0).Value & " " & rs(1).Value)
                 rs.MoveNext()
@@ -303,7 +303,7 @@ Public Class Frm_AssociaScritture
             Query = "Select Job from (" & QConto & ") as X Group By Job Order By Job"
             ComboBox3.Items.Clear()
             ComboBox3.Items.Add("")
-            rs.Open(Query, Db, 3, 1)
+            rs.Open(Query, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             Do While Not rs.EOF
                 ComboBox3.Items.Add(rs(0).Value)
                 rs.MoveNext()

@@ -45,8 +45,7 @@ Partial Public Class Frm_BCo
         Rs.Close()
 
         QryElenco = Sql
-        ' 3 and 1 are adOpenStatic and adLockReadOnly.
-        RSElenco.Open(Sql, Db, 3, 1)
+        RSElenco.Open(Sql, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "", 0, 0, False, Nothing, 0, False)
         RSElenco.Close()
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
@@ -83,7 +82,7 @@ Partial Public Class Frm_BCo
         Rs.Close()
 
         QryElenco = Sql
-        RSElenco.Open(Sql, Db, 3, 1)
+        RSElenco.Open(Sql, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "", 0, 0, False, Nothing, 0, False)
         RSElenco.Close()
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default

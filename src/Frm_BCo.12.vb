@@ -16,11 +16,11 @@ Partial Public Class Frm_BCo
         Dim primo As Boolean = True
         Cursor.Current = Cursors.WaitCursor
         WRec = "Select * from AA_Parametri where Id = 19"
-        RSVar.Open(WRec, db, 3, 1)
+        RSVar.Open(WRec, db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
         AnnoBCo = RSVar.Fields("Valore").Value
         RSVar.Close()
         WRec = "Select * from AA_Aziende where BC = 0 and SequenzaReport >= 0 order By Codice"
-        RSVar.Open(WRec, db, 3, 1)
+        RSVar.Open(WRec, db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
         WRec = ""
         Do Until RSVar.EOF
             ' "Union all" goes between the parts, never before the first one.
@@ -36,7 +36,7 @@ where A.Anno = " & AnnoBCo
         RSVar.Close()
         WRec &= "order by Azienda, Commessa, Pdc, IdMov"
         QryElenco = WRec
-        RSElenco.Open(WRec, db, 3, 1)
+        RSElenco.Open(WRec, db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
         riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "", 0, 0, False, Nothing, 0, False)
         RSElenco.Close()
 
@@ -57,7 +57,7 @@ where A.Anno = " & AnnoBCo
         End If
         Cursor.Current = Cursors.WaitCursor
         WRec = "Select * from AA_Parametri where Id = 19"
-        RSVar.Open(WRec, db, 3, 1)
+        RSVar.Open(WRec, db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
         AnnoBCo = RSVar.Fields("Valore").Value
         RSVar.Close()
         ' The prompt is prefilled with the year from parameter 19, and the answer is converted to
@@ -144,7 +144,7 @@ where A.Anno = " & AnnoBCo
 					Order By Conto"
 
         QryElenco = WRec
-        RSElenco.Open(WRec, db, 3, 1)
+        RSElenco.Open(WRec, db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
         riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "", 0, 0, False, Nothing, 0, False)
         RSElenco.Close()
 
@@ -221,7 +221,7 @@ mpp:
         Dim primo As Boolean = True
         Cursor.Current = Cursors.WaitCursor
         WRec = "Select * from AA_Parametri where Id = 19"
-        RSVar.Open(WRec, db, 3, 1)
+        RSVar.Open(WRec, db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
         AnnoBCo = RSVar.Fields("Valore").Value
         RSVar.Close()
         Dim AnnoTesto As String = InputBox("Anno da analizzare:", "Verifica scritture per analitica", AnnoBCo)
@@ -229,7 +229,7 @@ mpp:
         AnnoBCo = AnnoTesto
 
         WRec = "Select * from AA_Aziende where BC = 0 and Attiva = 1 and SequenzaReport >= 0 order By Codice"
-        RSVar.Open(WRec, db, 3, 1)
+        RSVar.Open(WRec, db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
         WRec = ""
         Do Until RSVar.EOF
             If Not primo Then WRec = WRec & " Union all "
@@ -242,7 +242,7 @@ mpp:
         RSVar.Close()
         WRec &= "Order by Azienda, PostingDate"
         QryElenco = WRec
-        RSElenco.Open(WRec, db, 3, 1)
+        RSElenco.Open(WRec, db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
         riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "", 0, 0, False, Nothing, 0, False)
         RSElenco.Close()
 
@@ -260,12 +260,12 @@ mpp:
 
 
         WRec = "Select * from AA_Parametri where Id = 19"
-        RSVar.Open(WRec, db, 3, 1)
+        RSVar.Open(WRec, db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
         AnnoBCo = RSVar.Fields("Valore").Value
         RSVar.Close()
 
         WRec = "Select * from AA_Aziende where BC = 0 and SequenzaReport >= 0 order By Codice"
-        RSVar.Open(WRec, db, 3, 1)
+        RSVar.Open(WRec, db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
         primo = True
         WRec = ""
         Do Until RSVar.EOF
@@ -287,7 +287,7 @@ where Year(A.PostingDate) = " & AnnoBCo & " And Year(B.StartingOfUseDate) > 1899
         RSVar.Close()
 
         QryElenco = WRec
-        RSElenco.Open(WRec, db, 3, 1)
+        RSElenco.Open(WRec, db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
         riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "", 0, 0, False, Nothing, 0, False)
         RSElenco.Close()
         Cursor.Current = Cursors.Default
@@ -317,13 +317,13 @@ where Year(A.PostingDate) = " & AnnoBCo & " And Year(B.StartingOfUseDate) > 1899
         Dim primo As Boolean = True
         Cursor.Current = Cursors.WaitCursor
         WRec = "Select * from AA_Parametri where Id = 19"
-        RSVar.Open(WRec, db, 3, 1)
+        RSVar.Open(WRec, db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
         AnnoBCo = RSVar.Fields("Valore").Value
         RSVar.Close()
 
         ' Unlike the other lists, this one covers companies with BC = 1.
         WRec = "Select * from AA_Aziende where BC = 1 and Attiva = 1 and SequenzaReport >= 0 order By Codice"
-        RSVar.Open(WRec, db, 3, 1)
+        RSVar.Open(WRec, db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
         primo = True
         WRec = ""
         Do Until RSVar.EOF
@@ -353,7 +353,7 @@ where Year(A.PostingDate) = " & AnnoBCo & " And Year(B.StartingOfUseDate) > 1899
         WRec = WRec.Replace(vbCrLf, " ")
         WRec = WRec.Replace(vbTab, " ")
         QryElenco = WRec
-        RSElenco.Open(WRec, db, 3, 1)
+        RSElenco.Open(WRec, db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
         riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "", 0, 0, False, Nothing, 0, False)
 
         Frmelenco.ShowDialog()

@@ -23,7 +23,7 @@ Partial Public Class Frm_BCo
         ' Anno is always replaced by Valore of parameter row 19, so the 2024 default is never
         ' used.
         Sql = "Select * from AA_Parametri where Id = 19"
-        rs.Open(Sql, Db, 3, 1)
+        rs.Open(Sql, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         Anno = rs("Valore").Value
         rs.Close()
 
@@ -127,7 +127,7 @@ WHERE
         Sql = Sql.Replace(vbTab, " ")
 
         QryElenco = Sql
-        RSElenco.Open(Sql, Db, 3, 1)
+        RSElenco.Open(Sql, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "")
         Frmelenco.ShowDialog()
         ' RSElenco stays open until the modal dialog closes.
@@ -166,7 +166,7 @@ WHERE
 Left Join " & nDataBase & ".dbo.MA_JournalEntriesGLDetail as B on A.JournalEntryId = B.JournalEntryId and A.CRRefSubID = B.Line 
 Left Join BCO_PNotaRGenRisc AS C ON A.JournalEntryId = C.IdPNota and A.CRRefSubID = C.Riga 
 where EntryId = " & Id & " and C.Stato = 'OK'"
-        RsRisc.Open(Sql, Db, 3, 1)
+        RsRisc.Open(Sql, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         If RsRisc.EOF = True Then
             RsRisc.Close()
             MsgBox("Riga non riscontata......")
@@ -190,7 +190,7 @@ where EntryId = " & Id & " and C.Stato = 'OK'"
                 'estraggo tutte le righe del conto e della commessa con dare e avere
                 ComandoSql("Delete FROM BCO_MovBudgetRDVociMovAnaR where Azienda = ? and IdMovAna = " & Id & " and Anno = ?", ComboBox1.Text.Substring(0, 2), CInt(ComboBox3.Text)).Execute()
                 Sql = "Select * from " & nDataBase & ".dbo.MA_CostAccEntries as A where (RefNo = '" & Commessa & "' or RefNo like '" & Commessa & "-%')"
-                RsRisc.Open(Sql, Db, 3, 1)
+                RsRisc.Open(Sql, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
                 While Not RsRisc.EOF
                     ' Also removes the links of every deferral entry of the line.
                     ComandoSql("Delete FROM BCO_MovBudgetRDVociMovAnaR where Azienda = ? and IdMovAna = " & RsRisc("EntryId").Value & " and Anno = ?", ComboBox1.Text.Substring(0, 2), CInt(ComboBox3.Text)).Execute()
@@ -217,7 +217,7 @@ where EntryId = " & Id & " and C.Stato = 'OK'"
                 ' 15, 27".
                 Movimenti = "0"
                 Sql = "Select IdMovAna FROM BCO_MovBudgetRDVociMovAnaR WHERE IdMov = ? and Anno = ?"
-                RSElenco.Open(ComandoSql(Sql, CLng(ListView2.SelectedItems(0).SubItems(1).Text), CInt(ComboBox3.Text)), , 3, 1)
+                RSElenco.Open(ComandoSql(Sql, CLng(ListView2.SelectedItems(0).SubItems(1).Text), CInt(ComboBox3.Text)), , CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
                 While Not RSElenco.EOF
                     Movimenti += ", " & RSElenco(0).Value
                     RSElenco.MoveNext()
@@ -256,7 +256,7 @@ where EntryId = " & Id & " and C.Stato = 'OK'"
                 Sql += " and TblA.CodeType <> 7995392) as TblX "
                 Sql += "Group by TP,Centro, DtaComp, NrRif, Perc, "
                 Sql += " Dare, Avere, NoteSTD, EntryId Order by DtaComp "
-                RSElenco.Open(ComandoSql(Sql, Valori.ToArray()), , 3, 1)
+                RSElenco.Open(ComandoSql(Sql, Valori.ToArray()), , CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
                 ' Valori is reused for the next query, so it must be emptied after each open.
                 Valori.Clear()
                 riempio_elenco_Fisso(Me, "", ListView5, "")
@@ -304,7 +304,7 @@ where EntryId = " & Id & " and C.Stato = 'OK'"
                 Valori.Add(Mid(ComboBox1.Text, 1, 2))
                 Valori.Add(CLng(ListView2.SelectedItems(0).SubItems(1).Text))
                 Sql += "Group By Month(TblA.AccrualDate) "
-                RSElenco.Open(ComandoSql(Sql, Valori.ToArray()), , 3, 1)
+                RSElenco.Open(ComandoSql(Sql, Valori.ToArray()), , CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
                 Valori.Clear()
                 While RSElenco.EOF = False
                     ' Month 1 to 12 maps to item index 0 to 11.
@@ -343,7 +343,7 @@ where EntryId = " & Id & " and C.Stato = 'OK'"
             Valori.Add(ListView1.SelectedItems(0).SubItems(1).Text)
             Valori.Add(ComboBox2.Text)
             Valori.Add(CInt(ComboBox3.Text))
-            RSElenco.Open(ComandoSql(Sql, Valori.ToArray()), , 3, 1)
+            RSElenco.Open(ComandoSql(Sql, Valori.ToArray()), , CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             Valori.Clear()
             riempio_elenco_Fisso(Me, "", ListView4, "")
             RSElenco.Close()

@@ -66,18 +66,18 @@ Partial Public Class Frm_BCo
                 Frm_Attesa.PictureBox2.Visible = True
                 Application.DoEvents()
 
-                RS1.Open("Select Max(IdMov) as IdMov from BCO_MovBudgetRDVoci", Db, 3, 1)
+                RS1.Open("Select Max(IdMov) as IdMov from BCO_MovBudgetRDVoci", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
                 ' New ids come from the current maximum plus one, read inside the import
                 ' transaction.
                 Dim IdNext As Long = If(IsDBNull(RS1.Fields("IdMov").Value), 0L, CLng(RS1.Fields("IdMov").Value))
                 RS1.Close()
-                RS1.Open("Select Max(IdMovTempi) as IdMovTempi from BCO_MovBudgetRDVociTempi", Db, 3, 1)
+                RS1.Open("Select Max(IdMovTempi) as IdMovTempi from BCO_MovBudgetRDVociTempi", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
                 Dim IdNextT As Long = If(IsDBNull(RS1.Fields("IdMovTempi").Value), 0L, CLng(RS1.Fields("IdMovTempi").Value))
                 RS1.Close()
                 IdNext = IdNext + 1
                 ' The filter on id 0 opens an updatable recordset used only to append rows.
-                RS1.Open("Select * from BCO_MovBudgetRDVoci where IdMov = 0", Db, 0, 3)
-                RS2.Open("Select * from BCO_MovBudgetRDVociTempi where IdMovTempi = 0", Db, 0, 3)
+                RS1.Open("Select * from BCO_MovBudgetRDVoci where IdMov = 0", Db, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
+                RS2.Open("Select * from BCO_MovBudgetRDVociTempi where IdMovTempi = 0", Db, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
 
 
 
@@ -117,7 +117,7 @@ Partial Public Class Frm_BCo
                     End If
 
                     'Bch_MovBudgetRD
-                    RS.Open("Select * from BCO_MovBudgetRD where Azienda = '" & Replace(CStr(xrg.Cells(i, 1).VALUE), "'", "''") & "' and Commessa = '" & Replace(CStr(xrg.Cells(i, 4).VALUE), "'", "''") & "' and PdC = '" & Replace(CStr(xrg.Cells(i, 5).VALUE), "'", "''") & "' and Anno = " & CLng(xrg.Cells(i, 9).VALUE), Db, 0, 3)
+                    RS.Open("Select * from BCO_MovBudgetRD where Azienda = '" & Replace(CStr(xrg.Cells(i, 1).VALUE), "'", "''") & "' and Commessa = '" & Replace(CStr(xrg.Cells(i, 4).VALUE), "'", "''") & "' and PdC = '" & Replace(CStr(xrg.Cells(i, 5).VALUE), "'", "''") & "' and Anno = " & CLng(xrg.Cells(i, 9).VALUE), Db, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
                     If RS.EOF Then
                         RS.AddNew()
                         RS.Fields("Azienda").Value = xrg.Cells(i, 1).VALUE
@@ -255,7 +255,7 @@ Partial Public Class Frm_BCo
                                 & " left Join BCO_MovBudgetRDVoci as B on A.IdMov = B.IdMov where B.IdMov is Null" _
                                 & " Group By A.IdMov "
             Dim Rs As New ADODB.Recordset
-            Rs.Open(Qry, Db, 3, 1)
+            Rs.Open(Qry, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
             Do While Not Rs.EOF
                 ' The Voci rows must be deleted first so that their Tempi rows show up as orphans
                 ' here. Any orphaned Tempi rows are removed, whatever their company.
@@ -303,7 +303,7 @@ Partial Public Class Frm_BCo
 
 
             QryElenco = Qry
-            RSElenco.Open(QryElenco, Db, 3, 1)
+            RSElenco.Open(QryElenco, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
             riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "Conti per società", 1000, 1000, False, Nothing, 0, False)
 
             Frmelenco.ShowDialog()

@@ -30,7 +30,7 @@ Partial Public Class Frm_BCo
 
         Dim Qry As String = SaldiPerConto(ComboBox1.Text.Substring(0, 2), anno, mese, SoloEffettive)
         QryElenco = Qry
-        RSElenco.Open(Qry, Db, 3, 1)
+        RSElenco.Open(Qry, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "", 0, 0, False, Nothing, 0, False)
         RSElenco.Close()
         Cursor.Current = Cursors.Default
@@ -47,7 +47,7 @@ Partial Public Class Frm_BCo
         Dim rs As New ADODB.Recordset
 
         ' Doubling single quotes keeps the company code a single SQL string literal.
-        rs.Open("Select * from AA_Aziende where Codice = '" & Replace(Azienda, "'", "''") & "'", Db, 3, 1)
+        rs.Open("Select * from AA_Aziende where Codice = '" & Replace(Azienda, "'", "''") & "'", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         Database = rs.Fields("DatabaseName").Value
         Dim BordoColonnaC As Integer = rs.Fields("BC").Value
         rs.Close()
@@ -114,7 +114,7 @@ Order By A.Account"
         Dim CmdP As New ADODB.Command
         CmdP.ActiveConnection = Db
         CmdP.CommandText = "MA_ChartOfAccounts_AD"
-        CmdP.CommandType = 4
+        CmdP.CommandType = CommandTypeEnum.adCmdStoredProc
         ' The stored procedure runs before the query that reads Scr_MA_ChartOfAccounts_AD, so this
         ' order must stay.
         CmdP.Execute()
@@ -123,7 +123,7 @@ Order By A.Account"
 
         Dim Qry2 As String = "Select Account, IE "
         Dim rs As New Recordset
-        rs.Open("Select * from AA_Aziende where SequenzaControllo <> 0 and SequenzaReport >= 0 Order By SequenzaControllo", Db, 3, 1)
+        rs.Open("Select * from AA_Aziende where SequenzaControllo <> 0 and SequenzaReport >= 0 Order By SequenzaControllo", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         ' Each selected company becomes its own column, aliased by its unquoted Codice, so codes
         ' must be valid SQL identifiers. Max then keeps the non-empty description for each Account
         ' and IE pair, since '' sorts lowest.
@@ -175,7 +175,7 @@ Order By A.Account"
         Strqry = Replace(Strqry, vbCrLf, " ")
         Strqry = Replace(Strqry, vbTab, " ")
         QryElenco = Strqry
-        RSElenco.Open(Strqry, Db, 3, 1)
+        RSElenco.Open(Strqry, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "", 0, 0, False, Nothing, 0, False)
         RSElenco.Close()
         Cursor.Current = Cursors.Default
@@ -198,7 +198,7 @@ Left Join BCO_ZRiclassifica_PDC_DB as B on A.Pdc = B.Conto And A.Azienda = B.ID_
             where ID_Az is Null
 Group By Azienda, Pdc"
         QryElenco = Qry
-        RSElenco.Open(Qry, Db, 3, 1)
+        RSElenco.Open(Qry, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "Conti da associare/riclassificare", 0, 0, False, Nothing, 0, False)
         RSElenco.Close()
         Cursor.Current = Cursors.Default

@@ -107,7 +107,7 @@ Partial Public Class Frm_BCo
 
                 ' The Id = 0 filter yields an empty recordset used only for AddNew. Cursor 0 is
                 ' forward-only and lock 3 is optimistic.
-                NewRec1.Open("Select * from BC_MovimentiGL where Id = 0", Db, 0, 3)
+                NewRec1.Open("Select * from BC_MovimentiGL where Id = 0", Db, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic)
 
                 Row = 1
                 While Not (Row > 50000)
@@ -294,7 +294,7 @@ Partial Public Class Frm_BCo
             Frm_Attesa.PictureBox2.Visible = True
             System.Windows.Forms.Application.DoEvents()
 
-            NewRec1.Open("Select * from BC_MovimentiCoGe where Id = 0", Db, 0, 3)
+            NewRec1.Open("Select * from BC_MovimentiCoGe where Id = 0", Db, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic)
 
             Row = 1
             While Not (Row > 50000)

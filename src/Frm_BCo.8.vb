@@ -277,8 +277,7 @@ prossimo:
 
         comando.ActiveConnection = Db
         comando.CommandText = "MA_ChartOfAccounts_AD"
-        ' 4 is adCmdStoredProc.
-        comando.CommandType = 4
+        comando.CommandType = ADODB.CommandTypeEnum.adCmdStoredProc
         comando.Execute()
 
 
@@ -286,8 +285,8 @@ prossimo:
         Dim Qry1 As String = "Select Account "
         Dim Qry2 As String = "Select Account "
         rs = New ADODB.Recordset
-        ' Column order follows SequenzaControllo; 3 and 1 open a static, read-only recordset.
-        rs.Open("Select * from AA_Aziende where (SequenzaControllo <> 0 or Codice = 'IE') and SequenzaReport >= 0 Order By SequenzaControllo", Db, 3, 1)
+        ' Column order follows SequenzaControllo.
+        rs.Open("Select * from AA_Aziende where (SequenzaControllo <> 0 or Codice = 'IE') and SequenzaReport >= 0 Order By SequenzaControllo", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
         Do While Not rs.EOF
             ' The inner query puts the description only under the row's own company and ''
             ' elsewhere. Max in the outer query then keeps the non-empty one, folding an account's
@@ -325,7 +324,7 @@ prossimo:
         QryElenco = Replace(QryElenco, vbCrLf, " ")
         QryElenco = Replace(QryElenco, vbTab, " ")
 
-        RSElenco.Open(QryElenco, Db, 3, 1)
+        RSElenco.Open(QryElenco, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
         riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "", 0, 0, False, Nothing, 0, False)
         ' Closing here lets the next click open the shared recordset again, since Open fails on an
         ' already open recordset.

@@ -191,7 +191,7 @@ Partial Public Class Frm_BCo
         ' The year comes from parameter 19 and overwrites the 2024 initial value. A missing row
         ' makes the read fail.
         StrSql = "Select * from AA_Parametri where Id = 19"
-        RS1.Open(StrSql, Db, 3, 1)
+        RS1.Open(StrSql, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         AnnoCompetenza = RS1("Valore").Value
         RS1.Close()
 
@@ -200,7 +200,7 @@ Partial Public Class Frm_BCo
         ' takes only the company chosen in ComboBox1.
         Dim Scelta As String = If(sender Is GeneraRiscontiProvvisoriToolStripMenuItem, ComboBox1.Text.Substring(0, 2), "")
         StrSql = "Select * from AA_Aziende where BC = 0 and SequenzaReport >= 0 and (Codice = ? or ? = '') order By Codice"
-        RS1.Open(ComandoSql(StrSql, Scelta, Scelta), , 3, 1)
+        RS1.Open(ComandoSql(StrSql, Scelta, Scelta), , CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
 
         StrSql = ""
         While Not RS1.EOF
@@ -231,7 +231,7 @@ Partial Public Class Frm_BCo
         RS1.Close()
         ' This ORDER BY sorts the whole union, not just the last branch.
         StrSql = StrSql & "Order by Azienda, TblA.Account, TblA.PostingDate"
-        RS1.Open(StrSql, Db, 3, 1)
+        RS1.Open(StrSql, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         While Not RS1.EOF
             ' The last argument is the company code plus the year, for example "01-2024".
             GeneraRisconti(RS1("Azienda").Value, RS1("dbName").Value, RS1("JournalEntryId").Value, RS1("SubId").Value, RS1("Azienda").Value & "-" & AnnoCompetenza.ToString)
@@ -287,7 +287,7 @@ Partial Public Class Frm_BCo
         quer = quer & " where Year(TblA.PostingDate) = " & Anno.ToString() & " and TblC.IdMovAna is Null and TblA.CodeType <> 7995392 and TblA.Account > 'CA' Order By TblB.Account "
 
         QryElenco = quer
-        RSElenco.Open(quer, Db, 3, 1)
+        RSElenco.Open(quer, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         Call riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "", 0, 0, False, Nothing, 0, False)
         RSElenco.Close()
 
@@ -339,7 +339,7 @@ Order by Azienda, Commessa, Pdc"
 
         QryElenco = StrSql
 
-        RSElenco.Open(StrSql, Db, 3, 1)
+        RSElenco.Open(StrSql, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         Call riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "", 0, 0, False, Nothing, 0, False)
         RSElenco.Close()
 
@@ -452,7 +452,7 @@ Order By Commessa"
         StrSql = StrSql.Replace(vbTab, " ")
 
         QryElenco = StrSql
-        RSElenco.Open(StrSql, Db, 3, 1)
+        RSElenco.Open(StrSql, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         Call riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "", 0, 0, False, Nothing, 0, False)
         RSElenco.Close()
 

@@ -193,7 +193,7 @@ Partial Public Class Frm_BCo
     Private Function ScegliArchivio(Titolo As String) As String
         QryElenco = "Select Cast(DataArchiviazione as Date) as DataArchiviazione, Count(*) as Righe from BCO_ArchivioBudgetDinamico Group By Cast(DataArchiviazione as Date) Union " &
                     "Select Cast(DataArchiviazione as Date) as DataArchiviazione, Count(*) as Righe from BCO_ArchivioBudget Group By Cast(DataArchiviazione as Date) order by DataArchiviazione Desc"
-        RSElenco.Open(QryElenco, Db, 3, 1)
+        RSElenco.Open(QryElenco, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         riempio_elenco(Frmelenco, "", Frmelenco.ListView1, Titolo, 0, 0, False, Nothing, 0, False)
         RSElenco.Close()
         Frmelenco.ShowDialog()
@@ -294,7 +294,7 @@ Partial Public Class Frm_BCo
     ''' <summary>Il numero più alto della colonna (0 se la tabella è vuota).</summary>
     Private Shared Function Massimo(Colonna As String, Tabella As String) As Long
         Dim Rs As New Recordset
-        Rs.Open("Select Coalesce(Max(" & Colonna & "), 0) as N from " & Tabella, Db, 3, 1)
+        Rs.Open("Select Coalesce(Max(" & Colonna & "), 0) as N from " & Tabella, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         Massimo = Rs.Fields("N").Value
         Rs.Close()
     End Function

@@ -141,7 +141,7 @@ Partial Public Class Frm_BCo
         Db.BeginTrans()
         Try
             If NuovaVoce Then
-                Rs.Open("Select Coalesce(Max(IdMov), 0) as IdMov from BCO_MovBudgetRDVoci", Db, 3, 1)
+                Rs.Open("Select Coalesce(Max(IdMov), 0) as IdMov from BCO_MovBudgetRDVoci", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
                 UltimoIdMovCreato = Rs("IdMov").Value + 1
                 Rs.Close()
                 InserisciVoce(UltimoIdMovCreato, ComboBox1.Text.Substring(0, 2), ComboBox2.Text, ListView1.SelectedItems(0).SubItems(1).Text, Anno, 0, TextBoxCliFor.Text, TextBoxDescrizione.Text,
@@ -152,7 +152,7 @@ Partial Public Class Frm_BCo
                            TextBoxCliFor.Text, TextBoxDescrizione.Text, ComboBoxManFin.Text, Sposta, Str(Importo), Str(Val(Replace(ComboBoxPercIVA.Text, ",", "."))), NomeUtente & "", UltimoIdMovCreato).Execute()
                 ComandoSql("Delete from BCO_MovBudgetRDVociTempi where IdMov = ?", UltimoIdMovCreato).Execute()
             End If
-            Rs.Open("Select Coalesce(Max(IdMovTempi), 0) as IdMovTempi from BCO_MovBudgetRDVociTempi", Db, 3, 1)
+            Rs.Open("Select Coalesce(Max(IdMovTempi), 0) as IdMovTempi from BCO_MovBudgetRDVociTempi", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             Dim IdTempi As Long = Rs("IdMovTempi").Value
             Rs.Close()
             For Mese As Integer = 1 To 12

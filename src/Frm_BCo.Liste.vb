@@ -17,7 +17,7 @@ Partial Public Class Frm_BCo
         Dim Rs As New Recordset
 
         ' Le aziende sono scritte "Codice - Descrizione": i gestori leggono il codice con Substring(0, 2).
-        Rs.Open("Select Codice, Descrizione from AA_Aziende where SequenzaReport >= 0 order By Codice", Db, 3, 1)
+        Rs.Open("Select Codice, Descrizione from AA_Aziende where SequenzaReport >= 0 order By Codice", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         Do While Not Rs.EOF
             ComboBox1.Items.Add(Rs.Fields("Codice").Value & " - " & Rs.Fields("Descrizione").Value)
             Rs.MoveNext()
@@ -95,7 +95,7 @@ Partial Public Class Frm_BCo
         Sql &= "where A.Azienda = ? and (A.Commessa = ? or ? = 1) and A.Anno = ? and (A.PdC like ? or P.Description like ?) Group By A.PdC Order By A.PdC"
         Valori.AddRange(New Object() {ComboBox1.Text.Substring(0, 2), ComboBox2.Text, If(CheckBox2.Checked, 1, 0), CInt(ComboBox3.Text), "%" & Filtro & "%", "%" & Filtro & "%"})
 
-        RSElenco.Open(ComandoSql(Sql, Valori.ToArray()), , 3, 1)
+        RSElenco.Open(ComandoSql(Sql, Valori.ToArray()), , CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         riempio_elenco_Fisso(Me, "", ListView1, "")
         RSElenco.Close()
     End Sub
@@ -120,7 +120,7 @@ Partial Public Class Frm_BCo
         Sql = "Select V.IdMov, V.CliFor, V.Descri, V.TipoManFin, V.SpostaMesi, V.PercIVA, Cast(Coalesce(Sum(T.ImportoBudget), 0) as Decimal(15,2)) as Budget " &
               "from BCO_MovBudgetRDVoci as V Left Join BCO_MovBudgetRDVociTempi as T on V.IdMov = T.IdMov where V.Azienda = ? and V.Commessa = ? and V.Anno = ? and V.PdC = ? " &
               "Group By V.IdMov, V.CliFor, V.Descri, V.TipoManFin, V.SpostaMesi, V.PercIVA Order By V.IdMov"
-        RSElenco.Open(ComandoSql(Sql, Azienda, ComboBox2.Text, CInt(ComboBox3.Text), Conto), , 3, 1)
+        RSElenco.Open(ComandoSql(Sql, Azienda, ComboBox2.Text, CInt(ComboBox3.Text), Conto), , CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         riempio_elenco_Fisso(Me, "", ListView2, "")
         RSElenco.Close()
         For Each Voce As ListViewItem In ListView2.Items
@@ -134,7 +134,7 @@ Partial Public Class Frm_BCo
               "where TblA.Account = ? and TblA.Job = ? and Year(TblA.AccrualDate) = ? and IdMovAna is Null and TblA.CodeType <> 7995392 " &
               "and Coalesce(" & If(RadioButton2.Checked, "RefNo", "Case when TblA.Notes <> '' then TblA.Notes else TblB.Notes End") & ", '') like ? order by TblA.AccrualDate"
         Valori.AddRange(New Object() {Azienda, CInt(ComboBox3.Text), Conto, ComboBox2.Text, CInt(ComboBox3.Text), "%" & TextBox1.Text & "%"})
-        RSElenco.Open(ComandoSql(Sql, Valori.ToArray()), , 3, 1)
+        RSElenco.Open(ComandoSql(Sql, Valori.ToArray()), , CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         riempio_elenco_Fisso(Me, "", ListView4, "")
         RSElenco.Close()
     End Sub
@@ -156,7 +156,7 @@ Partial Public Class Frm_BCo
 
         Sql = "Select AnnoComp, MeseComp, AnnoFin, MeseFin, Cast(ImportoBudget as Decimal(15,2)) as Budget, Cast(0 as Decimal(15,2)) as Consuntivo, " &
               "Cast(ImportoBudget as Decimal(15,2)) as Differenza from BCO_MovBudgetRDVociTempi where IdMov = ? Order By MeseComp"
-        RSElenco.Open(ComandoSql(Sql, IdMov), , 3, 1)
+        RSElenco.Open(ComandoSql(Sql, IdMov), , CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         riempio_elenco_Fisso(Me, "", ListView3, "")
         RSElenco.Close()
 
@@ -166,7 +166,7 @@ Partial Public Class Frm_BCo
               "INNER JOIN BCO_MovBudgetRDVociMovAnaR as TblC on TblA.EntryId = TblC.IdMovAna and TblA.Line = TblC.Riga and TblC.Anno = ? " &
               "WHERE TblC.Azienda = ? and TblA.CodeType <> 7995392 and TblC.IdMov = ? Group By Month(TblA.AccrualDate)"
         Valori.AddRange(New Object() {CInt(ComboBox3.Text), Azienda, IdMov})
-        RSElenco.Open(ComandoSql(Sql, Valori.ToArray()), , 3, 1)
+        RSElenco.Open(ComandoSql(Sql, Valori.ToArray()), , CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         Valori.Clear()
         Do While Not RSElenco.EOF
             For Each Mese As ListViewItem In ListView3.Items
@@ -185,7 +185,7 @@ Partial Public Class Frm_BCo
               "INNER JOIN BCO_MovBudgetRDVociMovAnaR as TblC on TblA.EntryId = TblC.IdMovAna and TblA.Line = TblC.Riga and TblC.Anno = ? and TblC.Azienda = ? " &
               "WHERE TblA.Job = ? and TblC.IdMov = ? and TblA.CodeType <> 7995392) as TblX Group by TP, Centro, DtaComp, NrRif, Perc, Dare, Avere, NoteSTD, EntryId Order by DtaComp"
         Valori.AddRange(New Object() {CInt(ComboBox3.Text), Azienda, ComboBox2.Text, IdMov})
-        RSElenco.Open(ComandoSql(Sql, Valori.ToArray()), , 3, 1)
+        RSElenco.Open(ComandoSql(Sql, Valori.ToArray()), , CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         riempio_elenco_Fisso(Me, "", ListView5, "")
         RSElenco.Close()
     End Sub

@@ -172,7 +172,7 @@ Partial Public Class Frm_BCo
     ''' <summary>Le righe del comando in Frmelenco.</summary>
     Private Sub MostraElenco(Comando As Command)
         Cursor.Current = Cursors.WaitCursor
-        RSElenco.Open(Comando, , 3, 1)
+        RSElenco.Open(Comando, , CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "", 0, 0, False, Nothing, 0, False)
         RSElenco.Close()
         Cursor.Current = Cursors.Default

@@ -21,7 +21,7 @@ Partial Public Class Frm_BCoStorico
         For Each Lista As ComboBox In New ComboBox() {ComboBox1, ComboBox3, ComboBox5, ComboBoxMeseInizio, ComboBoxMeseFine}
             Lista.Items.Clear()
         Next
-        Rs.Open("Select Codice, Descrizione from AA_Aziende where SequenzaReport >= 0 order By Codice", Db, 3, 1)
+        Rs.Open("Select Codice, Descrizione from AA_Aziende where SequenzaReport >= 0 order By Codice", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         Do While Not Rs.EOF
             ComboBox1.Items.Add(Rs.Fields("Codice").Value & " - " & Rs.Fields("Descrizione").Value)
             Rs.MoveNext()
@@ -505,7 +505,7 @@ Partial Public Class Frm_BCoStorico
         Sql &= Archiviate(Valori, Conto:=False) & "and (A.Pdc like ? or P.Description like ?) Group By A.Pdc, P.Description Order By A.Pdc"
         Valori.AddRange(New Object() {"%" & Filtro & "%", "%" & Filtro & "%"})
 
-        RSElenco.Open(Comando(Sql, Valori.ToArray()), , 3, 1)
+        RSElenco.Open(Comando(Sql, Valori.ToArray()), , CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         riempio_elenco_Fisso(Me, "", ListView1, "")
         RSElenco.Close()
     End Sub
@@ -522,7 +522,7 @@ Partial Public Class Frm_BCoStorico
 
         Dim Sql As String = "Select " & Colonna("Descri") & " as Voce, Cast(Sum(ImportoBudget) as Decimal(15,2)) as Budget from " & Tabella() & " " &
                             Archiviate(Valori) & "Group By " & Colonna("Descri") & " Order By " & Colonna("Descri")
-        RSElenco.Open(Comando(Sql, Valori.ToArray()), , 3, 1)
+        RSElenco.Open(Comando(Sql, Valori.ToArray()), , CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         riempio_elenco_Fisso(Me, "", ListView2, "")
         RSElenco.Close()
         For Each Voce As ListViewItem In ListView2.Items
@@ -541,7 +541,7 @@ Partial Public Class Frm_BCoStorico
 
         Dim Sql As String = "Select " & Colonna("AnnoComp") & " as AnnoComp, MeseComp, Cast(Sum(ImportoBudget) as Decimal(15,2)) as Budget from " & Tabella() & " " &
                             Archiviate(Valori, True) & "Group By " & Colonna("AnnoComp") & ", MeseComp Order By MeseComp"
-        RSElenco.Open(Comando(Sql, Valori.ToArray()), , 3, 1)
+        RSElenco.Open(Comando(Sql, Valori.ToArray()), , CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         riempio_elenco_Fisso(Me, "", ListView3, "")
         RSElenco.Close()
     End Sub

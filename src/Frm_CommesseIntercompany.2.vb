@@ -763,7 +763,7 @@ Partial Public Class Frm_CommesseIntercompany
 		Dim SqlUni As String = ""
 
 		Dim Ese As String = Replace(ComboBox1.Text, "'", "''")
-		Rs.Open("Select * from CC_CommesseGruppo where Commessa = '" & Ese & "' and Progettazione = 1", Db, 3, 1)
+		Rs.Open("Select * from CC_CommesseGruppo where Commessa = '" & Ese & "' and Progettazione = 1", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
 		Dim DimensioniCS As Integer = Rs.Fields("Sequenza").Value
 		Dim DimensioniAtt As String = Replace(Rs.Fields("DescrizioneAttività").Value & "", "'", "''")
 
@@ -771,7 +771,7 @@ Partial Public Class Frm_CommesseIntercompany
 
 		Dim ListaForn As String = "''"
 
-		Rs.Open("Select * from CC_CommesseGruppo where Commessa = '" & Ese & "' and Committente = 0", Db, 3, 1)
+		Rs.Open("Select * from CC_CommesseGruppo where Commessa = '" & Ese & "' and Committente = 0", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
 		Do While Rs.EOF = False
 
 			ListaForn = ListaForn & ", '" & Replace(Rs.Fields("CodFornCommittente").Value & "", "'", "''") & "'"
@@ -781,7 +781,7 @@ Partial Public Class Frm_CommesseIntercompany
 
 
 		Rs.Close()
-		Rs.Open("Select * from CC_CommesseGruppo where Commessa = '" & Ese & "'", Db, 3, 1)
+		Rs.Open("Select * from CC_CommesseGruppo where Commessa = '" & Ese & "'", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
 
 		Dim PrimaVolta As Boolean = True
 		Do While Rs.EOF = False

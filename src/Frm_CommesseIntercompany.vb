@@ -30,8 +30,8 @@ Partial Public Class Frm_CommesseIntercompany
 
         rs = New Recordset
         ' Grouping on both columns lists a commessa once per distinct start year, so duplicates
-        ' can appear. 3 and 1 open a static, read-only cursor.
-        rs.Open("Select Commessa, AnnoPartenza from CC_CommesseGruppo Group By Commessa, AnnoPartenza Order By Commessa", Db, 3, 1)
+        ' can appear.
+        rs.Open("Select Commessa, AnnoPartenza from CC_CommesseGruppo Group By Commessa, AnnoPartenza Order By Commessa", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
 
         Do While Not rs.EOF
             ComboBox1.Items.Add(rs.Fields("Commessa").Value)

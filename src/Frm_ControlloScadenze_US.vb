@@ -36,7 +36,7 @@ Public Class Frm_ControlloScadenze_US
 
             ' SC_Mail is emptied so only this run's reminders are mailed.
             Db.Execute("Truncate Table SC_Mail")
-            Rs_ControlloScadenze.Open("Select * from SC_LockControlloScadenze where Id = 1", Db, 3, 3)
+            Rs_ControlloScadenze.Open("Select * from SC_LockControlloScadenze where Id = 1", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockOptimistic)
             ' The lock flag stays 1 while processing and is reset to 0 below.
             Rs_ControlloScadenze.Fields(1).Value = 1
             Rs_ControlloScadenze.Update()
@@ -47,7 +47,7 @@ Public Class Frm_ControlloScadenze_US
             'Primo Avviso
             StrOggetto = "Select * from SC_Scadenze where Rinnovato = 0 and Avviso1 = 0 and ContrattoChiuso = 0 and DateDiff(day, GETDATE(), Scadenza - GG_Preavviso) < 60 and Year(Scadenza) > 1900 and Scadenza > GETDATE()"
             ' Cursor 3 with lock 3 gives a static, optimistic recordset, so rows can be updated.
-            Rs_ControlloScadenze.Open(StrOggetto, Db, 3, 3)
+            Rs_ControlloScadenze.Open(StrOggetto, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockOptimistic)
             Do While Not Rs_ControlloScadenze.EOF
                 ' Apostrophes are doubled for the SQL literal. Codice goes in unquoted, so it must
                 ' be a bare SQL literal.
@@ -61,7 +61,7 @@ Public Class Frm_ControlloScadenze_US
 
             'Secondo avviso
             StrOggetto = "Select * from SC_Scadenze where Rinnovato = 0 and Avviso2 = 0 and ContrattoChiuso = 0 and DateDiff(day, GETDATE(), Scadenza - GG_Preavviso) < 30 and Year(Scadenza) > 1900 and Scadenza > GETDATE() "
-            Rs_ControlloScadenze.Open(StrOggetto, Db, 3, 3)
+            Rs_ControlloScadenze.Open(StrOggetto, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockOptimistic)
             Do While Not Rs_ControlloScadenze.EOF
                 Db.Execute("Insert INTO SC_Mail Values(" & Rs_ControlloScadenze.Fields("Codice").Value & ", '" & Replace("" & Rs_ControlloScadenze.Fields("UfficioCompetente").Value, "'", "''") & "', 2)")
                 Rs_ControlloScadenze.Fields("Avviso2").Value = 1
@@ -72,7 +72,7 @@ Public Class Frm_ControlloScadenze_US
 
             'Terzo avviso
             StrOggetto = "Select * from SC_Scadenze where Rinnovato = 0 and Avviso3 = 0 and ContrattoChiuso = 0 and DateDiff(day, GETDATE(), Scadenza - GG_Preavviso) < 10 and Year(Scadenza) > 1900 and Scadenza > GETDATE() "
-            Rs_ControlloScadenze.Open(StrOggetto, Db, 3, 3)
+            Rs_ControlloScadenze.Open(StrOggetto, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockOptimistic)
             Do While Not Rs_ControlloScadenze.EOF
                 Db.Execute("Insert INTO SC_Mail Values(" & Rs_ControlloScadenze.Fields("Codice").Value & ", '" & Replace("" & Rs_ControlloScadenze.Fields("UfficioCompetente").Value, "'", "''") & "', 3)")
                 Rs_ControlloScadenze.Fields("Avviso3").Value = 1
@@ -83,7 +83,7 @@ Public Class Frm_ControlloScadenze_US
 
             'Contratto scaduto
             StrOggetto = "Select * from SC_Scadenze where Rinnovato = 0 and ContrattoChiuso = 0 and DateDiff(day, Scadenza - GG_Preavviso, GETDATE()) > 10 and (DateDiff(day,DtaUltimoInvioMail, GETDATE()) >= 10 or DtaUltimoInvioMail is Null) and Year(Scadenza) > 1900 and Rinnovato = 0"
-            Rs_ControlloScadenze.Open(StrOggetto, Db, 3, 3)
+            Rs_ControlloScadenze.Open(StrOggetto, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockOptimistic)
             Do While Not Rs_ControlloScadenze.EOF
                 Db.Execute("Insert INTO SC_Mail Values(" & Rs_ControlloScadenze.Fields("Codice").Value & ", '" & Replace("" & Rs_ControlloScadenze.Fields("UfficioCompetente").Value, "'", "''") & "', 99)")
                 ' This stamp makes an expired contract repeat at most once every 10 days.
@@ -104,14 +104,14 @@ Public Class Frm_ControlloScadenze_US
             & "Order By SC_Mail.UfficioCompetente, SC_Mail.Avviso"
 
             ' Lock type 1 is read-only, because this pass only reads.
-            Rs_ControlloScadenze.Open(StrOggetto, Db, 3, 1)
+            Rs_ControlloScadenze.Open(StrOggetto, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
             Do While Not Rs_ControlloScadenze.EOF
 
                 ' A change of office means the buffered text belongs to the previous office, so it
                 ' is sent before the current row is appended. Primo skips the first row, which has
                 ' no text yet.
                 If Rs_ControlloScadenze.Fields("UfficioCompetente").Value <> Ufficio And Primo = False Then
-                    Rs_mail.Open("Select Mail FROM AA_Uffici WHERE Ufficio = '" & Replace(Ufficio, "'", "''") & "'", Db, 3, 1)
+                    Rs_mail.Open("Select Mail FROM AA_Uffici WHERE Ufficio = '" & Replace(Ufficio, "'", "''") & "'", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
                     objSmtp.Credentials = New System.Net.NetworkCredential("noreplay@avvisi-scadenze.example", "<SMTP_PASSWORD>")
                     objSmtp.EnableSsl = False
                     objSmtp.UseDefaultCredentials = False
@@ -171,7 +171,7 @@ Public Class Frm_ControlloScadenze_US
             ' The last office never sees a change of office, so its mail is sent here. An empty
             ' Ufficio means SC_Mail had no rows.
             If Ufficio <> "" Then
-                Rs_mail.Open("Select Mail FROM AA_Uffici WHERE Ufficio = '" & Replace(Ufficio, "'", "''") & "'", Db, 3, 1)
+                Rs_mail.Open("Select Mail FROM AA_Uffici WHERE Ufficio = '" & Replace(Ufficio, "'", "''") & "'", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
                 System.Net.ServicePointManager.Expect100Continue = True
 
                 ' You can use SecurityProtocolType.Tls or Tls11 for older versions.
@@ -195,7 +195,7 @@ Public Class Frm_ControlloScadenze_US
                 Rs_mail.Close()
             End If
 
-            Rs_ControlloScadenze.Open("Select * from SC_LockControlloScadenze where Id = 1", Db, 3, 3)
+            Rs_ControlloScadenze.Open("Select * from SC_LockControlloScadenze where Id = 1", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockOptimistic)
             Rs_ControlloScadenze.Fields(1).Value = 0
             Rs_ControlloScadenze.Update()
             Rs_ControlloScadenze.Close()

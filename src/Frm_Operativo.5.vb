@@ -133,7 +133,7 @@ CASE
             QryElenco = Qry
 
             ' In ADODB, 3 is a static cursor and 1 is read-only locking.
-            RSElenco.Open(Qry, Db, 3, 1)
+            RSElenco.Open(Qry, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "Documenti senza partite", 1000, 1000, False, Nothing, 0, False)
             Frmelenco.ShowDialog()
             ' The recordset must be closed before the next pass reopens it, because Open fails on
@@ -178,7 +178,7 @@ OltreIns:
         QryElenco = QryElenco.Replace(vbNewLine, " ")
         QryElenco = QryElenco.Replace(vbTab, " ")
 
-        RSElenco.Open(QryElenco, Db, 3, 1)
+        RSElenco.Open(QryElenco, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "Interrogazione SAL aperti", 1000, 1000, False, Nothing, 0, False)
 
         Frmelenco.ShowDialog()

@@ -7,7 +7,7 @@ Public Class Frm_ReportsBC
 
         ' StampaBilancioBC (Mod_Stampa.19.vb) takes the first two characters of ComboBox1 as the
         ' company code. BC = 1 marks the companies kept in industrial accounting (Frm_BCo.12.vb).
-        rs.Open("Select Codice, Descrizione from AA_Aziende where BC = 1 and Attiva = 1 order By Codice", Db, 3, 1)
+        rs.Open("Select Codice, Descrizione from AA_Aziende where BC = 1 and Attiva = 1 order By Codice", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         Do While Not rs.EOF
             ComboBox1.Items.Add(rs!Codice & " - " & rs!Descrizione)
             rs.MoveNext()

@@ -15,8 +15,7 @@ Partial Public Class Frm_ReportsBCo
     If ControllaAzienda() = False Then Exit Sub
 
     Dim Rs As New ADODB.Recordset
-    ' 3 and 1 are adOpenStatic and adLockReadOnly.
-    Rs.Open("Select * from AA_Queries where Id = 8", Db, 3, 1)
+    Rs.Open("Select * from AA_Queries where Id = 8", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
     Dim MyQry As String = Rs!Query.Value
     Rs.Close()
 
@@ -83,7 +82,7 @@ Partial Public Class Frm_ReportsBCo
     If ControllaAzienda() = False Then Exit Sub
 
     Dim Rs As New ADODB.Recordset
-    Rs.Open("Select * from AA_Queries where Id = 9", Db, 3, 1)
+    Rs.Open("Select * from AA_Queries where Id = 9", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
     Dim MyQry As String = Rs!Query.Value
     Rs.Close()
 
@@ -101,7 +100,7 @@ Partial Public Class Frm_ReportsBCo
   Private Sub Button14_Click(sender As Object, e As EventArgs) Handles Button14.Click
     ' Replays whatever query another button last left in QryElenco. The recordset is closed after
     ' the dialog so that the next Open finds it closed.
-    RSElenco.Open(QryElenco, Db, 3, 1)
+    RSElenco.Open(QryElenco, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
     riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "Riepilogo finanziario", 1000, 1000, False, Nothing, 0, False)
     Frmelenco.ShowDialog()
     RSElenco.Close()
@@ -111,7 +110,7 @@ Partial Public Class Frm_ReportsBCo
     If ControllaAzienda() = False Then Exit Sub
 
     Dim Rs As New ADODB.Recordset
-    Rs.Open("Select * from AA_Queries where Id = 10", Db, 3, 1)
+    Rs.Open("Select * from AA_Queries where Id = 10", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
     Dim MyQry As String = Rs!Query.Value
     Rs.Close()
 
@@ -127,7 +126,7 @@ Partial Public Class Frm_ReportsBCo
 
     QryElenco = MyQry
 
-    RSElenco.Open(QryElenco, Db, 3, 1)
+    RSElenco.Open(QryElenco, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
     riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "Riepilogo finanziario", 1000, 1000, False, Nothing, 0, False)
     Frmelenco.ShowDialog()
     RSElenco.Close()
@@ -206,7 +205,7 @@ WHERE
 
     QryElenco = myQ
 
-    RSElenco.Open(QryElenco, Db, 3, 1)
+    RSElenco.Open(QryElenco, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
     riempio_elenco(Frmelenco, "", Frmelenco.ListView1, "Dettaglio primanota PFN", 1000, 1000, False, Nothing, 0, False)
     Frmelenco.ShowDialog()
     RSElenco.Close()
@@ -221,7 +220,7 @@ WHERE
     Dim Pr As Boolean = True
     Dim MSQL As String
     MSQL = "Select Company, Account, Description, Cast(Amount as Decimal(10,2)) as Amount from ("
-    Rs.Open("Select Codice, DataBaseName from AA_Aziende where SequenzaReport >= 0", Db, 3, 1)
+    Rs.Open("Select Codice, DataBaseName from AA_Aziende where SequenzaReport >= 0", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
     Do While Not Rs.EOF
       ' Pr is True only on the first company, so UNION ALL goes only between branches. At least
       ' one company row is needed for the derived table to have a body.

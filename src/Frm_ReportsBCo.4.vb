@@ -23,9 +23,8 @@ Partial Public Class Frm_ReportsBCo
             oSheeta = oBooka.Sheets(1)
             oSheeta.Name = "Foglio 1"
             oExcel.Visible = True
-            ' 3 and 1 are the ADO static cursor and read-only lock; a static cursor allows
-            ' MoveFirst.
-            Db.Open(Sql, ModVariabili.Db, 3, 1)
+            ' A static cursor allows MoveFirst.
+            Db.Open(Sql, ModVariabili.Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             ' On an empty result the method returns here and the blank workbook stays open.
             If Db.EOF Then
                 Db.Close()

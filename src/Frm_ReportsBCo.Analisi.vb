@@ -10,7 +10,7 @@ Partial Public Class Frm_ReportsBCo
 
     ' Lists QryElenco, or the command given, in Frmelenco.
     Private Sub Elenca(ByVal Titolo As String, Optional ByVal Cmd As Command = Nothing)
-        If Cmd Is Nothing Then RSElenco.Open(QryElenco, Db, 3, 1) Else RSElenco.Open(Cmd, , 3, 1)
+        If Cmd Is Nothing Then RSElenco.Open(QryElenco, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly) Else RSElenco.Open(Cmd, , CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         riempio_elenco(Frmelenco, "", Frmelenco.ListView1, Titolo, 1000, 1000, False, Nothing, 0, False)
         Frmelenco.ShowDialog()
         RSElenco.Close()
@@ -35,7 +35,7 @@ Partial Public Class Frm_ReportsBCo
         Dim Valori As New List(Of Object) From {ComboDataTrim.Text}
         Dim Colonne As String = ""
         Dim Rs As New Recordset
-        Rs.Open("Select Codice from AA_Aziende where SequenzaReport >= 1 Order By SequenzaReport", Db, 3, 1)
+        Rs.Open("Select Codice from AA_Aziende where SequenzaReport >= 1 Order By SequenzaReport", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         Do While Not Rs.EOF
             Valori.Add(Rs!Codice.Value)
             Imposta &= ", @A" & Valori.Count & " = ?"

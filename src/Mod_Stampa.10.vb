@@ -275,7 +275,7 @@ Partial Module Mod_Stampa
 
         ' Each record is compared only with the previous one. Records of the same account and
         ' month must therefore be adjacent in QryElenco's order, or a group is split.
-        RsElenco.Open(QryElenco, Db, 3, 1)
+        RsElenco.Open(QryElenco, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
         Do Until RsElenco.EOF
 
 
@@ -311,7 +311,7 @@ Partial Module Mod_Stampa
             If Primavolta Then
 
                 ' The first two characters of ComboBox1's text are taken as the company code.
-                rs.Open("Select * From AA_Aziende where Codice = '" & Replace(Frm_ReportGH.ComboBox1.Text.Substring(0, 2), "'", "''") & "'", Db, 3, 1)
+                rs.Open("Select * From AA_Aziende where Codice = '" & Replace(Frm_ReportGH.ComboBox1.Text.Substring(0, 2), "'", "''") & "'", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
                 ScriviStringa(gfx, page, rs.Fields("RagSociale").Value, xFontP, XBrushes.Black, Xlarg(0), Y, 200, "C", True, True)
                 rs.Close()
                 Primavolta = False

@@ -74,7 +74,7 @@ Partial Module Mod_Stampa
 
         ' Cursor type 3 and lock type 1 give a static, read-only recordset. Breaks compare each
         ' row with the one before, so rows must come grouped by Commessa, then Liv0.
-        Rs.Open(QryElenco, Db, 3, 1)
+        Rs.Open(QryElenco, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
 
         Do While Not Rs.EOF
             ' Moves down one row before any break logic, so totals and headers are placed below
@@ -196,7 +196,7 @@ Partial Module Mod_Stampa
                 ' The first two characters of the combo text are read as the company code.
                 ' Substring throws if the text is shorter. Apostrophes are doubled to keep the SQL
                 ' literal intact.
-                Rs1.Open("Select * From AA_Aziende where Codice = '" & Frm_ReportsBCo.ComboBox1.Text.Substring(0, 2).Replace("'", "''") & "'", Db, 3, 1)
+                Rs1.Open("Select * From AA_Aziende where Codice = '" & Frm_ReportsBCo.ComboBox1.Text.Substring(0, 2).Replace("'", "''") & "'", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
                 ScriviStringa(gfx, page, Rs1!RagSociale, fontVoce, XBrushes.Black, PosX(0), salaY1, 150, "C", True, True, 0, 1, False)
                 Rs1.Close()
                 ScriviStringa(gfx, page, Rs!Commessa, fontTitolo, XBrushes.Red, PosX(2) - 80, salaY1, 80, "C", True, True, 1, 0.2, False)

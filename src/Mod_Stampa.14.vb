@@ -62,7 +62,7 @@ Partial Module Mod_Stampa
         Dim RigaH As Double = 0
 
         'OPENTO SEZIONI
-        rs.Open(QryElenco, Db, 3, 1)
+        rs.Open(QryElenco, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
 
 
         PosizioneY = 10
@@ -103,7 +103,7 @@ Partial Module Mod_Stampa
                 Dim LarghezzaPagina As Integer = CInt(PdfPage.Width)
                 Dim xFontIntestazione As New PdfSharp.Drawing.XFont("Calibri", 12, XFontStyle.Bold)
                 'stampa ragione sociale azienda
-                rsA.Open("Select * From AA_Aziende where Codice = '" & Frm_ReportsBCo.ComboBox1.Text.Substring(0, 2).Replace("'", "''") & "'", Db, 3, 1)
+                rsA.Open("Select * From AA_Aziende where Codice = '" & Frm_ReportsBCo.ComboBox1.Text.Substring(0, 2).Replace("'", "''") & "'", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
                 ScriviStringa(gfx, PdfPage, rsA.Fields("RagSociale").Value, xFontIntestazione, XBrushes.Black, 30, PosizioneY - 20, gfx.PageSize.Width - 60, "C", True, True, 0, 0.2, False)
                 rsA.Close()
                 PosizioneY = PosizioneY - 10

@@ -125,8 +125,7 @@ Partial Module Mod_Stampa
         ModVariabili.QryElenco = ModVariabili.QryElenco.Replace(vbTab, " ")
 
 
-        ' 3 and 1 are the ADO constants for a static, read-only cursor.
-        Rs_Report.Open(ModVariabili.QryElenco, Db, 3, 1)
+        Rs_Report.Open(ModVariabili.QryElenco, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
 
 
         ' The rows must come sorted by Liv0. A subtotal is printed each time Liv0 changes, so a
@@ -245,7 +244,7 @@ Partial Module Mod_Stampa
             If PrimoGiro Then
                 ' The company code is the first two characters of ComboBox1, with quotes doubled.
                 ' The text must have at least two characters.
-                Rs_Decimali.Open("Select * From AA_Aziende where Codice = '" & WindowsApplication1.Frm_ReportsBC.ComboBox1.Text.Substring(0, 2).Replace("'", "''") & "'", Db, 3, 1)
+                Rs_Decimali.Open("Select * From AA_Aziende where Codice = '" & WindowsApplication1.Frm_ReportsBC.ComboBox1.Text.Substring(0, 2).Replace("'", "''") & "'", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
                 ScriviStringa(gfxBis, page, Rs_Decimali.Fields("RagSociale").Value, FontNo, XBrushes.Black, Ipp(0), RigaAna, 150, "C", True, True, 0, 1, False)
 
                 Rs_Decimali.Close()

@@ -153,8 +153,7 @@ Partial Module Mod_Stampa
         ' The line breaks around Union all become spaces, so the statement goes out as one line
         ' with its words still separated.
         Testo = Testo.Replace(Chr(13) & Chr(10), " ")
-        ' 3 and 1 are the ADO values for a static cursor and read-only locking.
-        RsImm.Open(Testo, Db, 3, 1)
+        RsImm.Open(Testo, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
 
         ' With no rows the loop never runs. No header is drawn, and the code after it prints zero
         ' totals and the footer near the top of the first page.

@@ -122,7 +122,7 @@ Module Mod_Stampa
         ' Commessa is the text before " - " in ComboBox1. Single quotes are doubled so the value
         ' stays inside the SQL literal.
         StStringa = "Select * from PJ_ProgettiH  where Commessa = '" & CStr(OpArray(0)).Replace("'", "''") & "' and VersioneMaster = 1"
-        rsProgettoS.Open(StStringa, Db, 3, 1)
+        rsProgettoS.Open(StStringa, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         ' When no master version exists, IdProgetto stays 0. The initial column then repeats each
         ' grid's own amount.
         If rsProgettoS.EOF = False Then
@@ -284,7 +284,7 @@ Module Mod_Stampa
             Next
 
             If IdProgetto <> 0 Then
-                rsProgettoS.Open("Select Sum(Qta * PzzoUnitario) as Importo from PJ_ProgettiR where TipoRiga = 1 Group By Id having Id = " & IdProgetto, Db, 3, 1)
+                rsProgettoS.Open("Select Sum(Qta * PzzoUnitario) as Importo from PJ_ProgettiR where TipoRiga = 1 Group By Id having Id = " & IdProgetto, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
                 If rsProgettoS.EOF = False Then
                     ImportoRT = rsProgettoS.Fields("Importo").Value
                 Else
@@ -347,7 +347,7 @@ Module Mod_Stampa
                     ' Val turns a non-numeric column 0 into 0, which then matches SubRiga = 0.
                     StStringa = "Select Qta * PzzoUnitario as Importo from PJ_ProgettiR where Id = " & IdProgetto & " and TipoRiga = 1 and SubRiga = " & Val(.Grd1.Cell(i, 0).Text)
 
-                    rsProgettoS.Open(StStringa, Db, 3, 1)
+                    rsProgettoS.Open(StStringa, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
 
                     If rsProgettoS.EOF = False Then
                         ImportoRT = rsProgettoS.Fields("Importo").Value
@@ -401,7 +401,7 @@ Module Mod_Stampa
 
                 ' Adds row types 2 and 3 of the project found with VersioneMaster = 1 into a
                 ' single figure for the initial column.
-                rsProgettoS.Open("Select Sum(Qta * PzzoUnitario) as Importo from PJ_ProgettiR where (TipoRiga = 2 or TipoRiga = 3) Group By Id having Id = " & IdProgetto, Db, 3, 1)
+                rsProgettoS.Open("Select Sum(Qta * PzzoUnitario) as Importo from PJ_ProgettiR where (TipoRiga = 2 or TipoRiga = 3) Group By Id having Id = " & IdProgetto, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
                 If rsProgettoS.EOF = False Then
                     ImportoRT = rsProgettoS.Fields("Importo").Value
                 Else
@@ -467,7 +467,7 @@ Module Mod_Stampa
 
                 If IdProgetto <> 0 Then
 
-                    rsProgettoS.Open("Select Qta * PzzoUnitario as Importo from PJ_ProgettiR where Id = " & IdProgetto & " and TipoRiga = 2 and SubRiga = " & Val(.Grd2.Cell(i, 0).Text), Db, 3, 1)
+                    rsProgettoS.Open("Select Qta * PzzoUnitario as Importo from PJ_ProgettiR where Id = " & IdProgetto & " and TipoRiga = 2 and SubRiga = " & Val(.Grd2.Cell(i, 0).Text), Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
 
                     If rsProgettoS.EOF = False Then
                         ImportoRT = rsProgettoS.Fields("Importo").Value

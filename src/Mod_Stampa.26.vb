@@ -35,8 +35,8 @@ Partial Module Mod_Stampa
         Dim rst As New ADODB.Recordset
         Dim st As ADODB.Stream
         st = New ADODB.Stream
-        ' Type 1 is binary, so the image field is written to disk as raw bytes.
-        st.Type = 1
+        ' Binary, so the image field is written to disk as raw bytes.
+        st.Type = ADODB.StreamTypeEnum.adTypeBinary
         '02/12/2019
         '---------------------------------
         'Apertura del file di stream
@@ -49,7 +49,7 @@ Partial Module Mod_Stampa
 
         With RSElenco
             ' Quotes are doubled so the code stays inside the SQL literal.
-            .Open("Select * from AA_Aziende_Lettere where Codice = '" & Replace(CartaAzienda, "'", "''") & "'", Db, 3, 1)
+            .Open("Select * from AA_Aziende_Lettere where Codice = '" & Replace(CartaAzienda, "'", "''") & "'", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
             st.Write(.Fields("Lettera").Value)
         End With
         A = 0
@@ -77,7 +77,7 @@ Partial Module Mod_Stampa
 
         PrintForm.PictureBox6.Image = System.Drawing.Image.FromStream(New IO.MemoryStream(IO.File.ReadAllBytes("C:\windows\temp\Lettera_" & Format(A, "000") & ".jpg")))
         Gfx.DrawImage(PrintForm.PictureBox6.Image, 0, 0, Pagina.Width, Pagina.Height)
-        rst.Open(QryElenco, Db, 3, 1)
+        rst.Open(QryElenco, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
         Dim IntestazioneCentrale As String = "Direzione Amministrativa"
         ' Separators follow the current culture: 1234.5 gives "1,234.50" or "1.234,50".
         Dim Pagamento As String = "€ " & Format(rst.Fields("TaxableAmount").Value, "#,##0.00") & ".="
@@ -138,7 +138,7 @@ Partial Module Mod_Stampa
                 ' letterhead instead of being appended after it.
                 st.Close()
                 st.Open()
-                RSElenco.Open("Select * from AA_Firme where Id = 1", Db, 3, 1)
+                RSElenco.Open("Select * from AA_Firme where Id = 1", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
                 st.Write(RSElenco.Fields("Firma").Value)
                 RSElenco.Close()
                 ' Same retry rule as the letterhead: a locked Firma_000.jpg moves the save to

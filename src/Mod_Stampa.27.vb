@@ -85,7 +85,7 @@ Partial Module Mod_Stampa
 
         ' The company code is the first two characters of ComboBox1, and fewer than two characters
         ' throws. RagSociale is read from the first row, so the code must exist in AA_Aziende.
-        Rs1.Open("Select * From AA_Aziende where Codice = '" & Frm_ReportsBCo.ComboBox1.Text.Substring(0, 2).Replace("'", "''") & "'", Db, 3, 1)
+        Rs1.Open("Select * From AA_Aziende where Codice = '" & Frm_ReportsBCo.ComboBox1.Text.Substring(0, 2).Replace("'", "''") & "'", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
 
         ScriviStringa(gfx, MyPage, "Società:", Fnt9, XBrushes.Black, Colonna(0) + 250, riga, 150, "S", False, False, 0, 1, False)
         riga = riga + 14
@@ -333,8 +333,8 @@ Partial Module Mod_Stampa
             Sql1 = Sql1.Replace(vbTab, " ")
 
             ' Sql1 aggregates with no GROUP BY, so it always returns exactly one row; when nothing
-            ' matches, its columns are NULL. 3 and 1 are adOpenStatic and adLockReadOnly.
-            Rs.Open(Sql1, Db, 3, 1)
+            ' matches, its columns are NULL.
+            Rs.Open(Sql1, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
 
             '' Riga del conto
             ScriviStringa(gfx, MyPage, Voce & ".", Fnt9, XBrushes.DarkBlue, Colonna(0), riga, Colonna(1) - Colonna(0), "S", False, False, 0, 1, False)
@@ -403,7 +403,7 @@ Partial Module Mod_Stampa
             ' Sql2 uses the same filters as Sql1. A is the chosen-date value and B the prior
             ' year-end, matching the summary columns.
             If StampaDettaglio = True Then
-                Rs.Open(Sql2, Db, 3, 1)
+                Rs.Open(Sql2, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
 
                 While Not Rs.EOF
 
@@ -436,7 +436,7 @@ Partial Module Mod_Stampa
                         riga = 40
 
 
-                        Rs1.Open("Select * From AA_Aziende where Codice = '" & Frm_ReportsBCo.ComboBox1.Text.Substring(0, 2).Replace("'", "''") & "'", Db, 3, 1)
+                        Rs1.Open("Select * From AA_Aziende where Codice = '" & Frm_ReportsBCo.ComboBox1.Text.Substring(0, 2).Replace("'", "''") & "'", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
 
                         ScriviStringa(gfx, MyPage, "Società:", Fnt9, XBrushes.Black, Colonna(0) + 250, riga, 150, "S", False, False, 0, 1, False)
                         riga = riga + 14
@@ -649,7 +649,7 @@ Partial Module Mod_Stampa
         gfx.DrawImage(PrintForm.PictureBox8.Image, 50, riga, PrintForm.PictureBox8.Width * 0.5, PrintForm.PictureBox8.Height * 0.5)
         riga = 40
 
-        Rs1.Open("Select * From AA_Aziende where Codice = '" & Frm_ReportsBCo.ComboBox1.Text.Substring(0, 2).Replace("'", "''") & "'", Db, 3, 1)
+        Rs1.Open("Select * From AA_Aziende where Codice = '" & Frm_ReportsBCo.ComboBox1.Text.Substring(0, 2).Replace("'", "''") & "'", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
 
         ScriviStringa(gfx, MyPage, "Società:", Fnt9, XBrushes.Black, Colonna(0) + 250, riga, 150, "S", False, False, 0, 1, False)
         riga = riga + 14

@@ -121,7 +121,7 @@ Partial Module Mod_Stampa
         Dim ListaAziende As String = "("
 
         'Costruzione lista aziende
-        Rs2.Open("Select Codice from AA_Aziende where SequenzaReport >= 1", Db, 3, 1)
+        Rs2.Open("Select Codice from AA_Aziende where SequenzaReport >= 1", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
         ' Single quotes in each code are doubled so the code can be embedded in the IN list.
         While Not Rs2.EOF
             ListaAziende = ListaAziende & "'" & Replace(Rs2.Fields("Codice").Value & "", "'", "''") & "', "
@@ -134,7 +134,7 @@ Partial Module Mod_Stampa
 
         ' NDB is the count of all report companies. It is later reduced per page to place the
         ' aggregate column.
-        Rs2.Open("Select Count(*) as N from AA_Aziende where SequenzaReport >= 1", Db, 3, 1)
+        Rs2.Open("Select Count(*) as N from AA_Aziende where SequenzaReport >= 1", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
         Dim NDB As Object
         NDB = Rs2.Fields("N").Value
         Rs2.Close()
@@ -144,12 +144,12 @@ Partial Module Mod_Stampa
         ' two, and pass 3 prints the aggregate of all companies on page two.
         For q As Integer = 1 To 3
             If q <= 2 Then
-                Rs2.Open("Select * from AA_Aziende where SequenzaReport >= " & aziendePartenza & " and SequenzaReport <= " & aziendeArrivo & " Order By SequenzaReport", Db, 3, 1)
+                Rs2.Open("Select * from AA_Aziende where SequenzaReport >= " & aziendePartenza & " and SequenzaReport <= " & aziendeArrivo & " Order By SequenzaReport", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
             Else
                 ' This pass runs the all-company query once. It is driven by the first company in
                 ' the current range (11 to 20), so when no company has such a number the aggregate
                 ' column is not drawn.
-                Rs2.Open("Select Top 1 * from AA_Aziende where SequenzaReport >= " & aziendePartenza & " and SequenzaReport <= " & aziendeArrivo & " Order By SequenzaReport", Db, 3, 1)
+                Rs2.Open("Select Top 1 * from AA_Aziende where SequenzaReport >= " & aziendePartenza & " and SequenzaReport <= " & aziendeArrivo & " Order By SequenzaReport", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
             End If
 
 
@@ -267,7 +267,7 @@ ORDER BY
                 SQL = SQL.Replace(ControlChars.CrLf, " ")
                 SQL = SQL.Replace(ControlChars.Tab, " ")
                 ' Static, read-only cursor (3, 1).
-                Rs.Open(SQL, Db, 3, 1)
+                Rs.Open(SQL, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
                 riga = 10
                 primavolta = True
                 sommariga = ""
@@ -337,7 +337,7 @@ ORDER BY
                         ' Headings are placed by counting companies, while values are placed by
                         ' SequenzaReport. The two line up only when sequence numbers run without
                         ' gaps from 1 on the first page and from 11 on the second.
-                        Rs1.Open("Select * From AA_Aziende where SequenzaReport >= " & aziendePartenza & " and SequenzaReport <= " & aziendeArrivo & " order By SequenzaReport", Db, 3, 1)
+                        Rs1.Open("Select * From AA_Aziende where SequenzaReport >= " & aziendePartenza & " and SequenzaReport <= " & aziendeArrivo & " order By SequenzaReport", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
                         While Not Rs1.EOF
                             Pos = Pos + 1
                             ' A company column starts at x = 190 + (Pos − 1) × 100 and is 90 wide,

@@ -79,7 +79,7 @@ Partial Module Mod_Stampa
 
         ' Rows must come sorted by AnnoFin and MeseFin. Period breaks and subtotals compare each
         ' row only with the one before it.
-        Rs.Open(QryElenco, Db, 3, 1)
+        Rs.Open(QryElenco, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
         Dim AnnoFin As Integer
         Dim MeseFin As Integer
         Dim SQL As String
@@ -198,7 +198,7 @@ Partial Module Mod_Stampa
             "Left Join DorbeVan_Net.dbo.MA_Jobs as C on A.Commessa = C.Job " &
             "where Riga = 2 and AnnoFin = " & Rs!AnnoFin & " and MeseFin = " & Rs!MeseFin & " and (GroupCode = '" & Replace(Rs!Gruppo & "", "'", "''") & "' or Commessa = '" & Replace(Rs!Gruppo & "", "'", "''") & "')"
 
-            Rp1.Open(SQL, Db, 3, 1)
+            Rp1.Open(SQL, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
 
             Do While Not Rp1.EOF
 
@@ -235,7 +235,7 @@ Partial Module Mod_Stampa
 
                         Dim PrimoPagamento As Boolean = True
 
-                        Rp2.Open(SQL, Db, 3, 1)
+                        Rp2.Open(SQL, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
 
                         Do While Not Rp2.EOF
 
@@ -254,7 +254,7 @@ Partial Module Mod_Stampa
                                     SQL = "Select A.DocNo, A.DocumentDate from DorbeVan_Net.dbo.MA_Saledoc as A " &
                       "Left Join (Select Top 1 SaledocId, ReferenceDocumentId from DorbeVan_Net.dbo.MA_SaledocDetail where SaleDocId = " & Val(Rp2!SaleDocId) & " and OffSet <> '') as B on A.SaleDocId = B.ReferenceDocumentId " &
                       "where B.SaleDocId =  " & Val(Rp2!SaleDocId)
-                                    Rp.Open(SQL, Db, 3, 1)
+                                    Rp.Open(SQL, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
                                     If Not Rp.EOF Then
                                         ScriviStringa(gfx, page, "SAL " & Rp!DocNo & " " & Rp!DocumentDate, Font2, PdfSharp.Drawing.XBrushes.Black, Pos(7), Riga, Pos(8) - Pos(7), "S")
                                     Else

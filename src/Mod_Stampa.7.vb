@@ -56,7 +56,7 @@ Partial Module Mod_Stampa
 
         ' Static, read-only cursor. The pass switch at the end rewinds it with MoveFirst, which a
         ' forward-only cursor would not allow.
-        rs2.Open(QryElenco, Db, 3, 1)
+        rs2.Open(QryElenco, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         Do
 
             ' Every pass restarts at this height and moves down by the same steps for each row and
@@ -71,7 +71,7 @@ Partial Module Mod_Stampa
             Dim ValPrec(40) As Double
 
 
-            rs3.Open("Select Count(*) as NSoc From AA_Aziende where SequenzaReport >= 1", Db, 3, 1)
+            rs3.Open("Select Count(*) as NSoc From AA_Aziende where SequenzaReport >= 1", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             ' Column index of the AGGREGATO block on page 2, which holds when exactly ten
             ' companies sit on page 1. With 14 companies, 4 go on page 2 in columns 1 to 4 and the
             ' aggregate lands in column 5 = 14 - 9.
@@ -133,9 +133,9 @@ Partial Module Mod_Stampa
                         ' Headings and amounts are matched only by position, so ordering by
                         ' SequenzaReport has to follow the order of the amount fields in
                         ' QryElenco.
-                        rs3.Open("Select * From AA_Aziende where SequenzaReport < 11 and SequenzaReport >= 1 order By SequenzaReport", Db, 3, 1)
+                        rs3.Open("Select * From AA_Aziende where SequenzaReport < 11 and SequenzaReport >= 1 order By SequenzaReport", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
                     Else
-                        rs3.Open("Select * From AA_Aziende where SequenzaReport > 10 order By SequenzaReport", Db, 3, 1)
+                        rs3.Open("Select * From AA_Aziende where SequenzaReport > 10 order By SequenzaReport", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
                     End If
 
 

@@ -76,9 +76,9 @@ Partial Module Mod_Stampa
         DodicesimeSchermo = 1
         Linea = 0
 
-        ' 3 and 1 are adOpenStatic and adLockReadOnly. The query must expose DescriLivo, Descri
+        ' The query must expose DescriLivo, Descri
         ' and the ordinal fields 3 to 10, with rows grouped by level.
-        rs.Open(ModVariabili.QryElenco, ModVariabili.Db, 3, 1)
+        rs.Open(ModVariabili.QryElenco, ModVariabili.Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
 
 
         YVerticale = 10
@@ -110,7 +110,7 @@ Partial Module Mod_Stampa
 
                 ' ComboBox1 text must have at least two characters. Its first two are the company
                 ' code, with quotes doubled so the SQL literal stays intact.
-                rsAz.Open("Select * From AA_Aziende where Codice = '" & Frm_ReportsBCo.ComboBox1.Text.Substring(0, 2).Replace("'", "''") & "'", ModVariabili.Db, 3, 1)
+                rsAz.Open("Select * From AA_Aziende where Codice = '" & Frm_ReportsBCo.ComboBox1.Text.Substring(0, 2).Replace("'", "''") & "'", ModVariabili.Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
                 ScriviStringa(gfx, page, rsAz.Fields("RagSociale").Value, Intestazione, XBrushes.Black, 30, YVerticale - 20, 300, "S", False)
                 rsAz.Close()
 

@@ -120,9 +120,8 @@ Partial Module Mod_Stampa
 
         y += 30
         FontNormal = New PdfSharp.Drawing.XFont("Calibri", 10, PdfSharp.Drawing.XFontStyle.Regular)
-        ' 3 and 1 are adOpenStatic and adLockReadOnly, giving a read-only snapshot that is walked
-        ' forward once.
-        RsElenco.Open(QryElenco, Db, 3, 1)
+        ' A read-only snapshot that is walked forward once.
+        RsElenco.Open(QryElenco, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
         Do While Not RsElenco.EOF
             x = 50
             ' Starts a new page when the next 10-point row plus margin would pass the bottom edge.
@@ -425,7 +424,7 @@ Partial Module Mod_Stampa
             ' connection Db, so all five databases must be reachable from it. ISNULL turns the
             ' NULL that Sum gives over no matching rows into 0, so Importo never receives DBNull.
             myQuery = "Select '" & CodAzienda & "' as Azienda, isNull(Sum(TaxableAmount), 0) as Importo from " & NomeDb & ".dbo.MA_PurchaseDocDetail where OffSet = 'CB0709040052' and Year(DocumentDate) = " & Anno & " and Packing = ''"
-            RsElenco.Open(myQuery, Db, 3, 1)
+            RsElenco.Open(myQuery, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
             ScriviStringa(XGFX, MyPage, "Conto CB0709040052 ordinario", FontNormal, PdfSharp.Drawing.XBrushes.Black, 50, y, 280, "S")
             Importo = RsElenco.Fields("Importo").Value
             ScriviStringa(XGFX, MyPage, Importo.ToString("#,##0.00"), FontNormal, PdfSharp.Drawing.XBrushes.Black, 250, y, 80, "D")
@@ -437,7 +436,7 @@ Partial Module Mod_Stampa
             y += 12
             myQuery = "Select '" & CodAzienda & "' as Azienda, isNull(Sum(TaxableAmount), 0) as Importo from " & NomeDb & ".dbo.MA_PurchaseDocDetail where OffSet = 'CB0701010010' and Year(DocumentDate) = " & Anno & " and Packing = ''"
 
-            RsElenco.Open(myQuery, Db, 3, 1)
+            RsElenco.Open(myQuery, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
             ScriviStringa(XGFX, MyPage, "Conto CB0701010010 ordinario", FontNormal, PdfSharp.Drawing.XBrushes.Black, 50, y, 280, "S")
             Importo = RsElenco.Fields("Importo").Value
             ScriviStringa(XGFX, MyPage, Importo.ToString("#,##0.00"), FontNormal, PdfSharp.Drawing.XBrushes.Black, 250, y, 80, "D")
@@ -449,7 +448,7 @@ Partial Module Mod_Stampa
             ' Packing = 'ST' marks extraordinary rows and Packing = '' marks ordinary ones. Rows
             ' with any other Packing value are counted in neither figure.
             myQuery = "Select '" & CodAzienda & "' as Azienda, isNull(Sum(TaxableAmount), 0) as Importo from " & NomeDb & ".dbo.MA_PurchaseDocDetail where OffSet = 'CB0709040052' and Year(DocumentDate) = " & Anno & " and Packing = 'ST'"
-            RsElenco.Open(myQuery, Db, 3, 1)
+            RsElenco.Open(myQuery, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
             ScriviStringa(XGFX, MyPage, "Conto CB0709040052 straordinario", FontNormal, PdfSharp.Drawing.XBrushes.Black, 50, y, 280, "S")
             Importo = RsElenco.Fields("Importo").Value
             ScriviStringa(XGFX, MyPage, Importo.ToString("#,##0.00"), FontNormal, PdfSharp.Drawing.XBrushes.Black, 250, y, 80, "D")
@@ -459,7 +458,7 @@ Partial Module Mod_Stampa
             y += 12
 
             myQuery = "Select '" & CodAzienda & "' as Azienda, isNull(Sum(TaxableAmount), 0) as Importo from " & NomeDb & ".dbo.MA_PurchaseDocDetail where OffSet = 'CB0701010010' and Year(DocumentDate) = " & Anno & " and Packing = 'ST'"
-            RsElenco.Open(myQuery, Db, 3, 1)
+            RsElenco.Open(myQuery, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
             ScriviStringa(XGFX, MyPage, "Conto CB0701010010 straordinario", FontNormal, PdfSharp.Drawing.XBrushes.Black, 50, y, 280, "S")
             Importo = RsElenco.Fields("Importo").Value
             ScriviStringa(XGFX, MyPage, Importo.ToString("#,##0.00"), FontNormal, PdfSharp.Drawing.XBrushes.Black, 250, y, 80, "D")

@@ -56,7 +56,7 @@ Partial Public Class PrintForm
         If Gruppo <> "" Then
             ' The group code is expected to exist. If the query returns no row, reading Fields at
             ' EOF raises an ADODB error.
-            RS_1.Open("Select * from " & NDataBase & ".dbo.MA_JobGroups where GroupCode = '" & Replace(Gruppo, "'", "''") & "'", Db, 3, 1)
+            RS_1.Open("Select * from " & NDataBase & ".dbo.MA_JobGroups where GroupCode = '" & Replace(Gruppo, "'", "''") & "'", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
             Descrizione = RS_1.Fields("Description").Value
             RS_1.Close()
         End If
@@ -233,10 +233,10 @@ Partial Public Class PrintForm
             _Font = New Font("Calibri", 9, GraphicsUnit.World)
             ' A description is looked up first as a job group and then as a single job. If neither
             ' exists, reading Fields at EOF raises an error.
-            RS_1.Open("Select ISNULL(Description, '') as Description from Briririo_Net.dbo.MA_JobGroups where GroupCode = '" & Replace(RS.Fields("Commessa").Value.ToString, "'", "''") & "'", Db, 3, 1)
+            RS_1.Open("Select ISNULL(Description, '') as Description from Briririo_Net.dbo.MA_JobGroups where GroupCode = '" & Replace(RS.Fields("Commessa").Value.ToString, "'", "''") & "'", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
             If RS_1.EOF = True Then
                 RS_1.Close()
-                RS_1.Open("Select ISNULL(Description, '') as Description from Briririo_Net.dbo.MA_Jobs where Job = '" & Replace(RS.Fields("Commessa").Value.ToString, "'", "''") & "'", Db, 3, 1)
+                RS_1.Open("Select ISNULL(Description, '') as Description from Briririo_Net.dbo.MA_Jobs where Job = '" & Replace(RS.Fields("Commessa").Value.ToString, "'", "''") & "'", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
             End If
             Stampa(e, 2, 0, _Font, _defaultBrush, "S", RS_1.Fields("Description").Value, CurrentY, False, Nothing, False)
             RS_1.Close()
@@ -250,7 +250,7 @@ Partial Public Class PrintForm
             "from DorbeVan_Net.dbo.MA_Jobs as A Left Join CC_CME as B on A.Job = B.Commessa Left Join CC_CentriDiCosto as C on B.Codice = C.CME " &
             "where B.Livello = 1 Group By GroupCode having GroupCode = '" & Replace(RS.Fields("Commessa").Value.ToString.ToUpper, "'", "''") & "'"
 
-            RS_1.Open(sSQL, Db, 3, 1)
+            RS_1.Open(sSQL, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
             If RS_1.EOF = False Then Appoggio = RS_1.Fields("Importo").Value
             RS_1.Close()
 

@@ -92,7 +92,7 @@ Partial Public Class PrintForm
         If Gruppo <> "" Then
             ' The quote doubling keeps an apostrophe in the code from ending the SQL literal.
             ' Cursor 3 and lock 1 are ADODB's static cursor and read-only lock.
-            RSAux.Open("Select * from " & NDataBase & ".dbo.MA_JobGroups where GroupCode = '" & Replace(Gruppo, "'", "''") & "'", Db, 3, 1)
+            RSAux.Open("Select * from " & NDataBase & ".dbo.MA_JobGroups where GroupCode = '" & Replace(Gruppo, "'", "''") & "'", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
             ' Gruppo must match a row in MA_JobGroups. On an empty result, reading Fields raises
             ' an error.
             DescrizioneGruppo = RSAux.Fields("Description").Value
@@ -125,7 +125,7 @@ Partial Public Class PrintForm
 
         CME = False
         If NDataBase = "Briririo_Net" Then
-            RSAux.Open("Select Top 1 Commessa from CC_CME where Commessa = '" & Replace(Commessax, "'", "''") & "'", Db, 3, 1)
+            RSAux.Open("Select Top 1 Commessa from CC_CME where Commessa = '" & Replace(Commessax, "'", "''") & "'", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
             If Not RSAux.EOF Then
                 CME = True
             End If
@@ -320,7 +320,7 @@ Partial Public Class PrintForm
                         "Group By C.Codice"
                 End If
                 ' Stampo CME
-                RSAux.Open(s, Db, 3, 1)
+                RSAux.Open(s, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
                 If Not RSAux.EOF Then
                     Stampa(e, 4, 5, _Font, _defaultBrush, "D", Format(RSAux.Fields("Importo").Value, "#,##0;(#,##0)"), CurrentY, True, Nothing, False)
                     TotRiga = RSAux.Fields("Importo").Value
@@ -430,7 +430,7 @@ Partial Public Class PrintForm
             SL = "Select Sum(PAGATO) as Pagato, Sum(DAPAGARE) as DaPagare " & _
                  "FROM CC_PAGATO_DAPAGARE_" & SuffissoTabelle & " where CostCenter = '" & Replace(CStr(RS("Codice").Value), "'", "''") & "' AND Job in ('" & commessa1 & "') " & _
                  "GROUP BY CostCenter"
-            RSAux.Open(SL, Db, 3, 1)
+            RSAux.Open(SL, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
             If Not RSAux.EOF Then
                 ' The query's Pagato is negated both for printing and for TotOrdine(22).
                 ' TotOrdine(24) subtracts the raw value, so the two use opposite signs of the same

@@ -103,7 +103,7 @@ Partial Public Class PrintForm
                             "Left Join " & ModVariabili.NDataBase & ".dbo.MA_Banks as TblC on TblB.Account = TblC.Account " &
                             "where AccTpl = 'GC' and TblA.DocNo = '" & Replace(frm_Pagamenti.ComboBox3.Text, "'", "''") & "' and DebitCreditSign = 4980737"
             ' Mode 3 is a static cursor and 1 is read-only. Only the first row's fields are used.
-            RS.Open(Qry, Db, 3, 1)
+            RS.Open(Qry, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             Banca = RS.Fields("Description").Value
             _BancaAgenzia = RS.Fields("Address").Value
             _BancaCap = RS.Fields("ZIPCode").Value
@@ -123,7 +123,7 @@ Partial Public Class PrintForm
                             "Left Join " & ModVariabili.NDataBase & ".dbo.MA_BanksAccounts as TblD on TblC.Bank = TblD.Bank " &
                             "where TblA.DocNo = '" & Replace(frm_Pagamenti.ComboBox3.Text, "'", "''") & "' and DebitCreditSign = 4980736 and TblD.Account Like 'AC04%' " &
                             " and Year(TblA.AccrualDate) = " & Year(Now)
-            RS.Open(Qry, Db, 3, 1)
+            RS.Open(Qry, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             If RS.EOF = False Then
                 sBanca = RS.Fields("Description").Value
                 sAgenzia = RS.Fields("City").Value
@@ -131,7 +131,7 @@ Partial Public Class PrintForm
             End If
             RS.Close()
 
-            RS.Open("Select * from " & ModVariabili.NDataBase & ".dbo.MA_Company", Db, 3, 1)
+            RS.Open("Select * from " & ModVariabili.NDataBase & ".dbo.MA_Company", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             sMittente = RS.Fields("CompanyName").Value
             ' In this branch the payer and the payee account holder are the same company.
             sAzienda = sMittente
@@ -144,7 +144,7 @@ Partial Public Class PrintForm
                             "Left Join " & ModVariabili.NDataBase & ".dbo.MA_Banks as TblC on TblB.Account = TblC.Account " &
                             "where AccTpl = 'PAG' and TblA.DocNo = '" & Replace(frm_Pagamenti.ComboBox3.Text, "'", "''") & "' and DebitCreditSign = 4980737 " &
                             " and Year(TblB.AccrualDate) = " & Year(Now)
-            RS.Open(Qry, Db, 3, 1)
+            RS.Open(Qry, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             Banca = RS.Fields("Description").Value
             _BancaAgenzia = RS.Fields("Address").Value
             _BancaCap = RS.Fields("ZIPCode").Value
@@ -163,7 +163,7 @@ Partial Public Class PrintForm
             Qry = "Select * from " & ModVariabili.NDataBase2 & ".dbo.MA_Banks as TblC " &
                             "Left Join " & ModVariabili.NDataBase2 & ".dbo.MA_BanksAccounts as TblD on TblC.Bank = TblD.Bank " &
                             "where TblC.Bank = '" & Replace(Nome(UBound(Nome)), "'", "''") & "' and TblD.Account <> ''"
-            RS.Open(Qry, Db, 3, 1)
+            RS.Open(Qry, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             ' If no bank account row matches, the default bank, branch and IBAN values set above
             ' stay in place.
             If RS.EOF = False Then
@@ -173,14 +173,14 @@ Partial Public Class PrintForm
             End If
             RS.Close()
 
-            RS.Open("Select * from " & ModVariabili.NDataBase & ".dbo.MA_Company", Db, 3, 1)
+            RS.Open("Select * from " & ModVariabili.NDataBase & ".dbo.MA_Company", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             sMittente = RS.Fields("CompanyName").Value
             RS.Close()
 
 
             ' The payee company is read from the second database, while the sender comes from the
             ' first.
-            RS.Open("Select * from " & ModVariabili.NDataBase2 & ".dbo.MA_Company", Db, 3, 1)
+            RS.Open("Select * from " & ModVariabili.NDataBase2 & ".dbo.MA_Company", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             sAzienda = RS.Fields("CompanyName").Value
             RS.Close()
 
@@ -318,7 +318,7 @@ Partial Public Class PrintForm
         ' This uses the class-level RS. It stays open until every field below has been read and is
         ' closed only after the signature.
         If RS.State <> ADODB.ObjectStateEnum.adStateClosed Then RS.Close()
-        RS.Open(ModVariabili.QryElenco, Db, 3, 1)
+        RS.Open(ModVariabili.QryElenco, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
 
         Dim Titolare As String = "Direzione Amministrativa"
         Dim sImporto As String = "€ " & Format(RS.Fields("TaxableAmount").Value, "#,##0.00") & ".="
@@ -390,7 +390,7 @@ Partial Public Class PrintForm
                     BinaryStream.Type = ADODB.StreamTypeEnum.adTypeBinary
                     BinaryStream.Open()
                     ' Only the signature row with Id 1 is read.
-                    ModVariabili.RSElenco.Open("Select * from AA_Firme where Id = 1", ModVariabili.Db, 3, 1)
+                    ModVariabili.RSElenco.Open("Select * from AA_Firme where Id = 1", ModVariabili.Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
                     BinaryStream.Write(ModVariabili.RSElenco.Fields("Firma").Value)
                     ModVariabili.RSElenco.Close()
                     ' Option 2 overwrites an existing file of the same name.

@@ -105,7 +105,7 @@ Partial Public Class PrintForm
 
         ' Single quotes are doubled so the code can sit inside the SQL literal. Cursor type 3 and
         ' lock type 1 are ADODB's adOpenStatic and adLockReadOnly.
-        RSlogo.Open("Select Logo from AA_Aziende where Codice = '" & Replace(Azienda4, "'", "''") & "'", Db, 3, 1)
+        RSlogo.Open("Select Logo from AA_Aziende where Codice = '" & Replace(Azienda4, "'", "''") & "'", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
 
         Dim TemplateCashFlow As Integer = 0
         Dim NumeroLogo As Integer = 0
@@ -146,7 +146,7 @@ ww:
         font.Dispose()
         font = New Drawing.Font("Arial", 14, GraphicsUnit.World)
         If FrmCashFlow.ComboBox1.Text <> "" Then
-            RSElenco.Open("Select RagSociale FROM AA_Aziende where Codice = '" & Replace(Mid(FrmCashFlow.ComboBox1.Text, 1, 2), "'", "''") & "'", Db, 3, 1)
+            RSElenco.Open("Select RagSociale FROM AA_Aziende where Codice = '" & Replace(Mid(FrmCashFlow.ComboBox1.Text, 1, 2), "'", "''") & "'", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             stringSize = e.Graphics.MeasureString("Stampa FORECASH - Azienda: " & RSElenco.Fields("RagSociale").Value, _bodyFont)
             ' Centers the title inside the margins. For example, with pageWidth 1000, leftMargin
             ' 25 and a text width of 400, x = 500 - 200 + 25 = 325.

@@ -288,8 +288,7 @@ Module Stampe_Cantieri
 
         Iniz = True
         CurrentY = 0
-        ' 3 and 1 are the ADO constants adOpenStatic and adLockReadOnly.
-        rs.Open(Comando, Db, 3, 1)
+        rs.Open(Comando, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
 
         ' With no rows the loop never runs. No header is drawn, and the totals below are all zero.
         While rs.EOF = False
@@ -379,7 +378,7 @@ Module Stampe_Cantieri
                 ' In group mode the heading shows the group code and its MA_JobGroups description
                 ' instead of the job picked in ComboBox1.
                 If Gruppo <> "" Then
-                    NewrSet.Open("Select * from " & NDataBase & ".dbo.MA_JobGroups where GroupCode = '" & SqlTesto(Gruppo) & "'", Db, 3, 1)
+                    NewrSet.Open("Select * from " & NDataBase & ".dbo.MA_JobGroups where GroupCode = '" & SqlTesto(Gruppo) & "'", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
                     TmpC = NewrSet.Fields("Description").Value
                     NewrSet.Close()
                 End If
@@ -721,7 +720,7 @@ Ripeti:
             If CommCMEgruppo = "CINIS-ATF" And TipoStampa = 3003 Then CommCMEgruppo = "CINIS-APP"
             'Controllo se e' un Gruppo gestito tramite CME
             If NDataBase = "Briririo_Net" Then
-                rs2.Open("Select Top 1 Commessa from CC_CME where Commessa = '" & SqlTesto(CommCMEgruppo) & "'", Db, 3, 1)
+                rs2.Open("Select Top 1 Commessa from CC_CME where Commessa = '" & SqlTesto(CommCMEgruppo) & "'", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
                 If rs2.EOF = False Then
                     CME = True
                 End If
@@ -736,7 +735,7 @@ Ripeti:
             End If
 
             If Gruppo <> "" Then
-                rs2.Open("Select * from " & NDataBase & ".dbo.MA_JobGroups where GroupCode = '" & SqlTesto(Gruppo) & "'", Db, 3, 1)
+                rs2.Open("Select * from " & NDataBase & ".dbo.MA_JobGroups where GroupCode = '" & SqlTesto(Gruppo) & "'", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
                 nome_gruppo = rs2.Fields("Description").Value
                 rs2.Close()
             End If
@@ -897,7 +896,7 @@ Ripeti:
         Dim Comando As String = ""
 
 
-        RS.Open(QryElenco, Db, 3, 1)
+        RS.Open(QryElenco, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
 
         While RS.EOF = False
 
@@ -947,7 +946,7 @@ Ripeti:
 
                     ' An empty result leaves Budget at 0 and prints "0". rs2 is closed before any
                     ' reopen, because an ADO recordset cannot be opened while it is already open.
-                    rs2.Open(Comando, Db, 3, 1)
+                    rs2.Open(Comando, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
                     If rs2.EOF = False Then
                         Budget = rs2.Fields("Importo").Value
 
@@ -957,7 +956,7 @@ Ripeti:
                         ' TaxableAmount of the second job's purchase order lines.
                         If CommCMEgruppo = "CINIS-APP1" And RS.Fields("Descrizione").Value = "Strutture e accessori" And Gruppo = "" Then
                             Comando = "Select Sum(TaxableAmount) as BudgetCME from Briririo_Net.dbo.MA_PurchaseOrdDetails where Job = 'CINIS-ATF'"
-                            rs2.Open(Comando, Db, 3, 1)
+                            rs2.Open(Comando, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
                             Budget = Budget - rs2.Fields("BudgetCME").Value
                             rs2.Close()
                         End If
@@ -1261,7 +1260,7 @@ Ripeti:
         _Font = New XFont("Arial", 11)
         ' Logo of the job's client company, stored as binary in AA_Aziende and passed through an
         ' ADODB.Stream to a temporary JPEG file.
-        rs2.Open("Select Logo from AA_Aziende as A left Join CC_CommesseGruppo as B on A.Codice = B.Azienda and B.Committente = 1 where Commessa = '" & SqlTesto(Frm_CommesseIntercompany.ComboBox1.Text) & "'", Db, 3, 1)
+        rs2.Open("Select Logo from AA_Aziende as A left Join CC_CommesseGruppo as B on A.Codice = B.Azienda and B.Committente = 1 where Commessa = '" & SqlTesto(Frm_CommesseIntercompany.ComboBox1.Text) & "'", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
 
         Dim ADOdbS As New ADODB.Stream
         ADOdbS.Type = ADODB.StreamTypeEnum.adTypeBinary
@@ -1455,14 +1454,14 @@ Ripeti:
         Dim Comando As String = ""
 
 
-        RS.Open(QryElenco, Db, 3, 1)
+        RS.Open(QryElenco, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
 
         While RS.EOF = False
 
 
             _Font = New XFont("Calibri", 6, XFontStyle.Regular)
             ' The company name is looked up in AA_Aziende by the row's Azienda code, once per row.
-            rs2.Open("Select * from AA_Aziende where Codice = '" & SqlTesto(RS.Fields("Azienda").Value) & "'", Db, 3, 1)
+            rs2.Open("Select * from AA_Aziende where Codice = '" & SqlTesto(RS.Fields("Azienda").Value) & "'", Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
             Stampa(gfx2, 2, 0, _Font, brush, "S", rs2.Fields("RagSociale").Value.ToString.ToUpper, CurrentY, False, , False, 30)
             rs2.Close()
             _Font = New XFont("Calibri", 7, XFontStyle.Regular)
