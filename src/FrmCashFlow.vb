@@ -6,7 +6,7 @@ Public Class FrmCashFlow
         Dim rs As New Recordset
 
         ' The reports take the first two characters of ComboBox1 as the company code (AA_Aziende.Codice).
-        ' The blank entry prints the group (PrintForm.5.vb).
+        ' The blank entry prints the group (PrintForm.ForeCash.vb).
         ComboBox1.Items.Add("")
         rs.Open("Select Codice, Descrizione from AA_Aziende where Attiva = 1 order By Codice", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         Do While Not rs.EOF

@@ -28,7 +28,7 @@ Partial Public Class FrmMDI
         Me.Close()
     End Sub
 
-    ' Interrogazioni › BCo storico (the same window as Frm_BCo's "BCo storico", Frm_BCo.8.vb)
+    ' Interrogazioni › BCo storico (the same window as Frm_BCo's "BCo storico", Frm_BCo.Riclassifica.vb)
     Private Sub ToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem1.Click
         Frm_BCoStorico.ShowDialog()
     End Sub
@@ -40,7 +40,7 @@ Partial Public Class FrmMDI
     ''' <summary>
     ''' The report reads QryElenco (Commessa, Mese, ImportoBdg, ImportoAC, ImportoAP by Commessa,
     ''' year 2023 replaced by the chosen one): its text is kept in AA_Queries, as the other report
-    ''' queries (Frm_ReportsBCo.2.vb), under Id 11.
+    ''' queries (Frm_ReportsBCo.ForecastPFN.vb), under Id 11.
     ''' </summary>
     Private Sub ReportSituazioneCommesseOperativeToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ReportSituazioneCommesseOperativeToolStripMenuItem.Click
         Dim Rs As New Recordset

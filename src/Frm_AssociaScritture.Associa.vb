@@ -4,7 +4,7 @@ Partial Public Class Frm_AssociaScritture
     ''' "Associa": collega le righe di analitica selezionate in ListView1 (EntryId SubItems(14),
     ''' Line SubItems(15)) alla voce di budget selezionata in ListView2 (IdMov SubItems(1)), con le
     ''' righe di BCO_MovBudgetRDVociMovAnaR scritte come dall'associazione automatica
-    ''' (Frm_BCo.11.vb): segno e importo della riga di primanota collegata. Una voce senza mesi
+    ''' (Frm_BCo.AssociaAnalitica.vb): segno e importo della riga di primanota collegata. Una voce senza mesi
     ''' riceve prima i suoi dodici mesi. Poi ricarica la lista delle scritture.
     ''' </summary>
     Private Sub Button4_Click(sender As Object, e As EventArgs)

@@ -2,12 +2,12 @@ Imports ADODB
 
 ''' <summary>
 ''' Archivi del budget e generazione del budget. Un archivio è la situazione del budget di tutte
-''' le aziende a una data (DataArchiviazione), come la leggono i report (Frm_ReportsBCo, Mod_Stampa.28,
+''' le aziende a una data (DataArchiviazione), come la leggono i report (Frm_ReportsBCo, Mod_Stampa.DirezionaleCommesse,
 ''' Frm_Grafici): quello del 01/01 è il budget d'inizio anno, in BCO_ArchivioBudget (senza voci né
 ''' anno: l'anno è quello della data), gli altri in BCO_ArchivioBudgetDinamico. Il budget d'inizio
 ''' anno è BCO_MovBudgetRD.ImportoBGTInizio, BCO_MovBudgetRDVociTempi.ImportoBudgetStorico e
 ''' BCO_BudgetRD; il budget di un anno si scrive come lo scrive l'importazione da Excel
-''' (Frm_BCo.4.vb): conto, voci numerate da Max(IdMov) + 1, mesi da Max(IdMovTempi) + 1.
+''' (Frm_BCo.ImportaBudget.vb): conto, voci numerate da Max(IdMov) + 1, mesi da Max(IdMovTempi) + 1.
 ''' </summary>
 Partial Public Class Frm_BCo
     Inherits System.Windows.Forms.Form

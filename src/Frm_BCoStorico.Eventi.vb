@@ -4,7 +4,7 @@ Imports ADODB
 ''' BCo storico: la finestra di Frm_BCo sul budget archiviato. ComboBox5 sceglie l'archiviazione
 ''' (DataArchiviazione): quelle del 01/01 stanno in BCO_ArchivioBudget (senza voci né anno di
 ''' competenza: l'anno è quello dell'archiviazione), le altre in BCO_ArchivioBudgetDinamico, come
-''' nei report (Mod_Stampa.28). ListView1 conti (1 Conto, 2 Descrizione, 3 Budget), ListView2 voci
+''' nei report (Mod_Stampa.DirezionaleCommesse). ListView1 conti (1 Conto, 2 Descrizione, 3 Budget), ListView2 voci
 ''' (1 Voce, 2 Budget), ListView3 mesi (1 AnnoComp, 2 MeseComp, 3 Budget). Un archivio non ha
 ''' movimenti associati: ListView4 e ListView5 restano vuote.
 ''' </summary>

@@ -5,8 +5,8 @@ Public Class Frm_ReportsBC
     Private Sub Frm_ReportsBC_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim rs As New Recordset
 
-        ' StampaBilancioBC (Mod_Stampa.19.vb) takes the first two characters of ComboBox1 as the
-        ' company code. BC = 1 marks the companies kept in industrial accounting (Frm_BCo.12.vb).
+        ' StampaBilancioBC (Mod_Stampa.BilancioBC.vb) takes the first two characters of ComboBox1 as the
+        ' company code. BC = 1 marks the companies kept in industrial accounting (Frm_BCo.Verifiche.vb).
         rs.Open("Select Codice, Descrizione from AA_Aziende where BC = 1 and Attiva = 1 order By Codice", Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         Do While Not rs.EOF
             ComboBox1.Items.Add(rs!Codice & " - " & rs!Descrizione)

@@ -9,7 +9,7 @@ Partial Public Class PrintForm
     Private OldFatturaCantiere As String
 
     ''' <summary>
-    ''' Command on Db with positional ? parameters, all text, as Frm_BCo.13's ComandoSql builds them.
+    ''' Command on Db with positional ? parameters, all text, as Frm_BCo.Risconti's ComandoSql builds them.
     ''' </summary>
     Private Function ComandoDirezione(ByVal Sql As String, ByVal ParamArray Valori() As Object) As ADODB.Command
         Dim cmd As New ADODB.Command

@@ -33,7 +33,7 @@ CREATE TABLE IF NOT EXISTS AA_Commesse (
   Commessa VARCHAR(50)
 );
 
--- Edited with riempio_TabellaEdit (Frm_BCo.12.vb:297).
+-- Edited with riempio_TabellaEdit (Frm_BCo.Verifiche.vb).
 CREATE TABLE IF NOT EXISTS AA_ContiImpropri (
   Codice VARCHAR(50) NOT NULL,
   Commessa VARCHAR(50) NOT NULL,
@@ -60,7 +60,7 @@ CREATE TABLE IF NOT EXISTS AA_PdC (
   PercIVA DECIMAL(19,4)
 );
 
--- Rows 8, 9 and 10 hold the SQL text of reports (Frm_ReportsBCo.2.vb).
+-- Rows 8, 9 and 10 hold the SQL text of reports (Frm_ReportsBCo.ForecastPFN.vb).
 CREATE TABLE IF NOT EXISTS AA_Queries (
   Id INT NOT NULL,
   Query TEXT
@@ -79,7 +79,7 @@ CREATE TABLE IF NOT EXISTS AA_Utenti (
   TipoUtente INT NOT NULL DEFAULT 1
 );
 
--- Deeds registry, edited with riempio_TabellaEdit (FrmMDI.5.vb:126-138).
+-- Deeds registry, edited with riempio_TabellaEdit (FrmMDI.AttiOrdini.vb).
 CREATE TABLE IF NOT EXISTS AT_Commesse (
   Codice VARCHAR(50) NOT NULL PRIMARY KEY
 );
@@ -100,7 +100,7 @@ CREATE TABLE IF NOT EXISTS BC_CentriDiCosto (
   Descrizione VARCHAR(255)
 );
 
--- Positional: Frm_BCo.6.vb:298 (13 values). Frm_BCo.5.vb:295 selects 14 (one more, [Nome origine]).
+-- Positional: Frm_BCo.ImportaImpropri.vb (13 values). Frm_BCo.BilancioConti.vb selects 14 (one more, [Nome origine]).
 CREATE TABLE IF NOT EXISTS BC_MovimentiCoGe (
   Azienda VARCHAR(20),
   Id INT,
@@ -128,7 +128,7 @@ CREATE TABLE IF NOT EXISTS BC_MovimentiGL (
   Credit DECIMAL(19,4)
 );
 
--- Positional: Frm_BCo.7.vb:270 (12 expressions).
+-- Positional: Frm_BCo.ImportaContabilita.vb (12 expressions).
 CREATE TABLE IF NOT EXISTS BC_MovimentiIndustriale (
   Azienda VARCHAR(20),
   Id INT,
@@ -144,7 +144,7 @@ CREATE TABLE IF NOT EXISTS BC_MovimentiIndustriale (
   IdCOGE INT
 );
 
--- Positional: Frm_BCo.9.vb:156 (4 expressions; the 4th is 1 for balance-sheet accounts).
+-- Positional: Frm_BCo.PianoConti.vb (4 expressions; the 4th is 1 for balance-sheet accounts).
 CREATE TABLE IF NOT EXISTS BC_PianoDeiConti (
   Azienda VARCHAR(20),
   Conto VARCHAR(50),
@@ -152,7 +152,7 @@ CREATE TABLE IF NOT EXISTS BC_PianoDeiConti (
   Patrimoniale TINYINT
 );
 
--- Positional: Frm_BCo.8.vb:129-215 (6 values).
+-- Positional: Frm_BCo.Riclassifica.vb (6 values).
 CREATE TABLE IF NOT EXISTS `BC_Riclassifiche_P&L` (
   ContoDa VARCHAR(50),
   ContoA VARCHAR(50),
@@ -191,7 +191,7 @@ CREATE TABLE IF NOT EXISTS BCO_BudgetRD (
   ImportoBGTInizio DECIMAL(19,4)
 );
 
--- Edited with riempio_TabellaEdit (Frm_BCo.12.vb:288, 293).
+-- Edited with riempio_TabellaEdit (Frm_BCo.Verifiche.vb).
 CREATE TABLE IF NOT EXISTS BCO_CliForIntercompany (
   Azienda VARCHAR(20) NOT NULL,
   Tipo VARCHAR(10) NOT NULL,
@@ -202,7 +202,7 @@ CREATE TABLE IF NOT EXISTS BCO_ContiPatrimoniali (
   Conto VARCHAR(50) NOT NULL PRIMARY KEY
 );
 
--- Updated in place through a recordset (Frm_BCo.4.vb:115-129).
+-- Updated in place through a recordset (Frm_BCo.ImportaBudget.vb).
 CREATE TABLE IF NOT EXISTS BCO_MovBudgetRD (
   Azienda VARCHAR(20) NOT NULL,
   Commessa VARCHAR(50) NOT NULL,
@@ -213,7 +213,7 @@ CREATE TABLE IF NOT EXISTS BCO_MovBudgetRD (
   PRIMARY KEY (Azienda, Commessa, PdC, Anno)
 );
 
--- IdMov = Max(IdMov) + 1 (Frm_BCo.4.vb:64); rows deleted through a recordset (Frm_BCo.3.vb:302).
+-- IdMov = Max(IdMov) + 1 (Frm_BCo.ImportaBudget.vb); rows deleted through a recordset (Frm_BCo.Voci.vb).
 CREATE TABLE IF NOT EXISTS BCO_MovBudgetRDVoci (
   IdMov INT NOT NULL PRIMARY KEY,
   Azienda VARCHAR(20),
@@ -231,7 +231,7 @@ CREATE TABLE IF NOT EXISTS BCO_MovBudgetRDVoci (
   Utente VARCHAR(50)
 );
 
--- Positional: Frm_BCo.11.vb:371 (11 values).
+-- Positional: Frm_BCo.AssociaAnalitica.vb (11 values).
 CREATE TABLE IF NOT EXISTS BCO_MovBudgetRDVociMovAnaR (
   Azienda VARCHAR(20),
   IdMovAna INT,
@@ -246,7 +246,7 @@ CREATE TABLE IF NOT EXISTS BCO_MovBudgetRDVociMovAnaR (
   Stato VARCHAR(10)
 );
 
--- Positional: Frm_BCo.3.vb:106 (6 values; the snapshot is kept per company and year, 3.vb:99, 132).
+-- Positional: Frm_BCo.Voci.vb (6 values; the snapshot is kept per company and year).
 CREATE TABLE IF NOT EXISTS BCO_MovBudgetRDVociMovAnaRCompleto (
   Azienda VARCHAR(20),
   IdMovAna INT,
@@ -272,7 +272,7 @@ CREATE TABLE IF NOT EXISTS BCO_MovBudgetRDVociSingole_New (
   CliFor VARCHAR(50)
 );
 
--- Positional: Frm_BCo.11.vb:359 (9 values), same order as the AddNew of Frm_BCo.4.vb:101-109.
+-- Positional: Frm_BCo.AssociaAnalitica.vb (9 values), same order as the AddNew of Frm_BCo.ImportaBudget.vb.
 CREATE TABLE IF NOT EXISTS BCO_MovBudgetRDVociTempi (
   IdMovTempi INT,
   IdMov INT,
@@ -343,7 +343,7 @@ CREATE TABLE IF NOT EXISTS CC_Archivio_Autorizzazioni (
   DtaApprovazione DATETIME
 );
 
--- Family CC_BudgetStorico_<SuffissoTabelle>. Positional: FrmMDI.3.vb:134 (_CC) and :145 (_IE), 3 values.
+-- Family CC_BudgetStorico_<SuffissoTabelle>. Positional: FrmMDI.Avvio.vb (_CC and _IE), 3 values.
 CREATE TABLE IF NOT EXISTS CC_BudgetStorico_CC (
   Commessa VARCHAR(50),
   CentroDiCosto VARCHAR(50),
@@ -590,7 +590,7 @@ CREATE TABLE IF NOT EXISTS Scr_BC_MovimentiCG_Excel (
   `Nr. movimento` VARCHAR(50)
 );
 
--- The 4th sheet column is the registration date (Frm_BCo.7.vb:259).
+-- The 4th sheet column is the registration date (Frm_BCo.ImportaContabilita.vb).
 CREATE TABLE IF NOT EXISTS Scr_BC_MovimentiIndustriale_Excel (
   `Nr. movimento` VARCHAR(50),
   `Nr. tipo di costo` VARCHAR(50),
@@ -610,7 +610,7 @@ CREATE TABLE IF NOT EXISTS Scr_BC_PianoDeiConti_Excel (
 );
 
 -- Filled by the procedures of 30_procedures.sql. Scr_MA_ChartOfAccounts_AD is UNIONed as
--- SELECT * with three columns (Frm_BCo.8.vb:296): exactly these three, in this order.
+-- SELECT * with three columns (Frm_BCo.Riclassifica.vb): exactly these three, in this order.
 CREATE TABLE IF NOT EXISTS Scr_MA_ChartOfAccounts_AD (
   Azienda VARCHAR(20),
   Account VARCHAR(50),
@@ -637,7 +637,7 @@ CREATE TABLE IF NOT EXISTS Scr_MA_PurchaseOrd_App_AD (
   CompanyName VARCHAR(255)
 );
 
--- Cash flow. Most XX_ tables are only read whole (SELECT *, Excel export of FrmMDI.4.vb:49-61,
+-- Cash flow. Most XX_ tables are only read whole (SELECT *, Excel export of FrmMDI.CashFlow.vb,
 -- grids): where the code names no column, they hold a company and an amount.
 CREATE TABLE IF NOT EXISTS XX_Actual (
   Azienda VARCHAR(20),

@@ -2,7 +2,7 @@
 -- program uses. They are written once in Briririo_Net and copied with CREATE TABLE ... LIKE
 -- into DorbeVan_Net (another company database is added the same way).
 -- Enum columns (DebitCreditSign, CodeType, DocumentType, ...) hold the ERP's INT codes.
--- Primary keys only where the program deletes rows through a recordset (Frm_BCo.12.vb:181-195).
+-- Primary keys only where the program deletes rows through a recordset (Frm_BCo.Verifiche.vb).
 -- MA_ChartOfAccounts keeps Account, Description as its first two columns: Frm_ListaVoci reads
 -- the description by position.
 SET NAMES utf8mb4;

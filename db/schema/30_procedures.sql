@@ -7,8 +7,8 @@ USE XX_ForeCash;
 
 DELIMITER //
 
--- Chart of accounts of every company (Azienda, Account, Description), for Frm_BCo.4.vb:262,
--- Frm_BCo.5.vb:104 and Frm_BCo.8.vb:267.
+-- Chart of accounts of every company (Azienda, Account, Description), for Frm_BCo.ImportaBudget.vb,
+-- Frm_BCo.BilancioConti.vb and Frm_BCo.Riclassifica.vb.
 CREATE OR REPLACE PROCEDURE MA_ChartOfAccounts_AD()
 BEGIN
   DECLARE Fine INT DEFAULT 0;
@@ -33,7 +33,7 @@ BEGIN
 END//
 
 -- Cost accounting entry lines of every company, tagged with the company code, for
--- Frm_BCo.12.vb:330 and Frm_BCo.13.vb:32.
+-- Frm_BCo.Verifiche.vb and Frm_BCo.Risconti.vb.
 CREATE OR REPLACE PROCEDURE MA_CostAccEntriesDetail_AD()
 BEGIN
   DECLARE Fine INT DEFAULT 0;
@@ -59,7 +59,7 @@ BEGIN
 END//
 
 -- Purchase orders awaiting approval, for the list "Elenco ordini da approvare" of user Utente
--- (FrmMDI.5.vb:162, 196): every order of every company with a line not yet approved
+-- (FrmMDI.AttiOrdini.vb): every order of every company with a line not yet approved
 -- (MA_PurchaseOrdDetails.ReferenceDocNo other than 'OK'), with its supplier's name (supplier
 -- CustSuppType 3211265). The user's previous rows are replaced; other users' rows stay.
 CREATE OR REPLACE PROCEDURE MA_PurchaseOrd_App_AD(IN Utente VARCHAR(50))
