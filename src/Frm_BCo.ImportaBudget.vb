@@ -5,7 +5,6 @@ Partial Public Class Frm_BCo
 
     Private Sub ImportaBudgetDaExcelToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ImportaBudgetDaExcelToolStripMenuItem.Click
         Dim PathFile As String
-        Dim LibBDC As String
         Dim Finestra As String
         Dim Xls_App As Object
         Dim Xls_Wb As Excel.Workbook
@@ -33,11 +32,9 @@ Partial Public Class Frm_BCo
             MsgBox("Importazione annullata.....", MsgBoxStyle.Information, "Importazione dati budget")
             Exit Sub
         End If
-        LibBDC = PathFile
-        Debug.Print(LibBDC)
         Xls_App = CreateObject("Excel.Application")
         Try
-            Xls_App.Workbooks.Open(LibBDC)
+            Xls_App.Workbooks.Open(PathFile)
         Catch
             Xls_App.Quit()
             Throw

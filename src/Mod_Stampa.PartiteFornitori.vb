@@ -242,7 +242,7 @@ GeneraDocumento:
         Yold = Y
         For y1 = 0 To UBound(Righe)
             Testo = Righe(y1)
-            If Testo.ToString.Length <> 0 Then
+            If Testo.Length <> 0 Then
                 sizee = gfx.MeasureString(Testo, Carattere)
                 If sizee.Width < L Then
 

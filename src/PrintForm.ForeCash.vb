@@ -235,7 +235,7 @@ ww:
 
                 stringSize = e.Graphics.MeasureString(tabellaCF.Cell(1, co).Text, font)
                 ' A value in parentheses is treated as negative and printed in red.
-                If tabellaCF.Cell(1, co).Text.ToString.Contains("(") Then
+                If tabellaCF.Cell(1, co).Text.Contains("(") Then
                     e.Graphics.DrawString(tabellaCF.Cell(1, co).Text, font, _defaultBrushRed, x - stringSize.Width, y)
                 Else
                     e.Graphics.DrawString(tabellaCF.Cell(1, co).Text, font, _defaultBrush, x - stringSize.Width, y)
@@ -253,7 +253,7 @@ ww:
                 For co = 1 To ColonneCF
                     x = x + larghezza
                     stringSize = e.Graphics.MeasureString(tabellaCF.Cell(r, co).Text, font)
-                    If tabellaCF.Cell(r, co).Text.ToString.Contains("(") Then
+                    If tabellaCF.Cell(r, co).Text.Contains("(") Then
                         e.Graphics.DrawString(tabellaCF.Cell(r, co).Text, font, _defaultBrushRed, x - stringSize.Width, y)
                     Else
                         e.Graphics.DrawString(tabellaCF.Cell(r, co).Text, font, _defaultBrush, x - stringSize.Width, y)
@@ -286,7 +286,7 @@ ww:
                 x = x + larghezza
 
                 stringSize = e.Graphics.MeasureString(tabellaCF.Cell(12, co).Text, font)
-                If tabellaCF.Cell(12, co).Text.ToString.Contains("(") Then
+                If tabellaCF.Cell(12, co).Text.Contains("(") Then
                     e.Graphics.DrawString(tabellaCF.Cell(12, co).Text, font, _defaultBrushRed, x - stringSize.Width, y)
                 Else
                     e.Graphics.DrawString(tabellaCF.Cell(12, co).Text, font, _defaultBrush, x - stringSize.Width, y)
@@ -306,7 +306,7 @@ ww:
                 For co = 1 To ColonneCF
                     x = x + larghezza
                     stringSize = e.Graphics.MeasureString(tabellaCF.Cell(r, co).Text, font)
-                    If tabellaCF.Cell(r, co).Text.ToString.Contains("(") Then
+                    If tabellaCF.Cell(r, co).Text.Contains("(") Then
                         e.Graphics.DrawString(tabellaCF.Cell(r, co).Text, font, _defaultBrushRed, x - stringSize.Width, y)
                     Else
                         e.Graphics.DrawString(tabellaCF.Cell(r, co).Text, font, _defaultBrush, x - stringSize.Width, y)
@@ -337,7 +337,7 @@ ww:
                 x = x + larghezza
 
                 stringSize = e.Graphics.MeasureString(tabellaCF.Cell(26 + TemplateCashFlow, co).Text, font)
-                If tabellaCF.Cell(26 + TemplateCashFlow, co).Text.ToString.Contains("(") Then
+                If tabellaCF.Cell(26 + TemplateCashFlow, co).Text.Contains("(") Then
                     e.Graphics.DrawString(tabellaCF.Cell(26 + TemplateCashFlow, co).Text, font, _defaultBrushRed, x - stringSize.Width, y)
                 Else
                     e.Graphics.DrawString(tabellaCF.Cell(26 + TemplateCashFlow, co).Text, font, _defaultBrush, x - stringSize.Width, y)
@@ -351,7 +351,7 @@ ww:
                 x = x + larghezza
 
                 stringSize = e.Graphics.MeasureString(tabellaCF.Cell(28 + TemplateCashFlow, co).Text, font)
-                If tabellaCF.Cell(28 + TemplateCashFlow, co).Text.ToString.Contains("(") Then
+                If tabellaCF.Cell(28 + TemplateCashFlow, co).Text.Contains("(") Then
                     e.Graphics.DrawString(tabellaCF.Cell(28 + TemplateCashFlow, co).Text, font, _defaultBrushRed, x - stringSize.Width, y)
                 Else
                     e.Graphics.DrawString(tabellaCF.Cell(28 + TemplateCashFlow, co).Text, font, _defaultBrush, x - stringSize.Width, y)
@@ -368,7 +368,7 @@ ww:
                 For co = 1 To ColonneCF
                     x = x + larghezza
                     stringSize = e.Graphics.MeasureString(tabellaCF.Cell(r, co).Text, font)
-                    If tabellaCF.Cell(r, co).Text.ToString.Contains("(") Then
+                    If tabellaCF.Cell(r, co).Text.Contains("(") Then
                         e.Graphics.DrawString(tabellaCF.Cell(r, co).Text, font, _defaultBrushRed, x - stringSize.Width, y)
                     Else
                         e.Graphics.DrawString(tabellaCF.Cell(r, co).Text, font, _defaultBrush, x - stringSize.Width, y)
@@ -411,7 +411,7 @@ ww:
                     ' For the balance rows 32 to 34, empty cells are skipped and the text is
                     ' measured but not drawn.
                     If tabellaCF.Cell(r, co).Text <> "" Then
-                        If tabellaCF.Cell(r, co).Text.ToString.Contains("(") Then
+                        If tabellaCF.Cell(r, co).Text.Contains("(") Then
                             e.Graphics.DrawString(tabellaCF.Cell(r, co).Text, font, _defaultBrushRed, x - stringSize.Width, y)
                         Else
                             e.Graphics.DrawString(tabellaCF.Cell(r, co).Text, font, _defaultBrush, x - stringSize.Width, y)
@@ -439,7 +439,7 @@ ww:
             For co = 1 To ColonneCF
                 x = x + larghezza
                 stringSize = e.Graphics.MeasureString(tabellaCF.Cell(35 + TemplateCashFlow, co).Text, font)
-                If tabellaCF.Cell(35 + TemplateCashFlow, co).Text.ToString.Contains("(") Then
+                If tabellaCF.Cell(35 + TemplateCashFlow, co).Text.Contains("(") Then
                     e.Graphics.DrawString(tabellaCF.Cell(35 + TemplateCashFlow, co).Text, font, _defaultBrushRed, x - stringSize.Width, y)
                 Else
                     e.Graphics.DrawString(tabellaCF.Cell(35 + TemplateCashFlow, co).Text, font, _defaultBrush, x - stringSize.Width, y)
@@ -467,7 +467,7 @@ ww:
                     For col = 1 To ColonneCF
                         x = x + larghezza
                         stringSize = e.Graphics.MeasureString(tabellaCFAdd.Cell(row, col).Text, font)
-                        If tabellaCFAdd.Cell(row, col).Text.ToString.Contains("(") Then
+                        If tabellaCFAdd.Cell(row, col).Text.Contains("(") Then
                             e.Graphics.DrawString(tabellaCFAdd.Cell(row, col).Text, font, _defaultBrushRed, x - stringSize.Width, y)
                         Else
                             e.Graphics.DrawString(tabellaCFAdd.Cell(row, col).Text, font, _defaultBrush, x - stringSize.Width, y)
@@ -490,7 +490,7 @@ ww:
                     x = x + larghezza
 
                     stringSize = e.Graphics.MeasureString(FrmCashFlow.Grd1.Cell(37, co).Text, font)
-                    If FrmCashFlow.Grd1.Cell(37, co).Text.ToString.Contains("(") Then
+                    If FrmCashFlow.Grd1.Cell(37, co).Text.Contains("(") Then
                         e.Graphics.DrawString(FrmCashFlow.Grd1.Cell(37, co).Text, font, _defaultBrushRed, x - stringSize.Width, y)
                     Else
                         e.Graphics.DrawString(FrmCashFlow.Grd1.Cell(37, co).Text, font, _defaultBrush, x - stringSize.Width, y)
@@ -536,7 +536,7 @@ ww:
                 x = x + larghezza
 
                 stringSize = e.Graphics.MeasureString(tabellaCF.Cell(1, co).Text, font)
-                If tabellaCF.Cell(1, co).Text.ToString.Contains("(") Then
+                If tabellaCF.Cell(1, co).Text.Contains("(") Then
                     e.Graphics.DrawString(tabellaCF.Cell(1, co).Text, font, _defaultBrushRed, x - stringSize.Width, y)
                 Else
                     e.Graphics.DrawString(tabellaCF.Cell(1, co).Text, font, _defaultBrush, x - stringSize.Width, y)
@@ -553,7 +553,7 @@ ww:
                 For co = 13 To ColonneCF
                     x = x + larghezza
                     stringSize = e.Graphics.MeasureString(tabellaCF.Cell(r, co).Text, font)
-                    If tabellaCF.Cell(r, co).Text.ToString.Contains("(") Then
+                    If tabellaCF.Cell(r, co).Text.Contains("(") Then
                         e.Graphics.DrawString(tabellaCF.Cell(r, co).Text, font, _defaultBrushRed, x - stringSize.Width, y)
                     Else
                         e.Graphics.DrawString(tabellaCF.Cell(r, co).Text, font, _defaultBrush, x - stringSize.Width, y)
@@ -576,7 +576,7 @@ ww:
                 x = x + larghezza
 
                 stringSize = e.Graphics.MeasureString(tabellaCF.Cell(12, co).Text, font)
-                If tabellaCF.Cell(12, co).Text.ToString.Contains("(") Then
+                If tabellaCF.Cell(12, co).Text.Contains("(") Then
                     e.Graphics.DrawString(tabellaCF.Cell(12, co).Text, font, _defaultBrushRed, x - stringSize.Width, y)
                 Else
                     e.Graphics.DrawString(tabellaCF.Cell(12, co).Text, font, _defaultBrush, x - stringSize.Width, y)
@@ -593,7 +593,7 @@ ww:
                 For co = 13 To ColonneCF
                     x = x + larghezza
                     stringSize = e.Graphics.MeasureString(tabellaCF.Cell(r, co).Text, font)
-                    If tabellaCF.Cell(r, co).Text.ToString.Contains("(") Then
+                    If tabellaCF.Cell(r, co).Text.Contains("(") Then
                         e.Graphics.DrawString(tabellaCF.Cell(r, co).Text, font, _defaultBrushRed, x - stringSize.Width, y)
                     Else
                         e.Graphics.DrawString(tabellaCF.Cell(r, co).Text, font, _defaultBrush, x - stringSize.Width, y)
@@ -615,7 +615,7 @@ ww:
                 x = x + larghezza
 
                 stringSize = e.Graphics.MeasureString(tabellaCF.Cell(26, co).Text, font)
-                If tabellaCF.Cell(26, co).Text.ToString.Contains("(") Then
+                If tabellaCF.Cell(26, co).Text.Contains("(") Then
                     e.Graphics.DrawString(tabellaCF.Cell(26, co).Text, font, _defaultBrushRed, x - stringSize.Width, y)
                 Else
                     e.Graphics.DrawString(tabellaCF.Cell(26, co).Text, font, _defaultBrush, x - stringSize.Width, y)
@@ -630,7 +630,7 @@ ww:
                 x = x + larghezza
 
                 stringSize = e.Graphics.MeasureString(tabellaCF.Cell(28, co).Text, font)
-                If tabellaCF.Cell(28, co).Text.ToString.Contains("(") Then
+                If tabellaCF.Cell(28, co).Text.Contains("(") Then
                     e.Graphics.DrawString(tabellaCF.Cell(28, co).Text, font, _defaultBrushRed, x - stringSize.Width, y)
                 Else
                     e.Graphics.DrawString(tabellaCF.Cell(28, co).Text, font, _defaultBrush, x - stringSize.Width, y)
@@ -647,7 +647,7 @@ ww:
                 For co = 13 To ColonneCF
                     x = x + larghezza
                     stringSize = e.Graphics.MeasureString(tabellaCF.Cell(r, co).Text, font)
-                    If tabellaCF.Cell(r, co).Text.ToString.Contains("(") Then
+                    If tabellaCF.Cell(r, co).Text.Contains("(") Then
                         e.Graphics.DrawString(tabellaCF.Cell(r, co).Text, font, _defaultBrushRed, x - stringSize.Width, y)
                     Else
                         e.Graphics.DrawString(tabellaCF.Cell(r, co).Text, font, _defaultBrush, x - stringSize.Width, y)
@@ -681,7 +681,7 @@ ww:
                 For co = 13 To ColonneCF
                     x = x + larghezza
                     stringSize = e.Graphics.MeasureString(tabellaCF.Cell(r, co).Text, font)
-                    If tabellaCF.Cell(r, co).Text.ToString.Contains("(") Then
+                    If tabellaCF.Cell(r, co).Text.Contains("(") Then
                         e.Graphics.DrawString(tabellaCF.Cell(r, co).Text, font, _defaultBrushRed, x - stringSize.Width, y)
                     Else
                         e.Graphics.DrawString(tabellaCF.Cell(r, co).Text, font, _defaultBrush, x - stringSize.Width, y)
@@ -706,7 +706,7 @@ ww:
             For co = 13 To ColonneCF
                 x = x + larghezza
                 stringSize = e.Graphics.MeasureString(tabellaCF.Cell(35, co).Text, font)
-                If tabellaCF.Cell(35, co).Text.ToString.Contains("(") Then
+                If tabellaCF.Cell(35, co).Text.Contains("(") Then
                     e.Graphics.DrawString(tabellaCF.Cell(35, co).Text, font, _defaultBrushRed, x - stringSize.Width, y)
                 Else
                     e.Graphics.DrawString(tabellaCF.Cell(35, co).Text, font, _defaultBrush, x - stringSize.Width, y)
@@ -734,7 +734,7 @@ ww:
                     For col = 13 To ColonneCF - 1
                         x = x + larghezza
                         stringSize = e.Graphics.MeasureString(tabellaCFAdd.Cell(row, col).Text, font)
-                        If tabellaCFAdd.Cell(row, col).Text.ToString.Contains("(") Then
+                        If tabellaCFAdd.Cell(row, col).Text.Contains("(") Then
                             e.Graphics.DrawString(tabellaCFAdd.Cell(row, col).Text, font, _defaultBrushRed, x - stringSize.Width, y)
                         Else
                             e.Graphics.DrawString(tabellaCFAdd.Cell(row, col).Text, font, _defaultBrush, x - stringSize.Width, y)
@@ -755,7 +755,7 @@ ww:
                     x = x + larghezza
 
                     stringSize = e.Graphics.MeasureString(FrmCashFlow.Grd1.Cell(37, co).Text, font)
-                    If FrmCashFlow.Grd1.Cell(37, co).Text.ToString.Contains("(") Then
+                    If FrmCashFlow.Grd1.Cell(37, co).Text.Contains("(") Then
                         e.Graphics.DrawString(FrmCashFlow.Grd1.Cell(37, co).Text, font, _defaultBrushRed, x - stringSize.Width, y)
                     Else
                         e.Graphics.DrawString(FrmCashFlow.Grd1.Cell(37, co).Text, font, _defaultBrush, x - stringSize.Width, y)

@@ -30,7 +30,7 @@ Partial Public Class PrintForm
             Testo = ArrStringa(x)
             RStringa = ""
             PrimaRiga = True
-            If Testo.ToString.Length Then
+            If Testo.Length Then
 
                 TextMeasurement = e.Graphics.MeasureString(" " + Testo, XFont)
 
@@ -188,7 +188,7 @@ Partial Public Class PrintForm
         Do
 
             TestoSplit = ""
-            If Testo.ToString.Length Then
+            If Testo.Length Then
 
                 TextMeasurement = e.Graphics.MeasureString(Testo, XFont)
 
@@ -197,16 +197,16 @@ Partial Public Class PrintForm
                     ' Moves characters from the end to TestoSplit until the line fits and ends in
                     ' a space, so breaks fall after a space. If no break fits, the whole text
                     ' moves to TestoSplit.
-                    While TextMeasurement.Width > Lunghezza - 5 Or Testo(Testo.ToString.Length - 1) <> " "
-                        TestoSplit = Mid(Testo, Testo.ToString.Length) & TestoSplit
-                        Testo = Mid(Testo, 1, Testo.ToString.Length - 1)
+                    While TextMeasurement.Width > Lunghezza - 5 Or Testo(Testo.Length - 1) <> " "
+                        TestoSplit = Mid(Testo, Testo.Length) & TestoSplit
+                        Testo = Mid(Testo, 1, Testo.Length - 1)
                         TextMeasurement = e.Graphics.MeasureString(Testo, XFont)
-                        If Testo.ToString.Length = 0 Then Exit While
+                        If Testo.Length = 0 Then Exit While
                     End While
                 Else
                     ' The other alignments truncate instead of wrapping.
                     While TextMeasurement.Width > Lunghezza - 5
-                        Testo = Mid(Testo, 1, Testo.ToString.Length - 1)
+                        Testo = Mid(Testo, 1, Testo.Length - 1)
                         TextMeasurement = e.Graphics.MeasureString(Testo, XFont)
                     End While
                 End If

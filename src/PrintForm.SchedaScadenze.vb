@@ -228,7 +228,7 @@ Partial Public Class PrintForm
         'Verifichiamo se la stringa che vogliamo stampare eccede la larghezza della colonna,
         'in questo caso la tagliamo. Questo è il metodo più semplice, ma non troppo bello
 
-        If Testo.ToString.Length > 0 Then
+        If Testo.Length > 0 Then
 
             TextMeasurement = e.Graphics.MeasureString(Testo, XFont)
 
@@ -238,7 +238,7 @@ Partial Public Class PrintForm
                 If Testo = "" Then
                     Testo = "---"
                 End If
-                Testo = Mid$(Testo, 1, Testo.ToString.Length - 1)
+                Testo = Mid$(Testo, 1, Testo.Length - 1)
                 TextMeasurement = e.Graphics.MeasureString(Testo, XFont)
             Loop
 
@@ -405,12 +405,12 @@ Partial Public Class PrintForm
     ''' </summary>
     Private Sub StampaIntestazione(ByVal e As PrintPageEventArgs, ByVal CurrentX As Integer, Lunghezza As Integer, XFont As Font, XdefaultBrush As Brush, ByVal Allineamento As String, ByVal Testo As String, ByVal CurrentY As Long, Optional ByVal StampaCornice As Boolean = False, Optional ByVal colore As Color = Nothing, Optional ombreggiato As Boolean = False)
 
-        If Testo.ToString.Length <> 0 Then
+        If Testo.Length <> 0 Then
 
             TextMeasurement = e.Graphics.MeasureString(Testo, XFont)
 
             Do While TextMeasurement.Width > Lunghezza - 5
-                Testo = Mid$(Testo, 1, Testo.ToString.Length - 1)
+                Testo = Mid$(Testo, 1, Testo.Length - 1)
                 TextMeasurement = e.Graphics.MeasureString(Testo, XFont)
             Loop
 

@@ -267,7 +267,7 @@ Inizio:
         pg = Val(InputBox("Pagina da visualizzare:", , PrintPreviewControl1.StartPage + 1))
         ' Empty or non-numeric input gives 0 and leaves the page unchanged. pg - 1 converts the
         ' one-based entry to StartPage.
-        If Val(pg) <> 0 Then
+        If pg <> 0 Then
             PrintPreviewControl1.StartPage = pg - 1
             PaginaCorrente = pg
             Label1.Text = "Pagina " & PaginaCorrente & " di " & UltimaPagina

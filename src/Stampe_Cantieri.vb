@@ -105,7 +105,7 @@ Module Stampe_Cantieri
 
         ' With empty text nothing is measured. The frame height and the "D" and "C" offsets below
         ' then use whatever size TextMeasurement holds from the previous measurement.
-        If Testo.ToString.Length > 0 Then
+        If Testo.Length > 0 Then
             TextMeasurement = gfx.MeasureString(Testo, XFont)
             ' Shortens the text one character at a time from the end until it is at least 5 points
             ' narrower than the column. A column must be wider than 5 points to receive text, or
@@ -113,7 +113,7 @@ Module Stampe_Cantieri
             ' prints into them.
             While TextMeasurement.Width > LCol(Colonna) - 5
                 If Testo = "" Then Testo = "---"
-                Testo = Mid(Testo, 1, Testo.ToString.Length - 1)
+                Testo = Mid(Testo, 1, Testo.Length - 1)
                 TextMeasurement = gfx.MeasureString(Testo, XFont)
             End While
 
