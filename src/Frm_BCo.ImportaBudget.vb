@@ -195,12 +195,7 @@ Partial Public Class Frm_BCo
                 ChiudiRecordset(RS2)
 
                 Db.RollbackTrans()
-                If Xls_App IsNot Nothing Then
-                    Xls_App.DisplayAlerts = False
-                    Xls_App.Workbooks.Close()
-                    Xls_App.Quit()
-                    Xls_App = Nothing
-                End If
+                ChiudiExcel(Xls_App)
                 Frm_Attesa.Close()
                 MsgBox(ErrorToString())
                 Exit Sub
@@ -209,10 +204,7 @@ Partial Public Class Frm_BCo
             MsgBox("Fine elaborazione")
 
         Else
-            Xls_App.DisplayAlerts = False
-            Xls_App.Workbooks.Close()
-            Xls_App.Quit()
-            Xls_App = Nothing
+            ChiudiExcel(Xls_App)
 
             Exit Sub
         End If
@@ -222,6 +214,16 @@ Partial Public Class Frm_BCo
         If R.State = ADODB.ObjectStateEnum.adStateClosed Then Exit Sub
         If R.EditMode <> ADODB.EditModeEnum.adEditNone Then R.CancelUpdate()
         R.Close()
+    End Sub
+
+    ' Closes the workbooks without a save prompt and quits the hidden Excel, as the imports do at
+    ' their end.
+    Private Sub ChiudiExcel(ByRef App As Object)
+        If App Is Nothing Then Exit Sub
+        App.DisplayAlerts = False
+        App.Workbooks.Close()
+        App.Quit()
+        App = Nothing
     End Sub
     Private Sub ComboBox3_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBox3.SelectedIndexChanged
         CaricaCommesse()

@@ -158,10 +158,7 @@ Partial Public Class Frm_BCo
             Db.CommitTrans()
         Catch ex As Exception 'Si è verificato un errore , che sarà gestito qui
             Cursor.Current = Cursors.Default
-            If XO.State = ADODB.ObjectStateEnum.adStateOpen Then
-                If XO.EditMode <> ADODB.EditModeEnum.adEditNone Then XO.CancelUpdate()
-                XO.Close()
-            End If
+            ChiudiRecordset(XO)
             ' The rollback discards every row added before the error.
             Db.RollbackTrans()
             MsgBox(ErrorToString())

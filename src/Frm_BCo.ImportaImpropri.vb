@@ -183,22 +183,14 @@ Partial Public Class Frm_BCo
             Catch ex As Exception
                 Cursor.Current = Cursors.Default
                 Db.RollbackTrans()
-                If oExcel IsNot Nothing Then
-                    oExcel.DisplayAlerts = False
-                    oExcel.Workbooks.Close()
-                    oExcel.Quit()
-                    oExcel = Nothing
-                End If
+                ChiudiExcel(oExcel)
                 Frm_Attesa.Close()
                 MsgBox(ErrorToString())
                 Exit Sub
             End Try
             MsgBox("Fine elaborazione")
         Else
-            oExcel.DisplayAlerts = False
-            oExcel.Workbooks.Close()
-            oExcel.Quit()
-            oExcel = Nothing
+            ChiudiExcel(oExcel)
         End If
 
     End Sub
@@ -393,12 +385,7 @@ Partial Public Class Frm_BCo
                 Excel_Sheets = Nothing
                 Excel_Book = Nothing
 
-                If oExcel IsNot Nothing Then
-                    oExcel.DisplayAlerts = False
-                    oExcel.Workbooks.Close()
-                    oExcel.Quit()
-                    oExcel = Nothing
-                End If
+                ChiudiExcel(oExcel)
                 Frm_Attesa.Close()
                 Cursor.Current = Cursors.Default
                 Db.RollbackTrans()
@@ -407,10 +394,7 @@ Partial Public Class Frm_BCo
             End Try
             MsgBox("Fine elaborazione")
         Else
-            oExcel.DisplayAlerts = False
-            oExcel.Workbooks.Close()
-            oExcel.Quit()
-            oExcel = Nothing
+            ChiudiExcel(oExcel)
         End If
 
     End Sub

@@ -146,14 +146,15 @@ Partial Public Class PrintForm
         ' out.
         Do While CurrentY < i.PageH - 200 And Not RS.EOF
 
-            ' A change of job, on any row but the first, ends the page. Iniz stops this check, and
-            ' the subtotal below, from firing before any row of a job is printed.
+            ' A change of job, on any row but the first, ends the page: the row is not consumed and
+            ' starts the next page, and the summary block below closes the current job. Iniz stops
+            ' this check, and the subtotal below, from firing before any row of a job is printed.
             If OldCommessa <> RS.Fields("Job").Value And Not Iniz Then
                 fullPage = True
                 Iniz = True
                 Exit Do
             End If
-            If RS.Fields("CostCenter").Value <> OldCostCenter Or fullPage Or Iniz Then
+            If RS.Fields("CostCenter").Value <> OldCostCenter Or Iniz Then
                 If Not Iniz Then
                     _Font.Dispose()
                     _Font = New Font("Arial", 11, FontStyle.Bold, GraphicsUnit.World)
@@ -179,11 +180,6 @@ Partial Public Class PrintForm
             OldCommessa = RS.Fields("Job").Value
 
             Iniz = False
-            ' On a job change the triggering row is not consumed. It starts the next page, and the
-            ' summary block below closes the current job.
-            If fullPage Then
-                Exit Do
-            End If
 
             _Font.Dispose()
             _Font = New Font("Arial", 11, GraphicsUnit.World)
