@@ -128,11 +128,11 @@ Public Class Frm_ControlloScadenze_US
                     objMsg1.From = New System.Net.Mail.MailAddress("noreply@notifiche-contratti.example")
 
                     Dim Elenco As String = Rs_mail.Fields("Mail").Value
-                    ' Each entry between semicolons must be a valid address. An empty entry, such
-                    ' as one from a trailing semicolon, makes To.Add throw.
+                    ' Each entry between semicolons must be a valid address. Empty entries, such
+                    ' as one from a trailing semicolon, are skipped.
                     Dim ElencoMail() As String = Split(Elenco, ";")
                     For LoopMail = 0 To UBound(ElencoMail)
-                        objMsg1.To.Add(ElencoMail(LoopMail))
+                        If Trim(ElencoMail(LoopMail)) <> "" Then objMsg1.To.Add(ElencoMail(LoopMail))
                     Next
 
                     objMsg1.Subject = "Avviso contratti scaduti o in scadenza"
@@ -184,7 +184,7 @@ Public Class Frm_ControlloScadenze_US
                 Dim Elenco As String = Rs_mail.Fields("Mail").Value
                 Dim ElencoMail() As String = Split(Elenco, ";")
                 For LoopMail = 0 To UBound(ElencoMail)
-                    objMsg1.To.Add(ElencoMail(LoopMail))
+                    If Trim(ElencoMail(LoopMail)) <> "" Then objMsg1.To.Add(ElencoMail(LoopMail))
                 Next
 
                 objMsg1.Subject = "Avviso contratti scaduti o in scadenza"

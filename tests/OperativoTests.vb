@@ -344,7 +344,7 @@ Public Class OperativoTests
                 "Delete from SC_LockControlloScadenze where Id = 1",
                 "Insert into SC_UltimoControlloScadenze Values (1, '2020-01-01')",
                 "Insert into SC_LockControlloScadenze Values (1, 0)",
-                "Insert into AA_Uffici Values ('O10 Legale', 'legale@o10.example'), ('O10 Tecnico', 'tecnico@o10.example;capo@o10.example')",
+                "Insert into AA_Uffici Values ('O10 Legale', 'legale@o10.example;'), ('O10 Tecnico', 'tecnico@o10.example;;capo@o10.example')",
                 "Insert into SC_Scadenze (Codice, Azienda, Oggetto, RagSocSoggetto, UfficioCompetente, Scadenza, GG_Preavviso, Rinnovato, ContrattoChiuso, Avviso1, Avviso2, Avviso3) Values " &
                 "(91001, 'O1', 'Affitto O10', 'Locatore', 'O10 Legale', DATE_ADD(NOW(), INTERVAL 40 DAY), 0, 0, 0, 0, 0, 0), " &
                 "(91002, 'O1', 'Gru O10', 'Noleggi', 'O10 Tecnico', DATE_ADD(NOW(), INTERVAL 5 DAY), 0, 0, 0, 0, 0, 0)")
