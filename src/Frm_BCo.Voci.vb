@@ -295,22 +295,30 @@ Partial Public Class Frm_BCo
             ' Removing the account's rows, its lines and their monthly rows is done as one
             ' transaction.
             Db.BeginTrans()
-            Db.Execute("DELETE FROM BCO_MovBudgetRD WHERE Azienda = '" & Replace(ComboBox1.Text.Substring(0, 2), "'", "''") & "' and PdC = '" & Replace(ListView1.SelectedItems(0).SubItems(1).Text, "'", "''") & "' and Commessa = '" & Replace(ComboBox2.Text, "'", "''") & "' and Anno = " & CInt(ComboBox3.Text), nLetti)
+            Try
+                Db.Execute("DELETE FROM BCO_MovBudgetRD WHERE Azienda = '" & Replace(ComboBox1.Text.Substring(0, 2), "'", "''") & "' and PdC = '" & Replace(ListView1.SelectedItems(0).SubItems(1).Text, "'", "''") & "' and Commessa = '" & Replace(ComboBox2.Text, "'", "''") & "' and Anno = " & CInt(ComboBox3.Text), nLetti)
 
-            ' An optimistic lock is needed so that RsVoci.Delete can remove rows through the
-            ' recordset.
-            RsVoci.Open("Select * from BCO_MovBudgetRDVoci where Azienda = '" & Replace(ComboBox1.Text.Substring(0, 2), "'", "''") & "' and PdC = '" & Replace(ListView1.SelectedItems(0).SubItems(1).Text, "'", "''") & "' and Commessa = '" & Replace(ComboBox2.Text, "'", "''") & "' and Anno = " & CInt(ComboBox3.Text), Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockOptimistic)
-            Do While RsVoci.EOF = False
+                ' An optimistic lock is needed so that RsVoci.Delete can remove rows through the
+                ' recordset.
+                RsVoci.Open("Select * from BCO_MovBudgetRDVoci where Azienda = '" & Replace(ComboBox1.Text.Substring(0, 2), "'", "''") & "' and PdC = '" & Replace(ListView1.SelectedItems(0).SubItems(1).Text, "'", "''") & "' and Commessa = '" & Replace(ComboBox2.Text, "'", "''") & "' and Anno = " & CInt(ComboBox3.Text), Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockOptimistic)
+                Do While RsVoci.EOF = False
 
-                ' The monthly rows go first, while this line's IdMov can still be read.
-                Db.Execute("Delete from BCO_MovBudgetRDVociTempi where IdMov = " & RsVoci.Fields("IdMov").Value, nLetti)
-                RsVoci.Delete()
+                    ' The monthly rows go first, while this line's IdMov can still be read.
+                    Db.Execute("Delete from BCO_MovBudgetRDVociTempi where IdMov = " & RsVoci.Fields("IdMov").Value, nLetti)
+                    RsVoci.Delete()
 
-                RsVoci.MoveNext()
-            Loop
-            RsVoci.Close()
+                    RsVoci.MoveNext()
+                Loop
+                RsVoci.Close()
 
-            Db.CommitTrans()
+                Db.CommitTrans()
+            Catch ex As Exception
+                ' A failed delete leaves nothing half done: the recordset is closed and the
+                ' transaction rolled back.
+                ChiudiRecordset(RsVoci)
+                Db.RollbackTrans()
+                MsgBox(ErrorToString())
+            End Try
 
 
         End If
