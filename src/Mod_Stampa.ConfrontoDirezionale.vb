@@ -420,48 +420,50 @@ Partial Module Mod_Stampa
                             Next
 
 
-                            ' This block is what draws the aggregate margin in the third pass,
-                            ' reading the running totals kept in TotRicavi(1) and (2).
-                            Sequenza = Sequenza + 1
-                            If TotRicavi(Sequenza) >= 0 Then
-                                ScriviStringa(gfx, myPage, Format(TotRicavi(Sequenza), "#,##0"), FontDescrizione, XBrushes.Black, 170 + (Colonne - 1) * 100, x - 25, 50, "D", False, False, 0, 1, False)
-                            Else
-                                ScriviStringa(gfx, myPage, Format(TotRicavi(Sequenza) * -1, "(#,##0)"), FontDescrizione, XBrushes.Red, 170 + (Colonne - 1) * 100, x - 25, 50, "D", False, False, 0, 1, False)
-                            End If
+                            ' The aggregate margin is drawn in the third pass only, from the running
+                            ' totals kept in TotRicavi(1) and (2).
+                            If NumEsecuzioni = 3 Then
+                                Sequenza = Sequenza + 1
+                                If TotRicavi(Sequenza) >= 0 Then
+                                    ScriviStringa(gfx, myPage, Format(TotRicavi(Sequenza), "#,##0"), FontDescrizione, XBrushes.Black, 170 + (Colonne - 1) * 100, x - 25, 50, "D", False, False, 0, 1, False)
+                                Else
+                                    ScriviStringa(gfx, myPage, Format(TotRicavi(Sequenza) * -1, "(#,##0)"), FontDescrizione, XBrushes.Red, 170 + (Colonne - 1) * 100, x - 25, 50, "D", False, False, 0, 1, False)
+                                End If
 
-                            If TotRicavi(Sequenza) <> 0 Then
-                                PercColonna = (TotRicavi(Sequenza + 1) - TotRicavi(Sequenza)) / TotRicavi(Sequenza)
-                            Else
-                                PercColonna = 0
-                            End If
+                                If TotRicavi(Sequenza) <> 0 Then
+                                    PercColonna = (TotRicavi(Sequenza + 1) - TotRicavi(Sequenza)) / TotRicavi(Sequenza)
+                                Else
+                                    PercColonna = 0
+                                End If
 
-                            If TotRicavi(Sequenza + 1) - TotRicavi(Sequenza) >= 0 Then
-                                ScriviStringa(gfx, myPage, Format(TotRicavi(Sequenza + 1) - TotRicavi(Sequenza), "#,##0"), FontDescrizione, XBrushes.Black, 170 + (Colonne - 1) * 100 + 100, x - 25, 50, "D", False, False, 0, 1, False)
-                                ScriviStringa(gfx, myPage, Format(PercColonna, "#,##0.0%"), FontDescrizione, XBrushes.Black, 170 + (Colonne - 1) * 100 + 150, x - 25, 45, "D", False, False, 0, 1, False)
-                            Else
-                                ScriviStringa(gfx, myPage, Format(TotRicavi(Sequenza + 1) * -1 + TotRicavi(Sequenza), "(#,##0)"), FontDescrizione, XBrushes.Red, 170 + (Colonne - 1) * 100 + 100, x - 25, 50, "D", False, False, 0, 1, False)
-                                ScriviStringa(gfx, myPage, Format(Math.Abs(PercColonna), "-#,##0.0%"), FontDescrizione, XBrushes.Black, 170 + (Colonne - 1) * 100 + 150, x - 25, 45, "D", False, False, 0, 1, False)
-                            End If
-                            If Ricavi(Sequenza) <> 0 Then
-                                PercColonna = TotRicavi(Sequenza) / Ricavi(Sequenza)
-                            Else
-                                PercColonna = 0
-                            End If
-                            ScriviStringa(gfx, myPage, Format(PercColonna, "#,##0%"), FontDescrizione, XBrushes.Black, 170 + (Colonne - 1) * 100, x - 5, 50, "D", False, False, 0, 1, False)
+                                If TotRicavi(Sequenza + 1) - TotRicavi(Sequenza) >= 0 Then
+                                    ScriviStringa(gfx, myPage, Format(TotRicavi(Sequenza + 1) - TotRicavi(Sequenza), "#,##0"), FontDescrizione, XBrushes.Black, 170 + (Colonne - 1) * 100 + 100, x - 25, 50, "D", False, False, 0, 1, False)
+                                    ScriviStringa(gfx, myPage, Format(PercColonna, "#,##0.0%"), FontDescrizione, XBrushes.Black, 170 + (Colonne - 1) * 100 + 150, x - 25, 45, "D", False, False, 0, 1, False)
+                                Else
+                                    ScriviStringa(gfx, myPage, Format(TotRicavi(Sequenza + 1) * -1 + TotRicavi(Sequenza), "(#,##0)"), FontDescrizione, XBrushes.Red, 170 + (Colonne - 1) * 100 + 100, x - 25, 50, "D", False, False, 0, 1, False)
+                                    ScriviStringa(gfx, myPage, Format(Math.Abs(PercColonna), "-#,##0.0%"), FontDescrizione, XBrushes.Black, 170 + (Colonne - 1) * 100 + 150, x - 25, 45, "D", False, False, 0, 1, False)
+                                End If
+                                If Ricavi(Sequenza) <> 0 Then
+                                    PercColonna = TotRicavi(Sequenza) / Ricavi(Sequenza)
+                                Else
+                                    PercColonna = 0
+                                End If
+                                ScriviStringa(gfx, myPage, Format(PercColonna, "#,##0%"), FontDescrizione, XBrushes.Black, 170 + (Colonne - 1) * 100, x - 5, 50, "D", False, False, 0, 1, False)
 
-                            Sequenza = Sequenza + 1
-                            If TotRicavi(Sequenza) >= 0 Then
-                                ScriviStringa(gfx, myPage, Format(TotRicavi(Sequenza), "#,##0"), FontDescrizione, XBrushes.Black, 170 + (Colonne - 1) * 100 + 50, x - 25, 50, "D", False, False, 0, 1, False)
-                            Else
-                                ScriviStringa(gfx, myPage, Format(TotRicavi(Sequenza) * -1, "(#,##0)"), FontDescrizione, XBrushes.Red, 170 + (Colonne - 1) * 100 + 50, x - 25, 50, "D", False, False, 0, 1, False)
-                            End If
+                                Sequenza = Sequenza + 1
+                                If TotRicavi(Sequenza) >= 0 Then
+                                    ScriviStringa(gfx, myPage, Format(TotRicavi(Sequenza), "#,##0"), FontDescrizione, XBrushes.Black, 170 + (Colonne - 1) * 100 + 50, x - 25, 50, "D", False, False, 0, 1, False)
+                                Else
+                                    ScriviStringa(gfx, myPage, Format(TotRicavi(Sequenza) * -1, "(#,##0)"), FontDescrizione, XBrushes.Red, 170 + (Colonne - 1) * 100 + 50, x - 25, 50, "D", False, False, 0, 1, False)
+                                End If
 
-                            If Ricavi(Sequenza) <> 0 Then
-                                PercColonna = TotRicavi(Sequenza) / Ricavi(Sequenza)
-                            Else
-                                PercColonna = 0
+                                If Ricavi(Sequenza) <> 0 Then
+                                    PercColonna = TotRicavi(Sequenza) / Ricavi(Sequenza)
+                                Else
+                                    PercColonna = 0
+                                End If
+                                ScriviStringa(gfx, myPage, Format(PercColonna, "#,##0%"), FontDescrizione, XBrushes.Black, 170 + (Colonne - 1) * 100 + 45, x - 5, 50, "D", False, False, 0, 1, False)
                             End If
-                            ScriviStringa(gfx, myPage, Format(PercColonna, "#,##0%"), FontDescrizione, XBrushes.Black, 170 + (Colonne - 1) * 100 + 45, x - 5, 50, "D", False, False, 0, 1, False)
 
                         End If
 

@@ -67,6 +67,28 @@ Public Class ReportsDirezionaleTests
     End Sub
 
     <Fact>
+    Public Sub DirezionaleDrawsTheAggregateMarginOnlyInTheAggregatePass()
+        Esegui(Sub()
+                   Dati()
+                   ' Fixed costs of V1, (100) / (300), close COSTI VARIABILI before the end, so a GROSS OPERATING PROFIT block follows it.
+                   Sql("Insert into BCO_ArchivioBudget (Azienda, Commessa, Pdc, DataArchiviazione, MeseComp, ImportoBudget) Values ('V1', '', 'V9FIX0000001', '2016-01-01', 5, -100)",
+                       "Insert into BCO_ArchivioBudgetDinamico (Azienda, Commessa, Pdc, Descri, DataArchiviazione, AnnoComp, MeseComp, ImportoBudget) Values ('V1', '', 'V9FIX0000001', '', '2016-08-31', 2016, 5, -300)",
+                       "Insert into BCO_ZRiclassifica_PDC_DB (ID_Az, Conto, Descri, Riclassifica, RiclAgg, Riclassifica_GS_C) Values ('V1', 'V9FIX0000001', 'Costi V9 fissi', 'V9F', 'V9FISSI', 'V9FISSI')",
+                       "Insert into BCO_ZAggregaCosti (Liv0, Liv2, DescriLivo) Values ('V9C', 'V9F', 'COSTI FISSI')")
+                   Dim F = Apri()
+                   Try
+                       Titoli("Intestazione colonne", "Bdg V9", "Fcs V9")
+                       F.CmdConfrontoDirezionale.PerformClick()
+                       Dim T = TestoPdf()
+                       ' The aggregate margin (3800 / 2800, (1000), -26,3%) is drawn once, with no zeros of the company passes over it.
+                       Assert.Contains(RighePdf(T, "GROSS OPERATING PROFIT"), Function(r) r.EndsWith("3.800 2.800 (1.000) -26,3%"))
+                   Finally
+                       F.Close()
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub DirezionaleInfragruppoPrintsTheBudgetOfTheYearAgainstTheReferenceDate()
         Esegui(Sub()
                    Dati()
