@@ -52,7 +52,7 @@ Partial Module Mod_Stampa
         pdf.Info.Title = "Lista Actual+Forecast mensilizzato"
 
         Dim pagina As PdfPage = pdf.AddPage()
-        pagina.Orientation = PageOrientation.Portrait
+        pagina.Orientation = PageOrientation.Landscape
         pagina.Size = PageSize.A4
         Dim gfx As XGraphics = XGraphics.FromPdfPage(pagina)
         Dim PenNero As New XPen(XColors.Black)

@@ -155,6 +155,9 @@ Public Class ReportsMensileTests
                        Assert.Equal({"Ricavi vendite W9 0 5.000 5.000"}, RighePdf(T, "Ricavi vendite W9"))
                        Assert.Equal({"Costi servizi W9 (400) (900) (1.300)"}, RighePdf(T, "Costi servizi W9"))
                        Assert.Equal({"RISULTATO W9 (400) 4.100 3.700"}, RighePdf(T, "RISULTATO W9"))
+                       ' The first page is landscape like the others, wide enough for the figure columns.
+                       Dim Pagina = PdfSharp.Pdf.IO.PdfReader.Open(IO.Path.Combine(Environment.CurrentDirectory, UltimoPDF.Replace("\", "/")), PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import).Pages(0)
+                       Assert.True(Pagina.Width.Point > Pagina.Height.Point)
                    Finally
                        F.Close()
                    End Try
