@@ -175,8 +175,8 @@ Partial Module Mod_Stampa
         Do Until Indice > dt.Rows.Count - 1
             Y += 15
             Y = StampaMultilinea(gfx, page, dt.Rows(Indice).Item("Descrizione").ToString, xFontN, Xlarg(0), Y, Xlarg(1), False, False)
-            ScriviStringa(gfx, page, dt.Rows(Indice).Item("UnitValue").ToString, xFontN, XBrushes.Black, Xlarg(0) + Xlarg(1) + 2, Y, Xlarg(2), "D")
-            ScriviStringa(gfx, page, Decimal.Parse(dt.Rows(Indice).Item("Qty")).ToString("0.00"), xFontN, XBrushes.Black, Xlarg(0) + Xlarg(1) + Xlarg(2) + 4, Y, Xlarg(3), "D")
+            ScriviStringa(gfx, page, Decimal.Parse(dt.Rows(Indice).Item("Qty")).ToString("0.00"), xFontN, XBrushes.Black, Xlarg(0) + Xlarg(1) + 2, Y, Xlarg(2), "D")
+            ScriviStringa(gfx, page, dt.Rows(Indice).Item("UnitValue").ToString, xFontN, XBrushes.Black, Xlarg(0) + Xlarg(1) + Xlarg(2) + 4, Y, Xlarg(3), "D")
             ScriviStringa(gfx, page, Decimal.Parse(dt.Rows(Indice).Item("TaxableAmount")).ToString("0.00"), xFontN, XBrushes.Black, Xlarg(0) + Xlarg(1) + Xlarg(2) + Xlarg(3) + 6, Y, Xlarg(4), "D")
             ' The order total is the sum of TaxableAmount over every row.
             TotOrdine += Decimal.Parse(dt.Rows(Indice).Item("TaxableAmount").ToString)
