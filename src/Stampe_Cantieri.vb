@@ -1064,8 +1064,9 @@ Ripeti:
             TotOrdine(22) += RS.Fields("Pagato").Value + RS.Fields("ExtraFatturato").Value
             TotOrdine(23) += (Ordinato - RS.Fields("Pagato").Value - RS.Fields("ExtraFatturato").Value)
 
-            TotOrdine(3) += Budget
-            TotOrdine(4) += Actual
+            ' The ordinary report prints its only budget in column 4, and so does its total.
+            TotOrdine(3) += If(TipoStampa > 5000, Budget, 0)
+            TotOrdine(4) += If(TipoStampa > 5000, Actual, Budget)
             TotOrdine(5) += Autorizzato
             TotOrdine(7) += Budget - Autorizzato
             TotOrdine(8) += Ordinato
