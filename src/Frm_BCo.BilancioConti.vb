@@ -257,7 +257,7 @@ Group By Azienda, Pdc"
             With oleExcelConnection
                 ' HDR=YES takes column names from the first row, so the sheet must be named
                 ' "Movimenti CG" and have the exact headers used in the insert below.
-                .ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Nfile & ";Extended Properties='Excel 8.0;HDR=YES;'"
+                .ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Nfile & ";Extended Properties='" & If(Nfile.ToLower().EndsWith(".xlsx"), "Excel 12.0 Xml", "Excel 8.0") & ";HDR=YES;'"
                 .Open()
             End With
 

@@ -97,7 +97,7 @@ Partial Public Class Frm_BCo
             ' HDR=YES treats the first sheet row as column names. The query at 151 reads the
             ' headers "Nr.", "Nome" and "Economico/Patrimoniale", so they must appear exactly like
             ' that.
-            objConnectionExcel.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & MyFile & ";Extended Properties='Excel 8.0;HDR=YES;'"
+            objConnectionExcel.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & MyFile & ";Extended Properties='" & If(MyFile.ToLower().EndsWith(".xlsx"), "Excel 12.0 Xml", "Excel 8.0") & ";HDR=YES;'"
             objConnectionExcel.Open()
 
             ' The trailing $ addresses a whole worksheet, so the workbook must contain a sheet
