@@ -105,7 +105,7 @@ Partial Module Mod_Stampa
 
                 gfx.DrawLine(Thin_Pen, 50, Riga + 2 - 12, 810, Riga + 2 - 12)
             End If
-            ' Space is checked once per job row, with 40 points kept free. The grid of the full
+            ' Space is checked before each job row, with 40 points kept free. The grid of the full
             ' page is closed before a new page is opened. Setting Primo forces the header to be
             ' drawn again.
             If Riga + 40 > page.Height Then
@@ -218,7 +218,7 @@ Partial Module Mod_Stampa
                         ' named in DbAzienda.
                         SQL = "Select '" & Replace(Azienda, "'", "''") & "' as Azienda, DocNo, DocumentDate, ExternalCode, CompanyName, Sum(Lordo) as Lordo, Sum(TAG_E_Acconti) as TAG_E_Acconti, Sum(Lordo)+Sum(TAG_E_Acconti) as Netto, SaleDocId from(
 
-            Select B.SaleDocId, B.DocNo, B.DocumentDate, D.ExternalCode, D.CompanyName, Case When Offset Like 'CA%' then Sum(TaxableAmount) else 0 End As Lordo, Case when Offset not like 'CA%' then Sum(TaxableAmount) else 0 End As TAG_E_Acconti  from DorbeVan_Net.dbo.MA_PyblsRcvblsDetails as A 
+            Select B.SaleDocId, B.DocNo, B.DocumentDate, D.ExternalCode, D.CompanyName, Case When Offset Like 'CA%' then Sum(TaxableAmount) else 0 End As Lordo, Case when Offset not like 'CA%' then Sum(TaxableAmount) else 0 End As TAG_E_Acconti  from " & DbAzienda & ".dbo.MA_PyblsRcvblsDetails as A 
             Left Join " & DbAzienda & ".dbo.MA_SaleDoc as B on A.PymtSchedId = B.PymtSchedId
             Left Join " & DbAzienda & ".dbo.MA_SaleDocDetail as C on B.SaleDocId = C.SaleDocId
             Left Join " & DbAzienda & ".dbo.MA_CustSupp as D on B.CustSuppType = D.CustSuppType And B.CustSupp = D.CustSupp
@@ -243,6 +243,21 @@ Partial Module Mod_Stampa
                             ' negative and fractional amounts.
                             If Rp2!Netto >= 1 Then
 
+                                ' A document line that would not fit goes on a new page, as the job
+                                ' rows do; the grid goes on there without the header.
+                                If Riga + 40 > page.Height Then
+                                    Y2 = Riga
+                                    gfx.DrawRectangle(Pen, 48, Y1 - 12, 762, Riga - Y1 + 5)
+                                    gfx.DrawLine(Pen, Pos(4), Y1 - 12, Pos(4), Y2 + 5)
+                                    gfx.DrawLine(Pen, Pos(5), Y1 - 12, Pos(5), Y2 + 5)
+                                    gfx.DrawLine(Pen, Pos(6), Y1 - 12, Pos(6), Y2 + 5)
+                                    Riga = 30
+                                    Y1 = Riga
+                                    page = PDF_Document.AddPage()
+                                    page.Orientation = PdfSharp.PageOrientation.Landscape
+                                    page.Size = PdfSharp.PageSize.A4
+                                    gfx = PdfSharp.Drawing.XGraphics.FromPdfPage(page)
+                                End If
 
                                 ScriviStringa(gfx, page, Rp2!Azienda, Font2, PdfSharp.Drawing.XBrushes.Black, Pos(6) + 2, Riga, Pos(7) - Pos(6), "S")
 
@@ -251,8 +266,8 @@ Partial Module Mod_Stampa
                                 ' number and date. Otherwise it shows the invoice's own number and
                                 ' date as FT.
                                 If Not IsDBNull(Rp2!SaleDocId.Value) Then
-                                    SQL = "Select A.DocNo, A.DocumentDate from DorbeVan_Net.dbo.MA_Saledoc as A " &
-                      "Left Join (Select Top 1 SaledocId, ReferenceDocumentId from DorbeVan_Net.dbo.MA_SaledocDetail where SaleDocId = " & Val(Rp2!SaleDocId) & " and OffSet <> '') as B on A.SaleDocId = B.ReferenceDocumentId " &
+                                    SQL = "Select A.DocNo, A.DocumentDate from " & DbAzienda & ".dbo.MA_Saledoc as A " &
+                      "Left Join (Select Top 1 SaledocId, ReferenceDocumentId from " & DbAzienda & ".dbo.MA_SaledocDetail where SaleDocId = " & Val(Rp2!SaleDocId) & " and OffSet <> '') as B on A.SaleDocId = B.ReferenceDocumentId " &
                       "where B.SaleDocId =  " & Val(Rp2!SaleDocId)
                                     Rp.Open(SQL, Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
                                     If Not Rp.EOF Then
