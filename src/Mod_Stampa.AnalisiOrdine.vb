@@ -311,10 +311,11 @@ Partial Module Mod_Stampa
 
         ' One delivery note line can come back as several rows, one per joined invoice line.
         ' Company and document are printed once per DocNo, and description and amount once per
-        ' change of description within it. Eseguito is added only when printed, so repeated rows
-        ' of the same note line are counted once.
+        ' change of description or amount within it. Eseguito is added only when printed, so
+        ' repeated rows of the same note line are counted once.
         DocumentoPrecedente = ""
         Dim DescrizionePrecedente As String = ""
+        Dim EseguitoPrecedente As Double = 0
 
         rs.Open(QryElenco, Db, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
         While rs.EOF = False
@@ -382,7 +383,7 @@ Partial Module Mod_Stampa
 
                 ' A new document always reprints description and amount, even when the text
                 ' matches the previous note.
-                If rs("DescrizioneInBolla").Value <> DescrizionePrecedente Or rs("DocNo").Value <> DocumentoPrecedente Then
+                If rs("DescrizioneInBolla").Value <> DescrizionePrecedente Or rs("Eseguito").Value <> EseguitoPrecedente Or rs("DocNo").Value <> DocumentoPrecedente Then
 
                     y = StampaMultilinea(g, pdfPage, Replace(rs("DescrizioneInBolla").Value, vbCrLf, " "), Font, ColT(3), y, ColT(4) - ColT(3), False, False)
 
@@ -424,6 +425,7 @@ Partial Module Mod_Stampa
                 ' only.
                 DocumentoPrecedente = rs("DocNo").Value
                 DescrizionePrecedente = rs("DescrizioneInBolla").Value
+                EseguitoPrecedente = rs("Eseguito").Value
 
             End If
 
