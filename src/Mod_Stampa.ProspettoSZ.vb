@@ -296,6 +296,7 @@ Partial Module Mod_Stampa
             '-----------'RICAVI PROVVISORI
 
             For J = 1 To .Grd1.RowCount - 1
+                ControllaFineProspetto(MyPDF, PDFPage, MyGraphics, Top, Riga, MyFont)
                 Provvisorio = .Grd1.Cell(J, 7).Text
                 If IdProgetto <> 0 Then
                     ' Each grid row is matched to its master row through SubRiga. Val gives 0 for
@@ -389,6 +390,7 @@ Partial Module Mod_Stampa
             '-----------------------------------------------------------------------------
             '-----------'COSTI VARIABILI PROVVISORI
             For J = 1 To .Grd2.RowCount - 1
+                ControllaFineProspetto(MyPDF, PDFPage, MyGraphics, Top, Riga, MyFont)
                 Provvisorio = .Grd2.Cell(J, 7).Text
                 If IdProgetto <> 0 Then
                     Rs.Open("Select Qta * PzzoUnitario as Importo from PJ_ProgettiR where Id = " & IdProgetto & " and TipoRiga = 2 and SubRiga = " & Val(.Grd2.Cell(J, 0).Text), Db, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
@@ -499,6 +501,7 @@ Partial Module Mod_Stampa
             Top += 15
             MyGraphics.DrawLine(MyBrushLightBlack, 10, Top - 10, MyGraphics.PageSize.Width - 30, Top - 10)
             For J = 1 To .Grd3.RowCount - 1
+                ControllaFineProspetto(MyPDF, PDFPage, MyGraphics, Top, Riga, MyFont)
                 Provvisorio = .Grd3.Cell(J, 7).Text
 
                 If IdProgetto <> 0 Then
@@ -598,6 +601,7 @@ Partial Module Mod_Stampa
             '--------'Costi fissi di produzione Da grid Fissi
             '-----------------------------------------------------------------------------
             For J = 1 To .Grd4.RowCount - 1
+                ControllaFineProspetto(MyPDF, PDFPage, MyGraphics, Top, Riga, MyFont)
                 Provvisorio = .Grd4.Cell(J, 7).Text
 
                 If IdProgetto <> 0 Then
@@ -631,6 +635,7 @@ Partial Module Mod_Stampa
             Next
 
             For J = 1 To .Grd5.RowCount - 1
+                ControllaFineProspetto(MyPDF, PDFPage, MyGraphics, Top, Riga, MyFont)
 
                 Provvisorio = .Grd5.Cell(J, 7).Text
                 If IdProgetto <> 0 Then
@@ -664,6 +669,7 @@ Partial Module Mod_Stampa
                 Top += 12
             Next
             For J = 1 To .Grd6.RowCount - 1
+                ControllaFineProspetto(MyPDF, PDFPage, MyGraphics, Top, Riga, MyFont)
 
                 Provvisorio = .Grd6.Cell(J, 7).Text
                 If IdProgetto <> 0 Then
@@ -711,6 +717,7 @@ Partial Module Mod_Stampa
             Top += 14
 
             For J = 1 To .Grd7.RowCount - 1
+                ControllaFineProspetto(MyPDF, PDFPage, MyGraphics, Top, Riga, MyFont)
 
                 Provvisorio = .Grd7.Cell(J, 7).Text
                 If IdProgetto <> 0 Then
@@ -826,7 +833,8 @@ Partial Module Mod_Stampa
 
         Top += 20
         ScriviStringa(MyGraphics, PDFPage, "Ufficio controllo gestione " & Format(Now, "dd/MM/yyyy HH:mm:ss"), MyFont, XBrushes.DarkBlue, 20, Val(PDFPage.Height.ToString) - 10, 200, "S")
-        ' Riga is 1 after the header, so the footer reads "Pagina 1".
+        ' Riga is 1 after the header and grows by one with each new page, so the footer numbers
+        ' the last page.
         ScriviStringa(MyGraphics, PDFPage, "Pagina " & Riga, MyFont, XBrushes.DarkBlue, Val(PDFPage.Width.ToString) - 120, Val(PDFPage.Height.ToString) - 10, 100, "D")
 
 
@@ -836,5 +844,21 @@ Partial Module Mod_Stampa
 
     End Sub
 
+    ''' <summary>
+    ''' A grid row that would not fit goes on a new landscape A4 page: the old page gets its footer
+    ''' and page number, and Top starts again at the top of the new one.
+    ''' </summary>
+    Private Sub ControllaFineProspetto(ByVal MyPDF As PdfDocument, ByRef PDFPage As PdfPage, ByRef MyGraphics As XGraphics, ByRef Top As Double, ByRef Riga As Integer, ByVal MyFont As XFont)
+        If Top + 40 > PDFPage.Height Then
+            ScriviStringa(MyGraphics, PDFPage, "Ufficio controllo gestione " & Format(Now, "dd/MM/yyyy HH:mm:ss"), MyFont, XBrushes.DarkBlue, 20, Val(PDFPage.Height.ToString) - 10, 200, "S")
+            ScriviStringa(MyGraphics, PDFPage, "Pagina " & Riga, MyFont, XBrushes.DarkBlue, Val(PDFPage.Width.ToString) - 120, Val(PDFPage.Height.ToString) - 10, 100, "D")
+            PDFPage = MyPDF.AddPage
+            PDFPage.Orientation = PageOrientation.Landscape
+            PDFPage.Size = PageSize.A4
+            MyGraphics = XGraphics.FromPdfPage(PDFPage)
+            Top = 30
+            Riga += 1
+        End If
+    End Sub
 
 End Module
