@@ -319,7 +319,7 @@ Partial Public Class FrmMDI
             Catch ex As Exception
 
             End Try
-            Dim FTP As New Utilities.FTP.FTPclient("ftp.update-server.example", "<FTP_USER>", "<FTP_PASSWORD>")
+            Dim FTP As New Utilities.FTP.FTPclient("ftp.update-server.example", LeggiINI(fileini, "ftp.update-server.example", "User"), LeggiINI(fileini, "ftp.update-server.example", "PassWord"))
             Try
                 FTP.Download("www.update-server.example/download/update/Recursive_VF_1.078.ttf", "Recursive_VF_1.078.ttf", False)
             Catch ex As Exception

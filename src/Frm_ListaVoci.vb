@@ -287,9 +287,10 @@ Public Class Frm_ListaVoci
     End Sub
 
     Private Sub ToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem1.Click
+        ' The login to the update server is read from the INI, in the section named after the host.
         Dim ftpXXX As New Utilities.FTP.FTPclient("ftp.vendor.example",
-       "FTP_USER",
-       "FTP_PASSWORD"
+       LeggiINI(fileini, "ftp.vendor.example", "User"),
+       LeggiINI(fileini, "ftp.vendor.example", "PassWord")
          )
         Cursor.Current = Cursors.WaitCursor
 

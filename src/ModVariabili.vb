@@ -142,7 +142,7 @@ Module ModVariabili
     ''' </summary>
     Public Sub ControllaAggSyvoNor()
         Dim FileVersione As String = IO.Path.Combine(IO.Path.GetTempPath, "SyvoNor.ver")
-        Dim FTP As New Utilities.FTP.FTPclient("ftp.update-server.example", "<FTP_USER>", "<FTP_PASSWORD>")
+        Dim FTP As New Utilities.FTP.FTPclient("ftp.update-server.example", LeggiINI(fileini, "ftp.update-server.example", "User"), LeggiINI(fileini, "ftp.update-server.example", "PassWord"))
         Dim Pubblicata As Version = Nothing
         Try
             If IO.File.Exists(FileVersione) Then IO.File.Delete(FileVersione)
