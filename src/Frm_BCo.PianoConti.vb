@@ -304,6 +304,10 @@ Partial Public Class Frm_BCo
     End Sub
 
     Private Sub RiepilogoVociTempiToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles RiepilogoVociTempiToolStripMenuItem1.Click
+        If ComboBox1.Text = "" Or ComboBox3.Text = "" Then
+            MsgBox("Scegliere azienda e anno........", MsgBoxStyle.Information, "A T T E N Z I O N E !!!")
+            Exit Sub
+        End If
 
         Dim StrSql As String = ""
         Dim Anno As Integer = CInt(ComboBox3.Text)

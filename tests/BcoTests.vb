@@ -306,7 +306,9 @@ Public Class BcoTests
                    Try
                        Msg(testi:=Testi)
                        F.ElencoMovimentiNonAssociatiToolStripMenuItem1.PerformClick()
-                       Assert.Equal("Scegliere l'azienda su cui operare!", Testi.Single())
+                       Msg(testi:=Testi)
+                       F.RiepilogoVociTempiToolStripMenuItem1.PerformClick()
+                       Assert.Equal({"Scegliere l'azienda su cui operare!", "Scegliere azienda e anno........"}, Testi.ToArray())
                    Finally
                        Chiudi(F)
                    End Try
