@@ -21,9 +21,9 @@ Public Class Frm_ControlloScadenze_US
 
         Dim RsAppo As New ADODB.Recordset
         RsAppo.Open("Select UltimaEsecuzione, convert(varchar, getdate(), 103) as DataSistema from SC_UltimoControlloScadenze where Id = 1", Db)
-        ' DataSistema is today's date as dd/mm/yyyy (style 103). The job runs only when the last
-        ' stored run is earlier.
-        If RsAppo.Fields("UltimaEsecuzione").Value < RsAppo.Fields("DataSistema").Value Then
+        ' DataSistema is today's date as dd/mm/yyyy (style 103), read with that pattern whatever the
+        ' culture. The job runs only when the last stored run is earlier.
+        If RsAppo.Fields("UltimaEsecuzione").Value < Date.ParseExact(RsAppo.Fields("DataSistema").Value, "dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture) Then
             Lock = True
         End If
         RsAppo.Close()
@@ -127,7 +127,8 @@ Public Class Frm_ControlloScadenze_US
 
                     objMsg1.From = New System.Net.Mail.MailAddress("noreply@notifiche-contratti.example")
 
-                    Dim Elenco As String = Rs_mail.Fields("Mail").Value
+                    ' An office with no row in AA_Uffici has no address, so no mail is sent for it.
+                    Dim Elenco As String = If(Rs_mail.EOF, "", Rs_mail.Fields("Mail").Value)
                     ' Each entry between semicolons must be a valid address. Empty entries, such
                     ' as one from a trailing semicolon, are skipped.
                     Dim ElencoMail() As String = Split(Elenco, ";")
@@ -139,7 +140,7 @@ Public Class Frm_ControlloScadenze_US
                     objMsg1.Body = StrMailOrdine
                     'Configurazione server di invio
                     objSmtp.Credentials = New System.Net.NetworkCredential("noreply@notifiche-contratti.example", "<SMTP_PASSWORD>")
-                    objSmtp.Send(objMsg1)
+                    If objMsg1.To.Count > 0 Then objSmtp.Send(objMsg1)
                     Rs_mail.Close()
                     ' The buffer is emptied so the next office starts with its own rows.
                     StrMailOrdine = ""
@@ -181,7 +182,7 @@ Public Class Frm_ControlloScadenze_US
                 objMsg1 = New System.Net.Mail.MailMessage
                 objMsg1.From = New System.Net.Mail.MailAddress("noreply@notifiche-contratti.example")
 
-                Dim Elenco As String = Rs_mail.Fields("Mail").Value
+                Dim Elenco As String = If(Rs_mail.EOF, "", Rs_mail.Fields("Mail").Value)
                 Dim ElencoMail() As String = Split(Elenco, ";")
                 For LoopMail = 0 To UBound(ElencoMail)
                     If Trim(ElencoMail(LoopMail)) <> "" Then objMsg1.To.Add(ElencoMail(LoopMail))
@@ -191,7 +192,7 @@ Public Class Frm_ControlloScadenze_US
                 objMsg1.Body = StrMailOrdine
                 'Configurazione server di invio
                 objSmtp.Credentials = New System.Net.NetworkCredential("noreply@notifiche-contratti.example", "<SMTP_PASSWORD>")
-                objSmtp.Send(objMsg1)
+                If objMsg1.To.Count > 0 Then objSmtp.Send(objMsg1)
                 Rs_mail.Close()
             End If
 

@@ -342,14 +342,23 @@ Public Class OperativoTests
                 "Delete from AA_Uffici where Ufficio like 'O10%'",
                 "Delete from SC_UltimoControlloScadenze where Id = 1",
                 "Delete from SC_LockControlloScadenze where Id = 1",
-                "Insert into SC_UltimoControlloScadenze Values (1, '2020-01-01')",
+                "Insert into SC_UltimoControlloScadenze Values (1, CURDATE() - INTERVAL 1 DAY)",
                 "Insert into SC_LockControlloScadenze Values (1, 0)",
                 "Insert into AA_Uffici Values ('O10 Legale', 'legale@o10.example;'), ('O10 Tecnico', 'tecnico@o10.example;;capo@o10.example')",
                 "Insert into SC_Scadenze (Codice, Azienda, Oggetto, RagSocSoggetto, UfficioCompetente, Scadenza, GG_Preavviso, Rinnovato, ContrattoChiuso, Avviso1, Avviso2, Avviso3) Values " &
                 "(91001, 'O1', 'Affitto O10', 'Locatore', 'O10 Legale', DATE_ADD(NOW(), INTERVAL 40 DAY), 0, 0, 0, 0, 0, 0), " &
-                "(91002, 'O1', 'Gru O10', 'Noleggi', 'O10 Tecnico', DATE_ADD(NOW(), INTERVAL 5 DAY), 0, 0, 0, 0, 0, 0)")
+                "(91002, 'O1', 'Gru O10', 'Noleggi', 'O10 Tecnico', DATE_ADD(NOW(), INTERVAL 5 DAY), 0, 0, 0, 0, 0, 0), " &
+                "(91003, 'O1', 'Pozzo O10', 'Idraulici', 'O10 Assente', DATE_ADD(NOW(), INTERVAL 40 DAY), 0, 0, 0, 0, 0, 0)")
             Finestre.Frm_Menu.Show()
-            Finestre.Frm_Menu.Button4.PerformClick()
+            ' Yesterday's run is compared with today's date on a month-first machine; the office
+            ' 'O10 Assente', first in order, has no row in AA_Uffici and gets no mail.
+            Dim Cultura = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+            Try
+                Finestre.Frm_Menu.Button4.PerformClick()
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = Cultura
+            End Try
             Dim Fine = Now.AddSeconds(10)
             Do While Messaggi.Count < 2 And Now < Fine
                 Attendi(100)
