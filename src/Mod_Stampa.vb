@@ -269,6 +269,16 @@ Partial Module Mod_Stampa
         Loop
         RsElenco.Close()
 
+        ' The closing subtotal and the totals take three rows: when they would pass the bottom
+        ' edge, they go on a new page, as a data row does.
+        If y + 45 > MyPage.Height Then
+            y = 20
+            MyPage = MyDoc.AddPage
+            MyPage.Orientation = PdfSharp.PageOrientation.Portrait
+            MyPage.Size = PdfSharp.PageSize.A4
+            XGFX = PdfSharp.Drawing.XGraphics.FromPdfPage(MyPage)
+        End If
+
         ' Closes the last job, which has no following row to trigger the break above. With an
         ' empty recordset a zero subtotal and zero totals are still drawn, on a page with no
         ' header.

@@ -1,4 +1,4 @@
-''' <summary>FrmMDI's Cantieri › Reports and Test, Import/Export › "Importa tabella commesse" and "Gestione pagamenti extra".</summary>
+''' <summary>FrmMDI's Cantieri › Reports and Test, Import/Export › "Importa tabella commesse", "Gestione pagamenti extra" and Interrogazioni › "Report situazione commesse a reddito".</summary>
 Public Class MdiMenuTests
 
     <Fact>
@@ -74,6 +74,28 @@ Public Class MdiMenuTests
                        F.CmdRegistra.PerformClick()
                        F.CmdFine.PerformClick()
                        Assert.Equal("N8A|250,0000;N8B|40,0000", Righe("Select Azienda, Importo from XX_PrevisionaliExtra where Azienda like 'N8%' Order By Azienda"))
+                   Finally
+                       Mdi.Close()
+                   End Try
+               End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Interrogazioni › Report situazione commesse a reddito, on the query of AA_Queries 11 (its 2023
+    ''' becomes the year asked): 64 rows of one job fill the first page, and the totals follow on a second.
+    ''' </summary>
+    <Fact>
+    Public Sub SituazioneCommesseARedditoKeepsItsTotalsOnThePaper()
+        Esegui(Sub()
+                   Sql("Delete from AA_Queries where Id = 11",
+                       "Insert into AA_Queries (Id, Query) Values (11, 'Select ''N8J'' as Commessa, seq as Mese, 1000 as ImportoBdg, 2023 as ImportoAC, 10 as ImportoAP from seq_1_to_64')")
+                   Dim Mdi = AvviaMdi("N8ADMIN")
+                   Try
+                       Titoli("Situazione commesse a reddito", "2031")
+                       Mdi.ReportSituazioneCommesseOperativeToolStripMenuItem.PerformClick()
+                       Dim Pagine = TestoPdf().Split(ChrW(12))
+                       Assert.Equal(3, Pagine.Length)
+                       Assert.Equal({"Totali 64.000,00 129.984,00 640,00"}, RighePdf(Pagine(1), "Totali"))
                    Finally
                        Mdi.Close()
                    End Try
