@@ -435,8 +435,10 @@ Partial Public Class PrintForm
             RS.MoveNext()
             ' The check comes after MoveNext, so the line just drawn is consumed and the next page
             ' starts with the following line. Stopping past 780 keeps the body above the notes
-            ' block, which is fixed at 890 and below.
-            If O > 780 Then Exit Do
+            ' block, which is fixed at 890 and below. Past 719 the last line of lines to approve
+            ' also goes on the next page, so that the totals and budget block after it (146 high)
+            ' stays above the notes as well.
+            If O > 780 Or (O > 719 And GiaAutorizzato = 0 And RS.AbsolutePosition = RS.RecordCount) Then Exit Do
         Loop
         O = O + 25
 

@@ -238,6 +238,13 @@ Namespace ADODB
             End Get
         End Property
 
+        ' The current row's place, from 1; past the last row, adPosEOF (-3).
+        Public ReadOnly Property AbsolutePosition As Integer
+            Get
+                Return If(Posizione >= Righe.Count, -3, Posizione + 1)
+            End Get
+        End Property
+
         Public Sub MoveNext()
             If Cambiati.Count > 0 Then Update()
             Posizione += 1
