@@ -845,7 +845,7 @@ Partial Module Mod_Stampa
     End Sub
 
     ''' <summary>
-    ''' A grid row that would not fit goes on a new landscape A4 page: the old page gets its footer
+    ''' A row that would not fit goes on a new landscape A4 page: the old page gets its footer
     ''' and page number, and Top starts again at the top of the new one.
     ''' </summary>
     Private Sub ControllaFineProspetto(ByVal MyPDF As PdfDocument, ByRef PDFPage As PdfPage, ByRef MyGraphics As XGraphics, ByRef Top As Double, ByRef Riga As Integer, ByVal MyFont As XFont)

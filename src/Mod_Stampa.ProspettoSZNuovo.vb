@@ -339,6 +339,7 @@ Module Mod_Stampa
             ' #########################
 
             For i = 1 To .Grd1.RowCount - 1
+                ControllaFineProspetto(document, pdfPage, gfx, RigaPage, NumPagina, FontVoce)
 
                 TotFinito = CDbl(.Grd1.Cell(i, 7).Text)
 
@@ -414,6 +415,7 @@ Module Mod_Stampa
             End If
 
 
+            ControllaFineProspetto(document, pdfPage, gfx, RigaPage, NumPagina, FontVoce)
             ScriviStringa(gfx, pdfPage, "COSTI VARIABILI", FontDescrizione, XBrushes.Black, grandezzex(1), RigaPage, 150, "S", False, False, 0, 1, False)
             ImpTot = TotFinito
             ' Costs are negated so the "#,##0;(#,##0)" formats print them in brackets and they
@@ -461,6 +463,7 @@ Module Mod_Stampa
             ' #########################
 
             For i = 1 To .Grd2.RowCount - 1
+                ControllaFineProspetto(document, pdfPage, gfx, RigaPage, NumPagina, FontVoce)
 
                 TotFinito = CDbl(.Grd2.Cell(i, 7).Text)
 
@@ -518,6 +521,7 @@ Module Mod_Stampa
             gfx.DrawLine(pen1, 10, RigaPage - 7, gfx.PageSize.Width - 30, RigaPage - 7)
             RigaPage = RigaPage + 2
 
+            ControllaFineProspetto(document, pdfPage, gfx, RigaPage, NumPagina, FontVoce)
             ScriviStringa(gfx, pdfPage, " COSTI OPERATIVI CC", FontDescrizione, XBrushes.Black, grandezzex(1), RigaPage, 150, "S", False, False, 0, 1, False)
 
             ' Counts the calendar month boundaries between the start date and 1 January of Anno.
@@ -558,6 +562,7 @@ Module Mod_Stampa
             gfx.DrawLine(pen1, 10, RigaPage - 7, gfx.PageSize.Width - 30, RigaPage - 7)
             RigaPage = RigaPage + 2
 
+            ControllaFineProspetto(document, pdfPage, gfx, RigaPage, NumPagina, FontVoce)
             ScriviStringa(gfx, pdfPage, " MARGINE DI COMMESSA", FontDescrizione, XBrushes.Black, grandezzex(1), RigaPage, 150, "S", False, False, 0, 1, False)
             ScriviStringa(gfx, pdfPage, Format(Totale1(5), "#,##0;(#,##0)"), FontDescrizione, XBrushes.Black, grandezzex(5), RigaPage, 35, "D", False, False, 0, 1, False)
             ImpTot = ImpTot + Totale1(5)
@@ -596,6 +601,7 @@ Module Mod_Stampa
             gfx.DrawLine(pen1, 10, RigaPage - 7, gfx.PageSize.Width - 30, RigaPage - 7)
             RigaPage = RigaPage + 2
 
+            ControllaFineProspetto(document, pdfPage, gfx, RigaPage, NumPagina, FontVoce)
             ScriviStringa(gfx, pdfPage, " RICAVI CC", FontDescrizione, XBrushes.Black, grandezzex(1), RigaPage, 150, "S", False, False, 0, 1, False)
 
             TotFinito = 0
@@ -623,6 +629,7 @@ Module Mod_Stampa
 
             RigaPage = RigaPage + 10
 
+            ControllaFineProspetto(document, pdfPage, gfx, RigaPage, NumPagina, FontVoce)
             ScriviStringa(gfx, pdfPage, "COSTI VARIABILI", FontDescrizione, XBrushes.Black, grandezzex(1), RigaPage, 150, "S", False, False, 0, 1, False)
             TotFinito = TotFinito * -1
             ScriviStringa(gfx, pdfPage, Format(TotFinito * TotSalAvanzareCDC(5) / 100 / 1000, "#,##0;(#,##0)"), FontDescrizione, XBrushes.Black, grandezzex(5), RigaPage, 35, "D", False, False, 0, 1, False)
@@ -645,6 +652,7 @@ Module Mod_Stampa
 
             RigaPage = RigaPage + 2
 
+            ControllaFineProspetto(document, pdfPage, gfx, RigaPage, NumPagina, FontVoce)
             ScriviStringa(gfx, pdfPage, " COSTI OPERATIVI CC", FontDescrizione, XBrushes.Black, grandezzex(1), RigaPage, 150, "S", False, False, 0, 1, False)
 
             ScriviStringa(gfx, pdfPage, Format(-ImportoOre * Periodi / 1000, "#,##0;(#,##0)"), FontDescrizione, XBrushes.Black, grandezzex(5), RigaPage, 35, "D", False, False, 0, 1, False)
@@ -680,6 +688,7 @@ Module Mod_Stampa
             gfx.DrawLine(pen1, 10, RigaPage - 7, gfx.PageSize.Width - 30, RigaPage - 7)
             RigaPage = RigaPage + 2
 
+            ControllaFineProspetto(document, pdfPage, gfx, RigaPage, NumPagina, FontVoce)
             ScriviStringa(gfx, pdfPage, " MARGINE CC", FontDescrizione, XBrushes.Black, grandezzex(1), RigaPage, 150, "S", False, False, 0, 1, False)
 
             ScriviStringa(gfx, pdfPage, Format(Totale(5), "#,##0;(#,##0)"), FontDescrizione, XBrushes.Black, grandezzex(5), RigaPage, 35, "D", False, False, 0, 1, False)
@@ -719,6 +728,7 @@ Module Mod_Stampa
             gfx.DrawLine(pen1, 10, RigaPage - 7, gfx.PageSize.Width - 30, RigaPage - 7)
             RigaPage = RigaPage + 2
 
+            ControllaFineProspetto(document, pdfPage, gfx, RigaPage, NumPagina, FontVoce)
             ScriviStringa(gfx, pdfPage, " RICAVI IE", FontDescrizione, XBrushes.Black, grandezzex(1), RigaPage, 150, "S", False, False, 0, 1, False)
             ScriviStringa(gfx, pdfPage, Format(TotFinito * TotSalAvanzareIE(5) / 100 / 1000, "#,##0;(#,##0)"), FontDescrizione, XBrushes.Black, grandezzex(5), RigaPage, 35, "D", False, False, 0, 1, False)
             ImpTot = ImpTot + (TotFinito * TotSalAvanzareIE(5) / 100)
@@ -750,6 +760,7 @@ Module Mod_Stampa
 
             RigaPage = RigaPage + 10
 
+            ControllaFineProspetto(document, pdfPage, gfx, RigaPage, NumPagina, FontVoce)
             ScriviStringa(gfx, pdfPage, "RICAVI DI CC", FontDescrizione, XBrushes.Black, grandezzex(1), RigaPage, 150, "S", False, False, 0, 1, False)
 
             ' Negated so the cost-area amount enters the IE margin as a deduction.
@@ -776,6 +787,7 @@ Module Mod_Stampa
             gfx.DrawLine(pen1, 10, RigaPage - 7, gfx.PageSize.Width - 30, RigaPage - 7)
             RigaPage = RigaPage + 2
 
+            ControllaFineProspetto(document, pdfPage, gfx, RigaPage, NumPagina, FontVoce)
             ScriviStringa(gfx, pdfPage, "MARGINE IE", FontDescrizione, XBrushes.Black, grandezzex(1), RigaPage, 150, "S", False, False, 0, 1, False)
 
             ScriviStringa(gfx, pdfPage, Format(Totale(5), "#,##0;(#,##0)"), FontDescrizione, XBrushes.Black, grandezzex(5), RigaPage, 35, "D", False, False, 0, 1, False)
