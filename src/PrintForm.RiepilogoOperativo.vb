@@ -261,9 +261,21 @@ Partial Public Class PrintForm
         Dim PercFatt As String
         Dim VarFatt As Double
         ' RS must already be open on the cost centres and positioned on the first row; it is read
-        ' to the end here and closed at the bottom, so it has to be reopened before this page
-        ' prints again.
+        ' to the end here, over as many pages as it takes, and closed at the bottom, so it has to
+        ' be reopened before this report prints again.
         Do While Not RS.EOF
+            ' A cost centre that would start past 700 leaves no room for the totals above the
+            ' footer, so it goes on a new page once this page's frame is closed; the totals keep
+            ' adding up.
+            If CurrentY > 700 Then
+                Y2 = CurrentY
+                e.Graphics.DrawLine(Pens.Black, 45, Y2, 1150, Y2)
+                e.Graphics.DrawLine(Pens.Black, 45, Y1, 1150, Y1)
+                e.Graphics.DrawLine(Pens.Black, 45, Y1, 45, Y2)
+                e.Graphics.DrawLine(Pens.Black, 1150, Y1, 1150, Y2)
+                e.HasMorePages = True
+                Exit Sub
+            End If
 
             Stampa(e, 1, 0, _Font, _defaultBrush, "S", RS.Fields("Codice").Value, CurrentY, False, Nothing, False)
             Stampa(e, 2, 0, _Font, _defaultBrush, "S", RS.Fields("Descrizione").Value.ToString.ToUpper, CurrentY, False, Nothing, False)
@@ -449,8 +461,7 @@ Partial Public Class PrintForm
         e.Graphics.DrawLine(Pens.Black, 45, Y1, 45, Y2)
         e.Graphics.DrawLine(Pens.Black, 1150, Y1, 1150, Y2)
         TotaliGenerali = False
-        ' The report is always a single page: every cost centre is printed on it, however many
-        ' rows there are.
+        ' This is the last page: every cost centre has been printed.
         e.HasMorePages = False
         RS.Close()
 
