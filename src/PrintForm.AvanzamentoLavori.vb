@@ -64,8 +64,8 @@ NuovaPagina:
         Dim brusha As New SolidBrush(Color.Yellow)
         Dim brushaGrigio As New SolidBrush(Color.FromArgb(240, 240, 240))
 
-        ' The order date is read here as the reference date for the final penalty.
-        Dim DataScadenza As String = RS.Fields("OrderDate").Value
+        ' The date of this certificate is the reference date for the final penalty.
+        Dim DataScadenza As String = DataSAL
 
         Dim AreaIntesta As RectangleF
         Dim AreaCorpo As RectangleF
@@ -406,8 +406,8 @@ NuovaPagina:
                     End If
 
                     If Frm_Certificati.CheckBox4.Checked = "1" And (ConfrontaSAL(RS.Fields("DocNo").Value, Frm_Certificati.TextBox2.Text) <= 0) And (RS.Fields("DocNo").Value <> "") And (RS.Fields("DepartMent").Value = "*") Then
-                        ' This reuses giorniRitardo, measured here against the order date in
-                        ' DataScadenza. It must stay after the intermediate penalty, which needs
+                        ' This reuses giorniRitardo, measured here against the certificate date
+                        ' in DataScadenza. It must stay after the intermediate penalty, which needs
                         ' the value from the document date.
                         giorniRitardo = DateDiff("d", RS.Fields("Scadenza").Value, DataScadenza)
                         If giorniRitardo > 0 Then
