@@ -740,25 +740,27 @@ Ripeti:
                 rs2.Close()
             End If
             _Font = New XFont("Arial", 13, XFontStyle.Bold)
+            ' The heading is laid out on the landscape A4 page in points, as the branch above: the
+            ' job or group ends at the frame's right edge, 822.5.
             If Gruppo = "" Then
                 TextMeasurement = gfx2.MeasureString(Frm_Operativo.ComboBox1.Text, _Font)
-                CurrentX_D = 1130 - TextMeasurement.Width
+                CurrentX_D = 822.5 - TextMeasurement.Width - 5
                 gfx2.DrawString(Frm_Operativo.ComboBox1.Text, _Font, brush, CurrentX_D, 50)
             Else
                 TextMeasurement = gfx2.MeasureString(Gruppo & " - " & nome_gruppo, _Font)
-                CurrentX_D = 1130 - TextMeasurement.Width
+                CurrentX_D = 822.5 - TextMeasurement.Width - 5
                 gfx2.DrawString(Gruppo & " - " & nome_gruppo, _Font, brush, CurrentX_D, 50)
             End If
 
-            _Font = New XFont("Arial", 18, XFontStyle.Bold)
+            _Font = New XFont("Arial", 13, XFontStyle.Bold)
 
-            CurrentX = 307
-            gfx2.DrawString("QUADRO ECONOMICO - FINANZIARIO PASSIVO DI COMMESSA", _Font, brush, CurrentX, 90)
+            CurrentX = 221
+            gfx2.DrawString("QUADRO ECONOMICO - FINANZIARIO PASSIVO DI COMMESSA", _Font, brush, CurrentX, 77)
 
             Y2 = CurrentY + TextMeasurement.Height + 1
-            DisegnaBordo(gfx2, Penn, 295, 88, 588, 25, 0)
+            DisegnaBordo(gfx2, Penn, 212, 62, 423, 18, 0)
             _Font = New XFont("Arial", 10)
-            gfx2.DrawString("Ufficio controllo gestione - " & Format(Now, "dd/MM/yyyy HH:mm:ss"), _Font, Brushes.DarkBlue, 50, 800)
+            gfx2.DrawString("Ufficio controllo gestione - " & Format(Now, "dd/MM/yyyy HH:mm:ss"), _Font, Brushes.DarkBlue, 50, 576)
 
         End If
         _Font = New XFont("Arial", 8)
