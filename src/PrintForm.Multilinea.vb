@@ -154,8 +154,10 @@ Partial Public Class PrintForm
             r.Y = LineaIniziale - 2
             r.X = CurrentX
             r.Width = Lunghezza
-            ' CurrentY still equals LineaIniziale here, so the frame is one line high plus 4.
-            r.Height = CurrentY - LineaIniziale + TextMeasurement.Height + 4
+            ' CurrentY still equals LineaIniziale here. A "G" text wraps below at Lunghezza - 5, so
+            ' the frame counts its lines, measured wrapped to that width, each one high plus 2.
+            Dim Righe As Integer = If(Allineamento = "G", Math.Round(e.Graphics.MeasureString(Testo, XFont, Lunghezza - 5).Height / TextMeasurement.Height), 1)
+            r.Height = CurrentY - LineaIniziale + Righe * (TextMeasurement.Height + 2) + 2
 
             Dim p As New Pen(colore, 5)
             Dim MyBrush As SolidBrush = New SolidBrush(colore)
