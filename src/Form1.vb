@@ -18,10 +18,9 @@ Public Class Form1
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         SetupPrintPreview()
-        ' Must follow SetupPrintPreview, since the ratio uses the docked control's client width.
-        ' Example: a 425-pixel control over an 850-unit page gives 0.5, so mouse X 100 maps to
-        ' page X 200.
-        scaleFactor = printPreviewControl.ClientSize.Width / printDoc.DefaultPageSettings.Bounds.Width
+        ' The preview draws the page Zoom pixels to each hundredth of an inch: at zoom 0.5, 100
+        ' pixels right of the page's left edge are page X 200.
+        scaleFactor = printPreviewControl.Zoom
 
 
     End Sub
@@ -121,8 +120,8 @@ Public Class Form1
             lastY = e.Y
 
             ' Calcola la posizione del mouse sulla pagina
-            Dim pageX As Single = e.X / scaleFactor
-            Dim pageY As Single = e.Y / scaleFactor
+            Dim pageX As Single = (e.X - MargineSinistro()) / scaleFactor
+            Dim pageY As Single = (e.Y - 8) / scaleFactor
             Dim isOverClickableArea As Boolean = False
 
             ' Limita il ciclo al numero di parole
@@ -149,14 +148,12 @@ Public Class Form1
     Private Sub PreviewControl_MouseClick(sender As Object, e As MouseEventArgs)
         Try
             Dim clickedPoint As Point = e.Location
-            Dim originalWidth As Single = printDoc.DefaultPageSettings.Bounds.Width
-            ' This recomputes the ratio at click time, hiding the field, so a width change since
-            ' the last Resize is still honoured.
-            Dim scaleFactor As Single = printPreviewControl.ClientSize.Width / originalWidth
+            ' This reads the zoom again at click time, hiding the field.
+            Dim scaleFactor As Single = printPreviewControl.Zoom
 
             ' Modifica il calcolo delle coordinate
-            Dim adjustedX As Single = clickedPoint.X / scaleFactor
-            Dim adjustedY As Single = clickedPoint.Y / scaleFactor
+            Dim adjustedX As Single = (clickedPoint.X - MargineSinistro()) / scaleFactor
+            Dim adjustedY As Single = (clickedPoint.Y - 8) / scaleFactor
 
             ' Modifica la logica di confronto delle coordinate
             For i As Integer = 0 To clickableWords.Count - 1
@@ -189,9 +186,20 @@ Public Class Form1
     Private Sub Form1_Resize(sender As Object, e As EventArgs) Handles Me.Resize
         System.Windows.Forms.Application.DoEvents()
         ' Ricalcola il fattore di scala della preview
-        scaleFactor = printPreviewControl.ClientSize.Width / printDoc.DefaultPageSettings.Bounds.Width
+        scaleFactor = printPreviewControl.Zoom
 
     End Sub
+
+    ''' <summary>
+    ''' Where the page starts in the preview: the control keeps 8 pixels around the page, 8 from the
+    ''' top, and centres it in the width that its vertical bar, shown for a page taller than the
+    ''' control, leaves.
+    ''' </summary>
+    Private Function MargineSinistro() As Integer
+        Dim Larghezza As Integer = printPreviewControl.ClientSize.Width
+        If printDoc.DefaultPageSettings.PaperSize.Height * scaleFactor + 16 > printPreviewControl.ClientSize.Height Then Larghezza -= SystemInformation.VerticalScrollBarWidth
+        Return Math.Max(0, Larghezza \ 2 - CInt(printDoc.DefaultPageSettings.PaperSize.Width * scaleFactor + 16) \ 2) + 8
+    End Function
 
 
 End Class

@@ -370,10 +370,17 @@ Public Class AltreFinestreTests
                        Assert.Single(DirectCast(Campo(Anteprima, "page_infos"), Printing.PreviewPageInfo()))
                        Dim Parole = DirectCast(Campo(F, "clickableWords"), List(Of Rectangle))
                        Assert.Equal(5, Parole.Count)
-                       ' A click on the second word, where the form maps it on the control.
-                       Dim Scala = Anteprima.ClientSize.Width / Anteprima.Document.DefaultPageSettings.Bounds.Width
+                       ' A click in the middle of the second word where the control shows it: the
+                       ' second band of blue text in the control's picture.
+                       Dim Immagine As New Drawing.Bitmap(Anteprima.Width, Anteprima.Height)
+                       Anteprima.DrawToBitmap(Immagine, New Drawing.Rectangle(0, 0, Immagine.Width, Immagine.Height))
+                       Dim Blu = (From y In Enumerable.Range(0, Immagine.Height) From x In Enumerable.Range(0, Immagine.Width)
+                                  Let c = Immagine.GetPixel(x, y) Where c.B > 200 And c.R < 100 And c.G < 100 Select New Drawing.Point(x, y)).ToList()
+                       Dim Righe = Blu.Select(Function(q) q.Y).Distinct().OrderBy(Function(y) y).ToList()
+                       Dim Bande = Righe.Where(Function(y, i) i = 0 OrElse y > Righe(i - 1) + 1).ToList()
+                       Dim Seconda = Blu.Where(Function(q) q.Y >= Bande(1) And q.Y < Bande(2)).ToList()
                        RispondiMsg(Msg)
-                       Alza(Anteprima, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, CInt((Parole(1).X + 5) * Scala), CInt((Parole(1).Y + 5) * Scala), 0))
+                       Alza(Anteprima, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, (Seconda.Min(Function(q) q.X) + Seconda.Max(Function(q) q.X)) \ 2, (Seconda.Min(Function(q) q.Y) + Seconda.Max(Function(q) q.Y)) \ 2, 0))
                        Attendi(500)
                        RispondiMsg(Msg)
                        F.Controls.OfType(Of Button)().Single(Function(b) b.Text = "Esporta PDF").PerformClick()
